@@ -174,8 +174,8 @@ Public Class FormulaSetup
         'fill base array with operators
         For fs = 0 To FormulaExpression.Length - 1
             For Each op In OpList
-                If FormulaExpression.Item(fs) = op Then
-                    resultFieldIndex.Item(fs) = FormulaExpression.Item(fs)
+                If FormulaExpression.Chars(fs) = op Then
+                    resultFieldIndex.Item(fs) = FormulaExpression.Chars(fs)
                     Exit For
                 End If
             Next
@@ -202,7 +202,7 @@ Public Class FormulaSetup
         Do
             tParameter = resultFieldIndex.Item(fs)
             If tParameter.Length = 0 Then
-                resultFieldIndex.Item(fs) = FormulaExpression.Item(fs).ToString
+                resultFieldIndex.Item(fs) = FormulaExpression.Chars(fs).ToString
             End If
             fs = fs + tParameter.Length
         Loop While fs < resultFieldIndex.Count
@@ -301,9 +301,9 @@ Public Class FormulaSetup
         tstr.Replace(" ", "")
 
         For i = 0 To tstr.Length - 1
-            If tstr.Item(i) = "/" Then
+            If tstr.Chars(i) = "/" Then
                 For j = i + 1 To tstr.Length - 1
-                    If tstr.Item(j) = "^" OrElse tstr.Item(j) = "/" OrElse tstr.Item(j) = "*" OrElse tstr.Item(j) = "-" OrElse tstr.Item(j) = "+" Then
+                    If tstr.Chars(j) = "^" OrElse tstr.Chars(j) = "/" OrElse tstr.Chars(j) = "*" OrElse tstr.Chars(j) = "-" OrElse tstr.Chars(j) = "+" Then
                         divExprList.Add(tstr.Substring(i + 1, tstr.Length - i - 1))
                     End If
                 Next j
@@ -354,10 +354,10 @@ Public Class FormulaSetup
 
         'check parenthesis
         For i = 0 To FormulaExpression.Length - 1
-            If FormulaExpression.Item(i) = "(" Then
+            If FormulaExpression.Chars(i) = "(" Then
                 lp = lp + 1
             End If
-            If FormulaExpression.Item(i) = ")" Then
+            If FormulaExpression.Chars(i) = ")" Then
                 rp = rp + 1
             End If
         Next
@@ -371,16 +371,16 @@ Public Class FormulaSetup
             ' After an operator, spaces are skipped. The next other character must not be another
             ' operator, so "2*-3" is rejected while "2*(-3)" passes. Parentheses are not counted
             ' as operators here.
-            If FormulaExpression.Item(i) = "^" OrElse _
-               FormulaExpression.Item(i) = "*" OrElse FormulaExpression.Item(i) = "-" OrElse FormulaExpression.Item(i) = "+" _
-            OrElse FormulaExpression.Item(i) = "/" Then
+            If FormulaExpression.Chars(i) = "^" OrElse _
+               FormulaExpression.Chars(i) = "*" OrElse FormulaExpression.Chars(i) = "-" OrElse FormulaExpression.Chars(i) = "+" _
+            OrElse FormulaExpression.Chars(i) = "/" Then
                 For j = i + 1 To FormulaExpression.Length - 1
-                    If FormulaExpression.Item(j) = "^" OrElse _
-                       FormulaExpression.Item(j) = "*" OrElse FormulaExpression.Item(j) = "-" OrElse FormulaExpression.Item(j) = "+" _
-                    OrElse FormulaExpression.Item(j) = "/" Then
+                    If FormulaExpression.Chars(j) = "^" OrElse _
+                       FormulaExpression.Chars(j) = "*" OrElse FormulaExpression.Chars(j) = "-" OrElse FormulaExpression.Chars(j) = "+" _
+                    OrElse FormulaExpression.Chars(j) = "/" Then
                         MsgBox("Operators must be separated with a Parameter Alias or literal value", MsgBoxStyle.Exclamation, "Formula Setup")
                         Exit Function
-                    ElseIf FormulaExpression.Item(j) = " " Then
+                    ElseIf FormulaExpression.Chars(j) = " " Then
 
                     Else
                         Exit For
@@ -392,17 +392,17 @@ Public Class FormulaSetup
         lastdigit = True
         ' A "." needs a digit directly on at least one side. ".5" and "5." pass, and "x.y" fails.
         For i = 0 To FormulaExpression.Length - 1
-            If FormulaExpression.Item(i) = "." Then
+            If FormulaExpression.Chars(i) = "." Then
                 lastdigit = False
                 limitlength = i - 1
                 If limitlength >= 0 Then
-                    If IsNumeric(FormulaExpression.Item(limitlength)) Then
+                    If IsNumeric(FormulaExpression.Chars(limitlength)) Then
                         lastdigit = True
                     End If
                 End If
                 limitlength = i + 1
                 If limitlength < FormulaExpression.Length Then
-                    If IsNumeric(FormulaExpression.Item(limitlength)) Then
+                    If IsNumeric(FormulaExpression.Chars(limitlength)) Then
                         lastdigit = True
                     End If
                 End If
@@ -417,12 +417,12 @@ Public Class FormulaSetup
         For i = 0 To FormulaExpression.Length - 1
             ' Only the first non-space character after "/" is tested. Any divisor starting with
             ' the digit 0 is rejected, including "0.5".
-            If FormulaExpression.Item(i) = "/" Then
+            If FormulaExpression.Chars(i) = "/" Then
                 For j = i + 1 To FormulaExpression.Length - 1
-                    If FormulaExpression.Item(j) = "0" Then
+                    If FormulaExpression.Chars(j) = "0" Then
                         MsgBox("Division by zero is not allowed", MsgBoxStyle.Exclamation, "Formula Setup")
                         Exit Function
-                    ElseIf FormulaExpression.Item(j) = " " Then
+                    ElseIf FormulaExpression.Chars(j) = " " Then
 
                     Else
                         Exit For
