@@ -1,0 +1,2 @@
+' The tests share one database file and one display: run them one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
