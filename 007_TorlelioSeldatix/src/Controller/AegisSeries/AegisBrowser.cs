@@ -11,7 +11,6 @@ using System.Text.RegularExpressions;
 using Torlelio.Seldatix.Controller.AegisSeries.Communications;
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.Controller.AegisSeries;
-using Torlelio.Seldatix.Controller.AegisSeries.Communications.Requests;
 using Torlelio.Seldatix.Database;
 
 namespace Torlelio.Seldatix.Controller.AegisSeries
@@ -27,7 +26,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
         public delegate void ConnectionErrorHandler(object sender, EventArgs e);
         public event ConnectionErrorHandler OnConnectionError;
 
-        private Uri aegisUri = new Uri("http://10.10.6.106:80");
+        private Uri aegisUri = new Uri("http://" + System.Configuration.ConfigurationManager.AppSettings["AegisAddress"] + ":80");
         private string serialNumber = String.Empty;
         private Http http;
         private BackgroundWorker downloadDataThread;
@@ -440,6 +439,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             // imageList
             // 
             this.imageList.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList.ImageStream")));
+            this.imageList.Images.AddStrip((System.Drawing.Image)(resources.GetObject("imageList.Images")));
             this.imageList.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList.Images.SetKeyName(0, "");
             this.imageList.Images.SetKeyName(1, "");
@@ -455,7 +455,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             this.wbAegis.Name = "wbAegis";
             this.wbAegis.Size = new System.Drawing.Size(993, 760);
             this.wbAegis.TabIndex = 5;
-            this.wbAegis.Url = new System.Uri("http://10.10.6.106", System.UriKind.Absolute);
+            this.wbAegis.Url = new System.Uri("http://" + System.Configuration.ConfigurationManager.AppSettings["AegisAddress"], System.UriKind.Absolute);
             // 
             // statusStrip1
             // 

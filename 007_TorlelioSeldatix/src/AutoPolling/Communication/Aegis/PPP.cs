@@ -60,7 +60,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Aegis {
                 netDial.PhonebookEntry = "Aegis Controller";
                 netDial.EntryPhoneNumber = this.phoneNumber;
                 netDial.User = "user";
-                netDial.EntryIPAddress = "10.10.6.100";
+                netDial.EntryIPAddress = System.Configuration.ConfigurationManager.AppSettings["AegisLocalAddress"];
 
                 // A failed CreateEntry is only written to the console, so the object is still
                 // built and the failure shows up later at Connect.
