@@ -4,15 +4,14 @@ using System.Windows.Forms;
 namespace Torlelio.Seldatix.Data.Export
 {
 	/// <summary>
-	/// Copies the database file whose path is taken from a newly created SeldatixForm.
+	/// Copies the program's database file (the path SeldatixForm uses).
 	/// </summary>
 	public class CopyDatabase
 	{
 		private string databaseLocation;
 		public CopyDatabase()
 		{
-			Forms.SeldatixForm TForm=new Forms.SeldatixForm();
-			this.databaseLocation=TForm.DatabaseFilePath;
+			this.databaseLocation=Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + @"\Torlelio\Seldatix\Data\seldatix.mdb";
 		}
 		public string DatabaseLocation
 		{
