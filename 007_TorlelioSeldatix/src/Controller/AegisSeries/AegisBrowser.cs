@@ -90,6 +90,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             {
                 wbAegis.DocumentCompleted += new WebBrowserDocumentCompletedEventHandler(wbAegis_DocumentCompleted);
                 wbAegis.Url = result;
+                this.aegisUri = result;
                 this.password = password;
             }
             else
@@ -160,7 +161,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
 
                     try
                     {
-                        url = wbAegis.Url.AbsoluteUri.ToString().Replace(wbAegis.Url.PathAndQuery, @"/");
+                        url = aegisUri.AbsoluteUri.ToString().Replace(aegisUri.PathAndQuery, @"/");
                         http = new Http();
                         url += @"taco.cgi?F0=AH&F4=1";
                         http.UrlRequest(url);
@@ -225,7 +226,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             string url = string.Empty;
             try
             {
-                string controllerIp = wbAegis.Url.AbsoluteUri.ToString().Replace(wbAegis.Url.PathAndQuery, @"/");
+                string controllerIp = aegisUri.AbsoluteUri.ToString().Replace(aegisUri.PathAndQuery, @"/");
                 http = new Http();
                 url = controllerIp + @"taco.cgi?F0=CL&F1=" + password + @"&F2=" + ioLocation.ToUpper() + @"&F4=600";
                 historicalData = http.UrlRequest(url);
