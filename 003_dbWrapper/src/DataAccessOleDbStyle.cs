@@ -8,9 +8,9 @@ namespace dbWrapper
 	{
 
 		/// <summary>
-		/// Grants the current Windows user an Allow FullControl rule on the file. Any failure,
-		/// including a missing file or lacking rights to change the ACL, only shows a message box
-		/// and is not rethrown.
+		/// Grants the current Windows user an Allow FullControl rule on the file. On a platform
+		/// without file ACLs the step is skipped quietly. Any other failure, including a missing
+		/// file or lacking rights to change the ACL, only shows a message box and is not rethrown.
 		/// </summary>
 		private void SetDatabasePermissions(string pathToFile)
 		{
@@ -38,6 +38,10 @@ namespace dbWrapper
 				// Set the access control on the file
 				System.IO.File.SetAccessControl(fileToSet, fSecurity);
 			}
+			catch (PlatformNotSupportedException)
+			{
+				// No file ACLs on this platform (Mono): there are no permissions to set.
+			}
 			catch (Exception ex)
 			{
 				MessageBox.Show("Seldatix detected that the current user does not have Write access to the Seldatix database.\r\nTo give the current user Write access, you must login to Windows as an Administrator, then go to " + pathToFile + " and set the Security Permissions " + "to 'Full Control' for the user.\r\nFor a video demo, search (Google) the Internet with the search terms 'Seldatix Database Permissions'.");
@@ -64,7 +68,7 @@ namespace dbWrapper
 		/// One connection is shared by every call and stays open between calls until
 		/// CloseConnection is called.
 		/// </summary>
-		System.Data.OleDb.OleDbConnection con;
+		JetOleDb.OleDbConnection con;
 		private string dbPath;
 		/// <summary>
 		/// Counts successful opens minus closes, so it shows whether the shared connection is
@@ -81,10 +85,10 @@ namespace dbWrapper
 		public System.Data.DataSet QueryWithDataset(string strSqlQuery, string strTableName)
 		{
 
-			System.Data.OleDb.OleDbDataAdapter adapter = new System.Data.OleDb.OleDbDataAdapter();
+			JetOleDb.OleDbDataAdapter adapter = new JetOleDb.OleDbDataAdapter();
 			System.Data.DataSet ds = new System.Data.DataSet();
 
-			System.Data.OleDb.OleDbCommand comSQL = new System.Data.OleDb.OleDbCommand();
+			JetOleDb.OleDbCommand comSQL = new JetOleDb.OleDbCommand();
 			comSQL.CommandType = System.Data.CommandType.Text;
 			comSQL.Connection = con;
 			comSQL.CommandText = strSqlQuery;
@@ -131,7 +135,7 @@ namespace dbWrapper
 		public bool ExecuteNonQuery(string strSql)
 		{
 
-			System.Data.OleDb.OleDbCommand comSQL = new System.Data.OleDb.OleDbCommand();
+			JetOleDb.OleDbCommand comSQL = new JetOleDb.OleDbCommand();
 			comSQL.CommandType = System.Data.CommandType.Text;
 			comSQL.Connection = con;
 			comSQL.CommandText = strSql;
@@ -311,7 +315,7 @@ namespace dbWrapper
 		/// </summary>
 		public DataAccessOleDbStyle()
 		{
-			con = new System.Data.OleDb.OleDbConnection();
+			con = new JetOleDb.OleDbConnection();
 			connectionCount = 0;
 			Verbose = true;
 			Silent = false;
@@ -330,7 +334,7 @@ namespace dbWrapper
 		/// </summary>
 		public DataAccessOleDbStyle(string dbPath)
 		{
-			con = new System.Data.OleDb.OleDbConnection();
+			con = new JetOleDb.OleDbConnection();
 			connectionCount = 0;
 			Verbose = true;
 			Silent = false;

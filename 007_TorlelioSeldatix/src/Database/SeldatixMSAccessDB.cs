@@ -1,7 +1,7 @@
 using System;
 using System.Collections;
 using System.Data;
-using System.Data.OleDb;
+using JetOleDb;
 using System.Windows.Forms;
 
 using daldaTor.Data;
