@@ -1,7 +1,8 @@
 // Part of the Jet OLE DB stand-in: rewrites the Jet SQL the program sends into SQLite's dialect.
 // String literals ('...') and [bracketed] names are left as they are.
 // DML: #date# literals, @@IDENTITY, bare yes/no, SELECT TOP n, DELETE * FROM, DELETE FROM t alias,
-// UPDATE t SET t.col, and "+" joining a string literal.
+// UPDATE t SET t.col, "+" joining a string literal, and in the formula queries "^" (power) and "/"
+// (always a real division on Jet).
 // DDL: Jet column types (AUTOINCREMENT, YESNO, SINGLE, MEMO, TEXT(n), ...), several columns in one
 // ADD, ALTER COLUMN (SQLite keeps no widths: only checks the column is there), DROP INDEX i ON t.
 using System;
@@ -223,6 +224,9 @@ namespace JetOleDb
 			s = Regex.Replace(s, "\u0002\\s*\\+", "\u0002 ||");
 			s = Regex.Replace(s, "\\+\\s*\u0001", "|| \u0001");
 
+			s = Power(s);
+			s = s.Replace("/", "*1.0/");
+
 			Match top = Regex.Match(s, @"^(SELECT\s+(?:DISTINCT\s+)?)TOP\s+(\d+)\s+", Options);
 			if (top.Success)
 				s = top.Groups[1].Value + s.Substring(top.Length).TrimEnd(' ', '\t', '\r', '\n', ';') + " LIMIT " + top.Groups[2].Value;
@@ -238,6 +242,78 @@ namespace JetOleDb
 			}
 
 			return Regex.Replace(s, "[\u0001\u0003](\\d+)[\u0002\u0004]", delegate(Match h) { return hidden[int.Parse(h.Groups[1].Value)]; });
+		}
+
+		/// <summary>
+		/// Jet's a ^ b as pow(a, b). The leftmost "^" goes first, as Jet's "^" is left-associative and
+		/// binds tighter than the other operators, unary minus included.
+		/// </summary>
+		private static string Power(string s)
+		{
+			int caret;
+			while ((caret = s.IndexOf('^')) >= 0)
+			{
+				int start = OperandStart(s, caret);
+				int end = OperandEnd(s, caret + 1);
+				if (start < 0 || end < 0)
+					break;
+				s = s.Substring(0, start) + "pow(" + s.Substring(start, caret - start).Trim() + ", " + s.Substring(caret + 1, end - caret - 1).Trim() + ")" + s.Substring(end);
+			}
+			return s;
+		}
+
+		private static int OperandStart(string s, int before)
+		{
+			int i = before - 1;
+			while (i >= 0 && char.IsWhiteSpace(s[i]))
+				i--;
+			if (i >= 0 && s[i] == ')')
+			{
+				for (int depth = 0; i >= 0; i--)
+				{
+					if (s[i] == ')')
+						depth++;
+					else if (s[i] == '(' && --depth == 0)
+						break;
+				}
+				while (i > 0 && IsOperandChar(s[i - 1]))
+					i--;
+				return i;
+			}
+			int end = i;
+			while (i >= 0 && IsOperandChar(s[i]))
+				i--;
+			return i == end ? -1 : i + 1;
+		}
+
+		private static int OperandEnd(string s, int after)
+		{
+			int i = after;
+			while (i < s.Length && char.IsWhiteSpace(s[i]))
+				i++;
+			if (i < s.Length && (s[i] == '-' || s[i] == '+'))
+				i++;
+			int start = i;
+			while (i < s.Length && IsOperandChar(s[i]))
+				i++;
+			if (i < s.Length && s[i] == '(')
+			{
+				for (int depth = 0; i < s.Length; i++)
+				{
+					if (s[i] == '(')
+						depth++;
+					else if (s[i] == ')' && --depth == 0)
+						return i + 1;
+				}
+				return -1;
+			}
+			return i == start ? -1 : i;
+		}
+
+		/// <summary>A character of a name, a number or a hidden literal.</summary>
+		private static bool IsOperandChar(char c)
+		{
+			return char.IsLetterOrDigit(c) || c == '_' || c == '.' || (c >= '\u0001' && c <= '\u0004');
 		}
 
 		private static string Hide(List<string> hidden, string text, char open, char close)
