@@ -55,7 +55,7 @@ namespace JetOleDb
 		internal SqliteCommand CreateSqliteCommand()
 		{
 			if (this.Connection == null)
-				throw new InvalidOperationException("ExecuteNonQuery: Connection property has not been initialized.");
+				throw new InvalidOperationException("Connection property has not been initialized.");
 			SqliteCommand command = new SqliteCommand(JetSql.Translate(this.CommandText), this.Connection.Sqlite);
 			foreach (OleDbParameter parameter in this.parameters)
 				command.Parameters.Add(new SqliteParameter { Value = parameter.Value ?? DBNull.Value });

@@ -50,7 +50,7 @@ namespace JetOleDb
 			get
 			{
 				if (this.State != ConnectionState.Open)
-					throw new InvalidOperationException("ExecuteReader requires an open and available Connection. The connection's current state is closed.");
+					throw new InvalidOperationException("The command requires an open and available Connection. The connection's current state is closed.");
 				return this.sqlite;
 			}
 		}
