@@ -46,7 +46,9 @@ namespace JetOleDb
 				foreach (DataRow row in raw.Rows)
 					table.Rows.Add(row.ItemArray);
 				table.AcceptChanges();
-				dataSet.Tables.Add(table);
+				// A statement that returns no columns (an INSERT, say) adds no table, as with OleDb.
+				if (table.Columns.Count > 0)
+					dataSet.Tables.Add(table);
 				return table.Rows.Count;
 			}
 			finally
