@@ -1,6 +1,6 @@
 using System;
 using System.Data;
-using System.Data.OleDb;
+using JetOleDb;
 using System.Globalization;
 using System.IO;
 using System.Text;
@@ -41,52 +41,44 @@ namespace Torlelio.Seldatix.Forms.Export
 		#endregion
 
 		#region Methods
-		private OleDbConnection OpenConnection()
+		/// <summary>Runs a query of this controller's rows (the controller's ID is its one parameter).</summary>
+		private DataTable Query(string sql)
 		{
-			OleDbConnection connection = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" + this.databaseFilePath);
-			connection.Open();
-			return connection;
+			using (OleDbConnection connection = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" + this.databaseFilePath)) {
+				connection.Open();
+				OleDbCommand command = new OleDbCommand(sql, connection);
+				command.Parameters.Add(new OleDbParameter("@controllerID", this.controllerID));
+				DataSet ds = new DataSet();
+				new OleDbDataAdapter(command).Fill(ds, "Rows");
+				return ds.Tables["Rows"];
+			}
 		}
 
 		/// <summary>"System\Controller" of the controller being exported.</summary>
 		private string ReadControllerName()
 		{
-			using (OleDbConnection connection = this.OpenConnection()) {
-				OleDbCommand command = new OleDbCommand("SELECT s.sSystemName, c.sControllerName FROM tblController c INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID WHERE c.lControllerID = ?", connection);
-				command.Parameters.Add(new OleDbParameter("@controllerID", this.controllerID));
-				using (OleDbDataReader reader = command.ExecuteReader()) {
-					if (reader.Read()) {
-						return reader["sSystemName"] + "\\" + reader["sControllerName"];
-					}
-				}
-			}
-			return "";
+			DataTable rows = this.Query("SELECT s.sSystemName, c.sControllerName FROM tblController c INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID WHERE c.lControllerID = ?");
+			return rows.Rows.Count == 0 ? "" : rows.Rows[0]["sSystemName"] + "\\" + rows.Rows[0]["sControllerName"];
 		}
 
 		/// <summary>Writes the controller's readings to <paramref name="filePath"/> and returns how many there were.</summary>
 		private int Export(string filePath)
 		{
-			int count = 0;
-			using (OleDbConnection connection = this.OpenConnection()) {
-				OleDbCommand command = new OleDbCommand("SELECT s.sSystemName, c.sControllerName, t.sTestName, t.sChannel, t.sUOM, d.dtAdded, d.lTestData"
-					+ " FROM ((tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID) INNER JOIN tblController c ON t.lControllerID = c.lControllerID)"
-					+ " INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID"
-					+ " WHERE c.lControllerID = ? AND t.bDeleted = 0 ORDER BY t.sChannel, t.sTestName, d.dtAdded", connection);
-				command.Parameters.Add(new OleDbParameter("@controllerID", this.controllerID));
-				using (OleDbDataReader reader = command.ExecuteReader())
-				using (StreamWriter writer = new StreamWriter(filePath, false, Encoding.UTF8)) {
-					writer.WriteLine("System,Controller,Test,Channel,Unit,Date,Value");
-					while (reader.Read()) {
-						writer.WriteLine(string.Join(",", new string[] {
-							Field(reader["sSystemName"]), Field(reader["sControllerName"]), Field(reader["sTestName"]),
-							Field(reader["sChannel"]), Field(reader["sUOM"]),
-							Convert.ToDateTime(reader["dtAdded"]).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),
-							reader["lTestData"] == DBNull.Value ? "" : Convert.ToDouble(reader["lTestData"]).ToString(CultureInfo.InvariantCulture) }));
-						count++;
-					}
+			DataTable rows = this.Query("SELECT s.sSystemName, c.sControllerName, t.sTestName, t.sChannel, t.sUOM, d.dtAdded, d.lTestData"
+				+ " FROM ((tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID) INNER JOIN tblController c ON t.lControllerID = c.lControllerID)"
+				+ " INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID"
+				+ " WHERE c.lControllerID = ? AND t.bDeleted = 0 ORDER BY t.sChannel, t.sTestName, d.dtAdded");
+			using (StreamWriter writer = new StreamWriter(filePath, false, Encoding.UTF8)) {
+				writer.WriteLine("System,Controller,Test,Channel,Unit,Date,Value");
+				foreach (DataRow row in rows.Rows) {
+					writer.WriteLine(string.Join(",", new string[] {
+						Field(row["sSystemName"]), Field(row["sControllerName"]), Field(row["sTestName"]),
+						Field(row["sChannel"]), Field(row["sUOM"]),
+						Convert.ToDateTime(row["dtAdded"]).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),
+						row["lTestData"] == DBNull.Value ? "" : Convert.ToDouble(row["lTestData"]).ToString(CultureInfo.InvariantCulture) }));
 				}
 			}
-			return count;
+			return rows.Rows.Count;
 		}
 
 		/// <summary>A CSV field: quoted when it holds a comma, a quote or a line break.</summary>
