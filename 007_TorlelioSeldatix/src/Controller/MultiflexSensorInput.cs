@@ -1,10 +1,6 @@
 using System;
 
-using Torlelio.Seldatix.Controller.Meter.Setting;
-using Torlelio.Seldatix.Controller.MonitorData;
-using Torlelio.Seldatix.Controller.Reports;
 
-using GarlaTro.AlarmHandling;
 
 
 namespace Torlelio.Seldatix.Controller

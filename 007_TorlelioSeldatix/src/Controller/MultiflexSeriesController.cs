@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
 
-using Northwoods.Go;
 using Microsoft.VisualBasic;
 using Torlelio.Seldatix.Controller.Communication;
 using Torlelio.Seldatix.Functions;

@@ -1,5 +1,4 @@
 using System;
-using H2;
 using System.Data.SqlClient;
 
 namespace Torlelio.Seldatix.Controller

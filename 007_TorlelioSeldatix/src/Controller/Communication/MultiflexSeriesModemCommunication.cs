@@ -4,7 +4,6 @@ using System.Threading;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using System.Timers;
-using CommStudio;
 using CommStudio.Connections;
 
 using Torlelio.Seldatix.Controller;
