@@ -1,6 +1,7 @@
 // Stand-in for the IPWorks Telnet component (nsoftware.IPWorks.Telnet): only the members Seldatix
 // calls, over a plain TcpClient. Text is sent and received as ASCII; no telnet options are negotiated.
-// Received text is handed to OnDataIn on a background reader thread; a closed link raises OnDisconnected.
+// Received text is handed to OnDataIn on a background reader thread; a link closed by the other side
+// raises OnDisconnected.
 using System;
 using System.Net.Sockets;
 using System.Text;
@@ -111,11 +112,12 @@ namespace nsoftware.IPWorks
 			}
 			if (this.client == own)
 			{
+				// closed by the other side (a local Disconnect raises no event)
 				this.client = null;
 				this.stream = null;
 				own.Close();
+				if (this.OnDisconnected != null) this.OnDisconnected(this, new TelnetDisconnectedEventArgs(0, "Disconnected"));
 			}
-			if (this.OnDisconnected != null) this.OnDisconnected(this, new TelnetDisconnectedEventArgs(0, "Disconnected"));
 		}
 	}
 

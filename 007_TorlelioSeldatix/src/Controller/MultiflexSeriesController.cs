@@ -148,7 +148,8 @@ namespace Torlelio.Seldatix.Controller
 			public enum DialOutTypes
 			{
 				Phone,
-				Pager
+				Pager,
+				FourZeros = Phone
 			}
 
 			private DialOutTypes dialOutType;
@@ -2006,11 +2007,11 @@ CommandType commandType)
 		public override void DownloadSystemProperties()
 		{
 			// download the system properties
+			// AI: Admin IDs (first: AC is read only for the admin user that AI tells)
+			DownloadAndProccessAICommand();
+
 			// AC - Admin Config
 			DownloadAndProccessACCommand();
-
-			// AI: Admin IDs
-			DownloadAndProccessAICommand();
 
 			//admin alarms
 			DownloadAndProccessAACommand();
@@ -3942,6 +3943,10 @@ CommandType commandType)
 					// below. Contacts never use it.
 					sensorMeter = (MultiflexSensorMeterInput)input;
 					fields.Add(sensorMeter.Gain.ToString());
+					break;
+				default:
+					// contacts keep the gain's place, so the later fields stay where the controller reads them
+					fields.Add("");
 					break;
 			}
 

@@ -78,17 +78,14 @@ namespace Torlelio.Seldatix.Controller.Communication
 		private void modem_CarrierChanged(object sender, EventArgs e)
 		{
 			// Losing carrier wakes any waiting command before closing the port, so the caller is
-			// not left blocked. The exception is raised on the connection's event thread, not the
-			// caller's.
+			// not left blocked, then tells the listeners that the connection is lost.
 			if (modem.Carrier == false)
 			{
 				threadWaitForData.Set();
 
 				modem.Close();
 
-				Exception modemCarrierChangedException = new Exception("The connection has been lost between the controller and your modem!\r\nPlease close LiveView then redial the contrller.");
-				
-				throw modemCarrierChangedException;
+				Disconnect();
 			}
 		}
 

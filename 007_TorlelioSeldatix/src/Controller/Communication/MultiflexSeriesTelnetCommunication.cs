@@ -144,6 +144,13 @@ namespace Torlelio.Seldatix.Controller.Communication
 		{
 			loggedOn = false;
 			connected = false;
+
+			// wake a command that waits for its reply, and tell the controller
+			threadWaitForData.Set();
+			if (OnDisconnected != null)
+			{
+				OnDisconnected(this, EventArgs.Empty);
+			}
 		}
 
 		public override bool Connect()

@@ -1,0 +1,190 @@
+using System;
+using System.Collections.Generic;
+using System.Threading;
+using System.Windows.Forms;
+using MultiflexSimulator;
+using Seldatix.TestSupport;
+using Torlelio.Seldatix.Controller;
+using Xunit;
+
+namespace Seldatix.Tests
+{
+	/// <summary>
+	/// The controller model (007 Controller/**) against the Multiflex simulator on a free loopback port.
+	/// </summary>
+	public class ControllerTests : IDisposable
+	{
+		private const string Password = "secret";
+		private readonly Simulator simulator;
+
+		public ControllerTests()
+		{
+			this.simulator = new Simulator(Password);
+			this.simulator.Start(0, 0);
+		}
+
+		public void Dispose()
+		{
+			this.simulator.Stop();
+		}
+
+		private MultiflexM10Controller ConnectByTelnet()
+		{
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", this.simulator.TelnetPort);
+			controller.Password = Password;
+			Assert.True(controller.Connect());
+			Assert.True(controller.Logon(controller.Password));
+			return controller;
+		}
+
+		private static void Download(Controller controller)
+		{
+			List<string> boxes = Modal.Run(delegate { controller.DownloadFullConfiguration(); });
+			Assert.Empty(boxes);
+		}
+
+		private static bool WaitFor(Func<bool> condition, int milliseconds)
+		{
+			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
+			while (!condition())
+			{
+				if (DateTime.Now > end) return false;
+				Application.DoEvents();
+				Thread.Sleep(20);
+			}
+			return true;
+		}
+
+		[Fact]
+		public void DownloadFullConfiguration_ModelMatchesTheController()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+
+			ControllerState device = this.simulator.State;
+			for (int i = 0; i < 26; i++)
+			{
+				SimulatedInput expected = device.Input((char)('A' + i));
+				MultiflexInput input = (MultiflexInput)controller.Inputs[i];
+				Assert.Equal(expected.Enabled, input.Enabled);
+				if (!expected.Enabled) continue;
+				Assert.Equal(expected.Name, input.Name);
+				Assert.Equal(expected.LogPeriodMinutes, input.LogPeriod.TotalMinutes);
+				switch (expected.Kind)
+				{
+					case 'S':
+						MultiflexSensorInput sensor = Assert.IsType<MultiflexSensorInput>(input);
+						Assert.Equal((float)expected.Value, sensor.DisplayedValue);
+						Assert.Equal(expected.Units, sensor.UnitsOfMeasure);
+						Assert.Equal((float)expected.HighAlarm, sensor.HighAlarmValue);
+						break;
+					case 'M':
+						Assert.Equal((float)expected.VolumeToday, Assert.IsType<MultiflexMeterInput>(input).VolumeToday);
+						break;
+					default:
+						Assert.Equal(expected.Closed, Assert.IsType<MultiflexContactInput>(input).On);
+						break;
+				}
+			}
+			for (int n = 1; n <= 10; n++)
+			{
+				MultiflexRelayOutput relay = (MultiflexRelayOutput)controller.Outputs[n - 1];
+				Assert.Equal(device.Relay(n).Enabled, relay.Enabled);
+				if (relay.Enabled) Assert.Equal(device.Relay(n).Name, relay.Name);
+			}
+			Assert.Equal("B", ((MultiflexRelayOutput)controller.Outputs[0]).ControlEquation);
+			Assert.Single(((MultiflexRelayOutput)controller.Outputs[1]).TimedEvents);
+			for (int n = 11; n <= 18; n++)
+				Assert.Equal(device.Loop(n).Enabled, ((Output)controller.Outputs[n - 1]).Enabled);
+			Assert.Equal("MF10-100245", controller.SerialNumber);
+			// AC is read once the user is known, so the site and the controller's own name arrive
+			Assert.Equal(device.SiteName, controller.SiteName);
+			Assert.Equal(device.ControllerName, controller.Name);
+
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void Logon_WrongPassword_IsRefusedAndDisconnects()
+		{
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", this.simulator.TelnetPort);
+			bool disconnected = false;
+			controller.OnDisconnected += delegate { disconnected = true; };
+			Assert.True(controller.Connect());
+
+			Assert.False(controller.Logon("not-the-password"));
+			Assert.True(disconnected);
+		}
+
+		[Fact]
+		public void InputEndUpdate_SendsTheChangeToTheController()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+
+			MultiflexSensorInput sensor = (MultiflexSensorInput)controller.Inputs[0];
+			sensor.Name = "pH Basin";
+			sensor.HighAlarmValue = 9.25f;
+			sensor.EndUpdate();
+			// a contact's log period goes in the same field as a sensor's
+			MultiflexContactInput contact = (MultiflexContactInput)controller.Inputs['P' - 'A'];
+			contact.LogPeriod = TimeSpan.FromMinutes(30);
+			contact.EndUpdate();
+
+			SimulatedInput a = this.simulator.State.Input('A');
+			Assert.Equal("pH Basin", a.Name);
+			Assert.Equal(9.25, a.HighAlarm);
+			Assert.Equal(30, this.simulator.State.Input('P').LogPeriodMinutes);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void Modem_DialsThroughTheModemFrontAndLogsOn()
+		{
+			Environment.SetEnvironmentVariable("SELDATIX_COM7", this.simulator.ModemPort.ToString());
+			MultiflexM10Controller controller = new MultiflexM10Controller("5551234", "COM7");
+			List<string> boxes = Modal.Run(delegate
+			{
+				Assert.True(controller.Connect());
+				Assert.True(controller.Logon(Password));
+				controller.DownloadSystemProperties();
+			});
+
+			Assert.Empty(boxes);
+			Assert.Equal("MF10-100245", controller.SerialNumber);
+			Assert.Equal("admin", controller.UserID);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void AutomaticUpdate_RaisesOnUpdatedWithTheNewValue()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+			MultiflexSensorInput sensor = (MultiflexSensorInput)controller.Inputs[0];
+			float seen = float.NaN;
+			controller.OnUpdated += delegate { seen = ((MultiflexSensorInput)controller.Inputs[0]).DisplayedValue; };
+
+			this.simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 6.1; });
+			controller.AutomaticUpdateInterval = 0.2f;
+			controller.StartAutomaticUpdate();
+
+			Assert.True(WaitFor(delegate { return seen == 6.1f; }, 10000));
+			controller.StopAutomaticUpdate();
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void LostConnection_RaisesOnDisconnected()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			bool disconnected = false;
+			controller.OnDisconnected += delegate { disconnected = true; };
+
+			this.simulator.DropConnections();
+
+			Assert.True(WaitFor(delegate { return disconnected; }, 5000));
+			Assert.False(controller.Connected);
+		}
+	}
+}
