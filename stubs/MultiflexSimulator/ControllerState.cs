@@ -508,8 +508,10 @@ namespace MultiflexSimulator
 			if (d < 0 || d > 3) throw new FormatException("dialer");
 			if (f.Length > 2)
 			{
-				string number = Field(f, 2);
-				if (number.Length > 0) this.dialNumber[d] = number == "!" ? "" : number;
+				// a lone space or "!" clears the number
+				string number = f[2];
+				if (number == " " || number.Trim() == "!") this.dialNumber[d] = "";
+				else if (number.Trim().Length > 0) this.dialNumber[d] = number.Trim();
 				this.dialPagerMessage[d] = (int)ApplyNumber(f, 3, this.dialPagerMessage[d]);
 				this.dialDelay[d] = (int)ApplyNumber(f, 4, this.dialDelay[d]);
 				this.dialPager[d] = ApplyFlag(f, 5, this.dialPager[d]);

@@ -1,5 +1,8 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
+using System.Data;
+using System.IO;
 using System.Threading;
 using System.Windows.Forms;
 using MultiflexSimulator;
@@ -185,6 +188,103 @@ namespace Seldatix.Tests
 
 			Assert.True(WaitFor(delegate { return disconnected; }, 5000));
 			Assert.False(controller.Connected);
+		}
+
+		[Fact]
+		public void SystemProperties_ChangesAndClockReachTheController()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+
+			controller.SiteName = "Site Two";
+			Assert.Empty(Modal.Run(delegate { controller.UpdateSystemProperties(); }));
+			controller.Date = new DateTime(2026, 3, 4, 10, 20, 30);
+			controller.UpdateClock();
+
+			Assert.Equal("Site Two", this.simulator.State.SiteName);
+			Assert.InRange(this.simulator.State.Now, new DateTime(2026, 3, 4, 10, 20, 29), new DateTime(2026, 3, 4, 10, 21, 30));
+			Assert.InRange(controller.Date, new DateTime(2026, 3, 4, 10, 20, 29), new DateTime(2026, 3, 4, 10, 21, 30));
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void Alarms_AreListedAndCleared()
+		{
+			this.simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 9.9; });
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+
+			ArrayList alarms = controller.GetCurrentAlarms();
+			Assert.Equal("pH Tower", Assert.IsType<Torlelio.Seldatix.Alarm>(Assert.Single(alarms)).IOName);
+			Assert.True(controller.ClearAllAlarms());
+			Assert.Empty(controller.GetCurrentAlarms());
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void EnableAndDisableIO_ChangeTheController()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+
+			Assert.True(controller.EnableIO((IO)controller.Inputs['E' - 'A']));
+			Assert.True(this.simulator.State.Input('E').Enabled);
+			MultiflexSensorInput sensor = Assert.IsType<MultiflexSensorInput>(controller.Inputs['E' - 'A']);
+			Assert.True(sensor.Enabled);
+			Assert.True(controller.DisableIO(sensor));
+			Assert.False(this.simulator.State.Input('E').Enabled);
+			Assert.False(sensor.Enabled);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void CalibrateAnalogSensor_MovesTheReading()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+			MultiflexSensorInput sensor = (MultiflexSensorInput)controller.Inputs[0];
+
+			Assert.True(controller.CalibrateAnalogSensor(sensor, 7.0f, false));
+			controller.DownloadInputDiagnostics(sensor);
+
+			Assert.Equal(7.0f, sensor.DisplayedValue);
+			Assert.Equal(7.0, this.simulator.State.Input('A').Value);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void DownloadHistoricalData_GivesTheLoggedRecordsAsXml()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			DateTime today = this.simulator.State.Now.Date;
+
+			string xml = controller.DownloadHistoricalData(today.AddDays(-1), today);
+			DataSet data = new DataSet();
+			data.ReadXml(new StringReader(xml));
+
+			Assert.Equal("MF10-100245", data.Tables["controller_history_cnd"].Rows[0]["c_i"]);
+			DataRow channel = data.Tables["ch"].Select("chi = 'A'")[0];
+			DataRow[] records = channel.GetChildRows(data.Relations["ch_hd"]);
+			Assert.NotEmpty(records);
+			Assert.Equal("7.2", records[0]["av"]);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void Logging_WritesTheTrafficToTheLogFile()
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "seldatix-controller-log-" + Guid.NewGuid().ToString("N"));
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", this.simulator.TelnetPort);
+			controller.LogFilePath = folder;
+			controller.Logging = true;
+			Assert.True(controller.Connect());
+			Assert.True(controller.Logon(Password));
+			Download(controller);
+			controller.Logging = false;
+			controller.Disconnect();
+
+			string[] files = Directory.GetFiles(Path.Combine(folder, "Logs"), "*.log");
+			Assert.Contains("~127.0.0.1~AT~", File.ReadAllText(Assert.Single(files)));
+			Directory.Delete(folder, true);
 		}
 	}
 }
