@@ -3825,8 +3825,8 @@ CommandType commandType)
            if (userID == "admin")
             {
                 fields.Clear();
-                fields.Add("");	// modem ring count
-                fields.Add("");	// modem init string
+                fields.Add(modemRingCount.ToString());	// modem ring count
+                fields.Add(modemInitString);	// modem init string
                 fields.Add("");	// listen port
                 fields.Add("");	// numeric pager dial string
                 fields.Add("");	// numerical message to send
@@ -4002,7 +4002,8 @@ CommandType commandType)
 							if (thermalCompensation.ThermalSensor != null)
 								fields.Add(thermalCompensation.ThermalSensor.Location.ToString());
 							else fields.Add("");
-							fields.Add(thermalCompensation.CompensationMultiplier.ToString());
+							// the model holds percent per degree (read as x * 100); the controller takes the factor
+							fields.Add((thermalCompensation.CompensationMultiplier / 100).ToString());
 							break;
 						}
 						case MultiflexSensorInput.SensorCompensationType.CorrosionRate:
@@ -4347,6 +4348,7 @@ CommandType commandType)
 					
 					string responseValue = responseLine[5].Trim();	// Interlock conditions
 					relay.InterlockEquation = responseValue;
+					relay.InterlockingContacts.Clear();
 					if(responseValue.Length > 0)
 					{
 						string[] interlocks;
@@ -4383,6 +4385,7 @@ CommandType commandType)
 					
 					responseValue = responseLine[6].Trim();	// Blocking Relays
 					relay.BlockingRelaysEquation = responseValue;
+					relay.BlockingRelays.Clear();
 					if(responseValue.Length > 0)
 					{
 						string[] blockers;
@@ -4668,6 +4671,7 @@ CommandType commandType)
 					string[] interlocks = null;
 					string responseValue = responseLine[5].Trim();	// Interlock conditions
 					curLoop.InterlockEquation = responseValue;
+					curLoop.InterlockingContacts.Clear();
 					if(responseValue.Length > 0)
 					{
 						if (responseValue.Length > 1)
@@ -4888,9 +4892,9 @@ CommandType commandType)
 										case "Prebleed-Lockout":
 										{
 											relay.CurrentState = responseLine[2];
-											// The countdown is read only when the third field
+											// The countdown is read only when the fourth field
 											// holds text.
-											if (responseLine.Length >= 3)
+											if (responseLine.Length >= 4)
 											{
 												if (responseLine[3].Trim() != "")
 												{
