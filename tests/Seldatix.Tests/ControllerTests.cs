@@ -7,6 +7,7 @@ using System.Threading;
 using System.Windows.Forms;
 using MultiflexSimulator;
 using Seldatix.TestSupport;
+using Torlelio.Seldatix;
 using Torlelio.Seldatix.Controller;
 using Xunit;
 
@@ -285,6 +286,46 @@ namespace Seldatix.Tests
 			string[] files = Directory.GetFiles(Path.Combine(folder, "Logs"), "*.log");
 			Assert.Contains("~127.0.0.1~AT~", File.ReadAllText(Assert.Single(files)));
 			Directory.Delete(folder, true);
+		}
+
+		[Fact]
+		public void Modem_LostCarrier_RaisesOnDisconnected()
+		{
+			Environment.SetEnvironmentVariable("SELDATIX_COM8", this.simulator.ModemPort.ToString());
+			MultiflexM10Controller controller = new MultiflexM10Controller("5551234", "COM8");
+			bool disconnected = false;
+			controller.OnDisconnected += delegate { disconnected = true; };
+			Assert.Empty(Modal.Run(delegate
+			{
+				Assert.True(controller.Connect());
+				Assert.True(controller.Logon(Password));
+			}));
+
+			this.simulator.DropConnections();
+
+			Assert.True(WaitFor(delegate { return disconnected; }, 5000));
+			Assert.False(controller.Connected);
+		}
+
+		[Fact]
+		public void ThermalCompensation_MultiplierKeepsItsScaleThroughTheController()
+		{
+			MultiflexM10Controller controller = this.ConnectByTelnet();
+			Download(controller);
+			MultiflexSensorInput conductivity = (MultiflexSensorInput)controller.Inputs[1];
+			MultiflexThermalCompensation thermal = new MultiflexThermalCompensation();
+			thermal.ThermalSensor = (MultiflexSensorInput)controller.Inputs[3];
+			thermal.CompensationMultiplier = -2;
+			conductivity.Compensation = thermal;
+			conductivity.CompensationType = MultiflexSensorInput.SensorCompensationType.Thermal;
+			conductivity.EndUpdate();
+
+			Assert.Equal("-0.02", this.simulator.State.Input('B').CompensationParameter2);
+			Download(controller);
+			MultiflexThermalCompensation read = Assert.IsType<MultiflexThermalCompensation>(((MultiflexSensorInput)controller.Inputs[1]).Compensation);
+			Assert.Equal(-2f, read.CompensationMultiplier);
+			Assert.Same(controller.Inputs[3], read.ThermalSensor);
+			controller.Disconnect();
 		}
 	}
 }
