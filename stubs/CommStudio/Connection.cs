@@ -12,15 +12,10 @@ namespace CommStudio.Connections
 		/// <summary>Raised on the reader thread each time new data has arrived.</summary>
 		public event DataAvailableEventHandler DataAvailable;
 
-		private StringBuilder received = new StringBuilder();
-		private int readTimeout = 10000;
-
 		/// <summary>Milliseconds a ReadUntil or ReadLine waits for more data.</summary>
-		public int ReadTimeout
-		{
-			get { return this.readTimeout; }
-			set { this.readTimeout = value; }
-		}
+		private const int ReadTimeout = 2000;
+
+		private StringBuilder received = new StringBuilder();
 
 		/// <summary>Number of received characters not read yet.</summary>
 		public int Available
@@ -52,7 +47,7 @@ namespace CommStudio.Connections
 		/// <summary>Reads up to and with the first of the terminators to arrive; index is its position in the list, or -1.</summary>
 		public string ReadUntil(int maxChars, string[] terminators, ref int index)
 		{
-			DateTime deadline = DateTime.Now.AddMilliseconds(this.readTimeout);
+			DateTime deadline = DateTime.Now.AddMilliseconds(ReadTimeout);
 			index = -1;
 			lock (this.received)
 			{

@@ -40,10 +40,5 @@ namespace CommStudio.Connections
 		{
 			get { return this.port; }
 		}
-
-		public int BaudRate
-		{
-			get { return this.baudRate; }
-		}
 	}
 }

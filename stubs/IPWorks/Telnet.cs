@@ -116,7 +116,7 @@ namespace nsoftware.IPWorks
 				this.client = null;
 				this.stream = null;
 				own.Close();
-				if (this.OnDisconnected != null) this.OnDisconnected(this, new TelnetDisconnectedEventArgs(0, "Disconnected"));
+				if (this.OnDisconnected != null) this.OnDisconnected(this, new TelnetDisconnectedEventArgs());
 			}
 		}
 	}
@@ -139,23 +139,8 @@ namespace nsoftware.IPWorks
 
 	public class TelnetDisconnectedEventArgs : EventArgs
 	{
-		private int statusCode;
-		private string description;
-
-		public TelnetDisconnectedEventArgs(int statusCode, string description)
+		public TelnetDisconnectedEventArgs()
 		{
-			this.statusCode = statusCode;
-			this.description = description;
-		}
-
-		public int StatusCode
-		{
-			get { return this.statusCode; }
-		}
-
-		public string Description
-		{
-			get { return this.description; }
 		}
 	}
 }
