@@ -113,7 +113,7 @@ Public Class AutoPollAlarmsSetup
         End If
         ' Both pickers share one value, seconds dropped, so the time shown matches the stored
         ' start time to the minute.
-        DateTimePickerTime.Value = New DateTime(Year(dtpStartDate.Value), Month(dtpStartDate.Value), Day(dtpStartDate.Value), Hour(dtpStartDate.Value), Minute(dtpStartDate.Value), 0, 0)
+        DateTimePickerTime.Value = New DateTime(Year(dtpStartDate.Value), Month(dtpStartDate.Value), DateAndTime.Day(dtpStartDate.Value), Hour(dtpStartDate.Value), Minute(dtpStartDate.Value), 0, 0)
         txtPassword.Text = _alarmSchedule.Password
 
         ' This mapping must stay in step with the one in SyncAlarmScheduleWithFormFields. Any
@@ -183,7 +183,7 @@ Public Class AutoPollAlarmsSetup
         ' Takes the day from dtpStartDate and the hour and minute from DateTimePickerTime, with
         ' seconds zeroed. For example, a date picker on some day at 09:12 and a time picker at
         ' 2:30 PM give that day at 14:30:00.
-        startDateTime = New DateTime(Year(dtpStartDate.Value), Month(dtpStartDate.Value), Day(dtpStartDate.Value), Hour(DateTimePickerTime.Value), Minute(DateTimePickerTime.Value), 0, 0)
+        startDateTime = New DateTime(Year(dtpStartDate.Value), Month(dtpStartDate.Value), DateAndTime.Day(dtpStartDate.Value), Hour(DateTimePickerTime.Value), Minute(DateTimePickerTime.Value), 0, 0)
         _alarmSchedule.StartDate = startDateTime
         _alarmSchedule.Password = txtPassword.Text.Trim()
 

@@ -109,7 +109,7 @@ Partial Public Class frmComponentSetup
                     rbtDefaultIP.Checked = True
                 Case CStr(CommInterface.DefConnect.Direct)
                     rbtDefaultDirect.Checked = True
-                Case CStr(DefConnect.GPRS)
+                Case CStr(CommInterface.DefConnect.GPRS)
                     rbtDefaultPhone.Checked = True
                 Case Else
                     rbtDefaultDirect.Checked = True

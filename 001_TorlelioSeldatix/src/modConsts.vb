@@ -83,6 +83,14 @@ Public Module modConsts
     ''' </summary>
     Public Const AUTOPOLLRECURTYPE_MINUTELY As Integer = 6
 
+    Public Enum udtAutoPollRecurType
+        Hourly = AUTOPOLLRECURTYPE_HOURLY
+        Daily = AUTOPOLLRECURTYPE_DAILY
+        Weekly = AUTOPOLLRECURTYPE_WEEKLY
+        Monthly = AUTOPOLLRECURTYPE_MONTHLY
+        Minutely = AUTOPOLLRECURTYPE_MINUTELY
+    End Enum
+
     'The following is a minutes based schedule.
     Public Const EveryMinute As Integer = 1
     Public Const Every5Minutes As Integer = 5
