@@ -127,7 +127,7 @@ Public Class AutoPollAlarmsSetup
                 ComboBoxRecurrence.SelectedIndex = 2
             Case 60
                 ComboBoxRecurrence.SelectedIndex = 4
-            Case 120
+            Case 180
                 ComboBoxRecurrence.SelectedIndex = 5
             Case 360
                 ComboBoxRecurrence.SelectedIndex = 6
@@ -198,7 +198,7 @@ Public Class AutoPollAlarmsSetup
             Case 4
                 _alarmSchedule.EveryXMinutes = 60
             Case 5
-                _alarmSchedule.EveryXMinutes = 120
+                _alarmSchedule.EveryXMinutes = 180
             Case 6
                 _alarmSchedule.EveryXMinutes = 360
             Case 7

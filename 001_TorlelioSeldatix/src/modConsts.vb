@@ -97,7 +97,7 @@ Public Module modConsts
     Public Const Every15Minutes As Integer = 15
     Public Const Every30Minutes As Integer = 30
     Public Const EveryHour As Integer = 60
-    Public Const Every3Hours As Integer = 2 * 60
+    Public Const Every3Hours As Integer = 3 * 60
     Public Const Every6Hours As Integer = 6 * 60
     ''' <summary>
     ''' 1440 = 24 * 60 minutes.
