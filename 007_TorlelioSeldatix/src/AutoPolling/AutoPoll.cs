@@ -15,6 +15,7 @@ using System.Data;
 
 namespace Torlelio.Seldatix.AutoPolling
 {	
+	using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
 	/// <summary>
 	/// Runs the scheduled polling of controllers and e-mails the results.
 	/// </summary>

@@ -5,6 +5,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling
 {
+     using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
      /// <summary>
      /// Outcome of one poll of one schedule: a flag per stage, the collected history and alarms,
      /// and free-text notes. Every flag starts false and is set only by the caller.

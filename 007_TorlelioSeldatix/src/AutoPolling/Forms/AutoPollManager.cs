@@ -13,6 +13,7 @@ using Torlelio.Seldatix.Miscellaneous.Controls;
 
 namespace Torlelio.Seldatix.AutoPolling.Forms
 {
+    using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
     /// <summary>
     /// Tray window that owns one AutoPoll instance and mirrors its schedule lists, queue and
     /// results into list views. Every list view row keeps its schedule in Tag, or its Result for

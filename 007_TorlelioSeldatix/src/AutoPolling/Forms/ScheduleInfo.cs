@@ -7,6 +7,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling.Forms
 {
+	using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
 	/// <summary>
 	/// Summary description for ScheduleInfo.
 	/// </summary>

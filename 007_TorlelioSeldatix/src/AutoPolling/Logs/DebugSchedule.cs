@@ -4,6 +4,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling.Logs
 {
+     using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
      internal class DebugSchedule
      {
           /// <summary>

@@ -12,6 +12,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 {
+	using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
 	/// <summary>
 	/// Summary description for Communications.
 	/// </summary>

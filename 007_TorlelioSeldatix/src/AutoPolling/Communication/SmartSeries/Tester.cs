@@ -9,6 +9,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 {
+    using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
     /// <summary>
     /// Test form that picks a controller family and link type, logs on, then fetches alarms or
     /// today's readings through whichever connection object the last Connect created.
