@@ -42,6 +42,56 @@ namespace Seldatix.Tests
 				"\"North, Plant\",Tower 1,pH Average,B,pH,2024-03-05 14:15:00,7.25" }, File.ReadAllLines(file));
 		}
 
+		[Fact]
+		public void ReplacingTheDatabaseFromAVersion1CopyEndsAtVersion36()
+		{
+			string copy = Path.Combine(Path.GetTempPath(), "seldatix-v1-copy.mdb");
+			File.Copy(TestDatabase.CreateFrom("tests/Seldatix.VbTests/Data/schema_base_v1.sql"), copy, true);
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Working', 1)");
+			string backup = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Seldatix Database Backup"), "seldatix.mdb");
+			File.Delete(backup);
+
+			// DBUpdater.exe is started from the current folder, as beside the installed program.
+			string directory = Environment.CurrentDirectory;
+			Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
+			List<string> seen;
+			try
+			{
+				form.Show();
+				Find(form, "txtSourceDatabasePath").Text = copy;
+				// "Click OK to update the database" is answered OK.
+				Modal.YesNoAnswer = DialogResult.OK;
+				seen = Modal.Run(delegate { ((Button)Find(form, "btnReplaceDatabase")).PerformClick(); });
+			}
+			finally
+			{
+				Modal.YesNoAnswer = DialogResult.Yes;
+				Environment.CurrentDirectory = directory;
+				form.Close();
+			}
+			Assert.Equal(3, seen.Count);
+			Assert.StartsWith("Replace Seldatix Database: You have successfully replaced", seen[0]);
+			Assert.StartsWith("Run DBUpdater.exe: Seldatix needs to update", seen[1]);
+			// The working database was moved to the backup folder.
+			Assert.True(File.Exists(backup));
+
+			// DBUpdater runs in its own process; its one error box (version 10 adds a column twice) is answered like a user would.
+			DateTime end = DateTime.Now.AddSeconds(120);
+			int version = 0;
+			while (version < 36 && DateTime.Now < end)
+			{
+				System.Threading.Thread.Sleep(500);
+				System.Diagnostics.Process.Start("xdotool", "search --name \"^DBWrapper\" key --window %@ Return").WaitForExit();
+				DataTable versions = Query("SELECT MAX(lDBVersionNumber) AS v FROM tblDatabaseVersion");
+				if (versions != null && versions.Rows[0]["v"] != DBNull.Value)
+					version = Convert.ToInt32(versions.Rows[0]["v"]);
+			}
+			Assert.Equal(36, version);
+			Assert.Empty(Query("SELECT lSystemID FROM tblSystem WHERE sSystemName = 'Working'").Rows);
+		}
+
 		private static Control Find(Control parent, string name)
 		{
 			return parent.Controls.Find(name, true)[0];
