@@ -43,6 +43,24 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void ExportingTheDatabaseSavesACopy()
+		{
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Exported', 1)");
+			string copy = Path.Combine(Path.GetTempPath(), "seldatix-export-copy.mdb");
+			File.Delete(copy);
+
+			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
+			form.Show();
+			Find(form, "textBoxFilePath").Text = copy;
+			List<string> seen = Modal.Run(delegate { ((Button)Find(form, "buttonCreate")).PerformClick(); });
+			form.Close();
+
+			Assert.Equal(new string[] { "Database Copy: You have successfully saved a copy of the Seldatix database at " + copy }, seen.ToArray());
+			Assert.Equal(File.ReadAllBytes(TestDatabase.DefaultPath), File.ReadAllBytes(copy));
+		}
+
+		[Fact]
 		public void ReplacingTheDatabaseFromAVersion1CopyEndsAtVersion36()
 		{
 			string copy = Path.Combine(Path.GetTempPath(), "seldatix-v1-copy.mdb");
