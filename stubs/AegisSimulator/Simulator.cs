@@ -24,8 +24,6 @@ namespace AegisSimulator
 
 		public AegisController Controller { get { return this.controller; } }
 		public int Port { get; private set; }
-		/// <summary>Paths and queries of the requests served, in order.</summary>
-		public List<string> Requests { get; } = new List<string>();
 
 		/// <summary>Listens on 127.0.0.1:<paramref name="port"/> (0 takes a free port, see Port).</summary>
 		public void Start(int port)
@@ -100,9 +98,6 @@ namespace AegisSimulator
 				return "";
 			}
 			string target = parts[1];
-			lock (this.Requests) {
-				this.Requests.Add(target);
-			}
 			string path = target;
 			Dictionary<string, string> query = new Dictionary<string, string>();
 			int mark = target.IndexOf('?');
