@@ -138,8 +138,9 @@ namespace Northwoods.Go
 		}
 
 		/// <summary>
-		/// Resizing the node resizes the icon by the same amount (the label keeps its size), which in
-		/// turn places the other children.
+		/// Resizing the node makes the icon fill the new size above the label (which keeps its size);
+		/// the other children (ports) keep their places. Resizing the icon itself instead lets the
+		/// node place its other children (OnChildBoundsChanged).
 		/// </summary>
 		internal override void RescaleChildren(RectangleF old, RectangleF now)
 		{
@@ -148,10 +149,18 @@ namespace Northwoods.Go
 				base.RescaleChildren(old, now);
 				return;
 			}
+			float labelHeight = this.label != null && this.label.Visible ? this.label.Height : 0f;
 			RectangleF ib = this.icon.Bounds;
-			float w = Math.Max(1f, ib.Width + now.Width - old.Width);
-			float h = Math.Max(1f, ib.Height + now.Height - old.Height);
-			this.icon.Bounds = new RectangleF(ib.X, ib.Y, w, h);
+			this.SuspendNotify(true);
+			try
+			{
+				this.icon.Bounds = new RectangleF(ib.X, ib.Y, Math.Max(1f, now.Width), Math.Max(1f, now.Height - labelHeight));
+				this.LayoutLabel();
+			}
+			finally
+			{
+				this.SuspendNotify(false);
+			}
 		}
 
 		protected override void CopyChildren(GoGroup newgroup, GoCopyDictionary env)

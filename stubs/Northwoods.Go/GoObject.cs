@@ -382,6 +382,11 @@ namespace Northwoods.Go
 			if (this.parent != null) this.parent.ChildBoundsChanged(this, old);
 		}
 
+		internal void SuspendNotify(bool suspend)
+		{
+			this.suspendNotify += suspend ? 1 : -1;
+		}
+
 		internal void ChildBoundsChanged(GoObject child, RectangleF old)
 		{
 			if (this.suspendNotify > 0) return;

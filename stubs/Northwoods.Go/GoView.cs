@@ -498,8 +498,13 @@ namespace Northwoods.Go
 		{
 			this.selection.Clear();
 			if (this.document != null)
+			{
+				// nodes first, so that the primary selection is not a link
 				foreach (GoObject o in this.document.AllObjects())
-					if (o.Visible && o.Selectable) this.selection.Add(o);
+					if (o.Visible && o.Selectable && !(o is IGoLink)) this.selection.Add(o);
+				foreach (GoObject o in this.document.AllObjects())
+					if (o.Visible && o.Selectable && o is IGoLink) this.selection.Add(o);
+			}
 			this.Invalidate();
 		}
 
