@@ -196,9 +196,7 @@ namespace Northwoods.Go
 				case Mode.Rubber:
 					RectangleF r = v.FeedbackRect;
 					v.FeedbackRect = RectangleF.Empty;
-					if (!r.IsEmpty && v.Document != null)
-						foreach (GoObject o in v.Document.AllObjects())
-							if (o.Visible && o.Selectable && r.Contains(o.Bounds)) v.Selection.Add(o);
+					if (!r.IsEmpty) v.SelectWithin(r);
 					break;
 				case Mode.DragOut:
 					this.DragOut(e, true);

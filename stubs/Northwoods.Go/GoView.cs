@@ -497,13 +497,18 @@ namespace Northwoods.Go
 		public void SelectAll()
 		{
 			this.selection.Clear();
+			this.SelectWithin(RectangleF.Empty);
+		}
+
+		/// <summary>Adds the selectable objects inside r (all when r is empty), nodes first so that the primary selection is not a link.</summary>
+		internal void SelectWithin(RectangleF r)
+		{
 			if (this.document != null)
 			{
-				// nodes first, so that the primary selection is not a link
 				foreach (GoObject o in this.document.AllObjects())
-					if (o.Visible && o.Selectable && !(o is IGoLink)) this.selection.Add(o);
+					if (o.Visible && o.Selectable && !(o is IGoLink) && (r.IsEmpty || r.Contains(o.Bounds))) this.selection.Add(o);
 				foreach (GoObject o in this.document.AllObjects())
-					if (o.Visible && o.Selectable && o is IGoLink) this.selection.Add(o);
+					if (o.Visible && o.Selectable && o is IGoLink && (r.IsEmpty || r.Contains(o.Bounds))) this.selection.Add(o);
 			}
 			this.Invalidate();
 		}
