@@ -464,10 +464,10 @@ namespace Northwoods.Go
 
 		public override void Paint(Graphics g, GoView view)
 		{
-			Image img = this.image;
-			if (img == null && this.imageList != null && this.index >= 0 && this.index < this.imageList.Images.Count)
-				img = this.imageList.Images[this.index];
-			if (img != null) g.DrawImage(img, this.Bounds);
+			if (this.image != null)
+				g.DrawImage(this.image, this.Bounds);
+			else if (this.imageList != null && this.index >= 0 && this.index < this.imageList.Images.Count)
+				using (Image img = this.imageList.Images[this.index]) g.DrawImage(img, this.Bounds);  // a new copy on each get
 		}
 
 		public override void ChangeValue(GoChangedEventArgs e, bool undo)
