@@ -637,6 +637,6 @@ namespace Northwoods.Go
 		public Point ViewPoint { get { return this.viewPoint; } }
 		public PointF DocPoint { get { return this.docPoint; } }
 		public MouseButtons Buttons { get { return this.buttons; } }
-		public Keys Modifiers { get { return this.modifiers; } }
+		internal Keys Modifiers { get { return this.modifiers; } }
 	}
 }

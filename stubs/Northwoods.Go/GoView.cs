@@ -13,7 +13,6 @@ namespace Northwoods.Go
 	/// <summary>Handles a view's mouse input (the view's standard tool is GoToolManager).</summary>
 	public interface IGoTool
 	{
-		GoView View { get; }
 		void DoMouseDown(GoInputEventArgs e);
 		void DoMouseMove(GoInputEventArgs e);
 		void DoMouseUp(GoInputEventArgs e);
@@ -233,12 +232,12 @@ namespace Northwoods.Go
 		#endregion
 
 		#region Coordinates and picking
-		public PointF ConvertViewToDoc(Point p)
+		internal PointF ConvertViewToDoc(Point p)
 		{
 			return new PointF(p.X - this.AutoScrollPosition.X, p.Y - this.AutoScrollPosition.Y);
 		}
 
-		public Point ConvertDocToView(PointF p)
+		internal Point ConvertDocToView(PointF p)
 		{
 			return new Point((int)Math.Round(p.X + this.AutoScrollPosition.X), (int)Math.Round(p.Y + this.AutoScrollPosition.Y));
 		}
