@@ -115,6 +115,7 @@ namespace Northwoods.Go
 		{
 			GoView v = this.view;
 			PointF p = e.DocPoint;
+			if (e.Buttons == MouseButtons.None && this.mode == Mode.None) v.Cursor = this.CursorAt(p);
 			if (e.Buttons != MouseButtons.Left) return;
 			switch (this.mode)
 			{
@@ -206,6 +207,22 @@ namespace Northwoods.Go
 			this.relinked = null;
 			this.resized = null;
 			v.Invalidate();
+		}
+
+		/// <summary>Resize arrows over a handle, a cross over a port that links can start from.</summary>
+		private Cursor CursorAt(PointF p)
+		{
+			GoView v = this.view;
+			foreach (GoObject o in v.Selection.ToArray())
+			{
+				if (!v.CanResize(o)) continue;
+				PointF[] hs = GoView.HandlePoints(o.SelectionObject.Bounds, o.SelectionObject.Reshapable);
+				for (int i = 0; i < hs.Length; i++)
+					if (!float.IsNaN(hs[i].X) && Near(hs[i], p))
+						return (i % 4 == 0) ? Cursors.SizeNWSE : (i % 4 == 2) ? Cursors.SizeNESW : (i % 4 == 1) ? Cursors.SizeNS : Cursors.SizeWE;
+			}
+			if (v.AllowLink && !(v is GoPalette) && v.PickObject(p, false) is GoPort) return Cursors.Cross;
+			return Cursors.Default;
 		}
 
 		/// <summary>The new bounds of the resized object for the mouse at p (aspect kept unless Reshapable).</summary>
