@@ -84,8 +84,10 @@ namespace Northwoods.Go
 		private Color gridMajorLineColor = Color.LightGray;
 		private int updateCount;
 		private ContextMenu contextMenu;
-		private readonly ToolTip toolTip = new ToolTip();
+		private ToolTip toolTip;
 		private string shownToolTip;
+		private Timer toolTipTimer;
+		private Point toolTipPoint;
 		private int pasteCount;
 		private TextBox editor;
 		private GoText editedText;
@@ -359,6 +361,7 @@ namespace Northwoods.Go
 		protected override void OnMouseDown(MouseEventArgs e)
 		{
 			base.OnMouseDown(e);
+			if (this.toolTip != null) this.toolTip.Hide(this);
 			this.EndEdit(true);
 			if (!this.Focused) this.Focus();
 			GoInputEventArgs a = this.MakeArgs(e);
@@ -383,7 +386,7 @@ namespace Northwoods.Go
 		{
 			base.OnMouseMove(e);
 			GoInputEventArgs a = this.MakeArgs(e);
-			if (e.Button == MouseButtons.None) this.UpdateToolTip(a.DocPoint);
+			if (e.Button == MouseButtons.None) this.UpdateToolTip(e.Location, a.DocPoint);
 			this.tool.DoMouseMove(a);
 		}
 
@@ -413,14 +416,38 @@ namespace Northwoods.Go
 			if (text != null && text.Editable && this.allowEdit) this.BeginEdit(text);
 		}
 
-		private void UpdateToolTip(PointF p)
+		/// <summary>Shows the ToolTipText of the node under the mouse once the mouse rests on it.</summary>
+		private void UpdateToolTip(Point viewPoint, PointF p)
 		{
-			GoNode node = this.PickObject(p, false) == null ? null : this.PickObject(p, false).TopLevelObject as GoNode;
+			GoObject hit = this.PickObject(p, false);
+			GoNode node = hit != null ? hit.TopLevelObject as GoNode : null;
 			string tip = node != null ? node.ToolTipText : null;
 			if (tip == "") tip = null;
 			if (tip == this.shownToolTip) return;
 			this.shownToolTip = tip;
-			this.toolTip.SetToolTip(this, tip);
+			if (this.toolTip == null)
+			{
+				this.toolTip = new ToolTip();
+				this.toolTipTimer = new Timer();
+				this.toolTipTimer.Interval = 600;
+				this.toolTipTimer.Tick += this.ToolTipTimer_Tick;
+			}
+			this.toolTip.Hide(this);
+			this.toolTipTimer.Stop();
+			this.toolTipPoint = new Point(viewPoint.X + 12, viewPoint.Y + 18);
+			if (tip != null) this.toolTipTimer.Start();
+		}
+
+		protected override void OnMouseLeave(EventArgs e)
+		{
+			base.OnMouseLeave(e);
+			this.UpdateToolTip(Point.Empty, new PointF(float.NaN, float.NaN));
+		}
+
+		private void ToolTipTimer_Tick(object sender, EventArgs e)
+		{
+			this.toolTipTimer.Stop();
+			if (this.shownToolTip != null && !this.IsDisposed) this.toolTip.Show(this.shownToolTip, this, this.toolTipPoint, 5000);
 		}
 
 		protected override bool IsInputKey(Keys keyData)
@@ -639,7 +666,11 @@ namespace Northwoods.Go
 			if (disposing)
 			{
 				if (this.document != null) this.document.ChangedInternal -= this.Document_Changed;
-				this.toolTip.Dispose();
+				if (this.toolTip != null)
+				{
+					this.toolTipTimer.Dispose();
+					this.toolTip.Dispose();
+				}
 			}
 			base.Dispose(disposing);
 		}
