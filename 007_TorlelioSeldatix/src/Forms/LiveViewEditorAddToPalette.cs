@@ -9,7 +9,7 @@ namespace Torlelio.Seldatix.Forms {
 	using System.Windows.Forms;
 	using Northwoods.Go;
 	using Torlelio.Seldatix;
-	using Torlelio.Seldatix.Controller.IO;
+	using static Torlelio.Seldatix.Controller.IO;
 	using Torlelio.Seldatix.GoDiagram;
 
     /// 

@@ -3,7 +3,6 @@ using System.Collections;
 using Northwoods.Go;
 using System.Drawing.Drawing2D;
 using dbWrapper;
-using Reports;
 
 namespace Torlelio.Seldatix.GoDiagram
 {

@@ -5,8 +5,7 @@ using Torlelio.Seldatix.Forms;
 using Northwoods.Go;
 using Northwoods.Go.Layout;
 using Torlelio.Seldatix.Controller;
-using Torlelio.Seldatix.Controller.IO;
-using Torlelio.Seldatix.Communications;
+using static Torlelio.Seldatix.Controller.IO;
 
 namespace Torlelio.Seldatix.GoDiagram
 {

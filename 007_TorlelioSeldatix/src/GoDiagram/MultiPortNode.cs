@@ -4,9 +4,8 @@ using System.Windows.Forms;
 using Northwoods.Go;
 using Northwoods.Go.Layout;
 using Torlelio.Seldatix.Forms;
-using Torlelio.Seldatix.Communications;
 using System.Data.SqlClient;
-using Torlelio.Seldatix.Controller.IO;
+using static Torlelio.Seldatix.Controller.IO;
 
 namespace Torlelio.Seldatix.GoDiagram
 {

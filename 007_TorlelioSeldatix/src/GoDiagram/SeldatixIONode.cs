@@ -7,6 +7,7 @@ using Northwoods.Go;
 using Northwoods.Go.Xml;
 
 using Torlelio.Seldatix.Controller;
+using static Torlelio.Seldatix.Controller.IO;
 using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.GoDiagram 
