@@ -10,7 +10,6 @@ using Torlelio.Seldatix.GoDiagram;
 using Torlelio.Seldatix;
 using Torlelio.Seldatix.Controller;
 using Torlelio.Seldatix.Database;
-using Torlelio.Seldatix.Database.Schema;
 
 namespace Torlelio.Seldatix.Forms
 {
