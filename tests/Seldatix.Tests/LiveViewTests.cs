@@ -3,8 +3,13 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+using MultiflexSimulator;
 using Northwoods.Go;
 using Seldatix.TestSupport;
+using Torlelio.Seldatix.Controller;
+using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram;
 using Xunit;
 
@@ -43,6 +48,18 @@ namespace Seldatix.Tests
 			foreach (object o in objects)
 				if (o is T) found.Add((T)o);
 			return found;
+		}
+
+		private static bool WaitFor(Func<bool> condition, int milliseconds)
+		{
+			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
+			while (!condition())
+			{
+				if (DateTime.Now > end) return false;
+				Application.DoEvents();
+				Thread.Sleep(20);
+			}
+			return true;
 		}
 
 		[Fact]
@@ -89,6 +106,55 @@ namespace Seldatix.Tests
 			Assert.Same(FirstPort(sensor2), pipe2.FromPort);
 			Assert.Same(FirstPort(relay2), pipe2.ToPort);
 			Assert.Equal(pipe.CopyPointsArray(), pipe2.CopyPointsArray());
+		}
+
+		[Fact]
+		public void LiveView_ShowsTheControllersValuesAsTheyChange()
+		{
+			Simulator simulator = new Simulator("secret");
+			simulator.Start(0, 0);
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", simulator.TelnetPort);
+			controller.Password = "secret";
+			Assert.True(controller.Connect());
+			Assert.True(controller.Logon(controller.Password));
+
+			AquaDoc design = new AquaDoc(false);
+			SeldatixIONode sensor = PaletteNode(new SeldatixSensorNode(), Color.SteelBlue, 54f, GoObject.MiddleRight);
+			design.Add(sensor);
+			sensor.IOBinding = "A";
+			IODataLabel label = new IODataLabel();
+			design.Add(label);
+			label.IOBinding = "A";
+			label.Position = new PointF(0f, 100f);
+			string path = Path.Combine(Path.GetTempPath(), "seldatix-liveview-live-test.txv");
+
+			LiveViewForm form = new LiveViewForm("");
+			AquaDoc live = null;
+			List<string> boxes = Modal.Run(delegate
+			{
+				new SeldatixGoDiagramManager().SaveDocument(design, path);
+				controller.DownloadFullConfiguration();
+				form.Start(controller, path);
+				form.Show();
+				foreach (Control c in form.Controls)
+					if (c is AquaView) live = (AquaDoc)((AquaView)c).Document;
+
+				simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 6.1; });
+				controller.AutomaticUpdateInterval = 0.2f;
+				controller.StartAutomaticUpdate();
+				Assert.True(WaitFor(delegate { return Assert.Single(All<IODataLabel>(live)).Text.Contains("6.10 pH"); }, 10000));
+				controller.StopAutomaticUpdate();
+			});
+			controller.Disconnect();
+			simulator.Stop();
+			form.Dispose();
+			File.Delete(path);
+			Assert.Empty(boxes);
+
+			Assert.StartsWith("pH Tower (", Assert.Single(All<IODataLabel>(live)).Text);
+			SeldatixSensorNode node = Assert.Single(All<SeldatixSensorNode>(live));
+			Assert.Equal(IO.IOState.Active, node.IOState);
+			Assert.False(node.Label.Visible);
 		}
 	}
 }
