@@ -440,7 +440,6 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             // imageList
             // 
             this.imageList.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList.ImageStream")));
-            this.imageList.Images.AddStrip((System.Drawing.Image)(resources.GetObject("imageList.Images")));
             this.imageList.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList.Images.SetKeyName(0, "");
             this.imageList.Images.SetKeyName(1, "");
