@@ -6,8 +6,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Torlelio.Seldatix.Controller;
 using Microsoft.Win32;
-using Components = Torlelio.Seldatix.Components;
-using Northwoods.Go;
 
 namespace Torlelio.Seldatix.Forms
 {
@@ -717,6 +715,8 @@ namespace Torlelio.Seldatix.Forms
 			// imageList32x32
 			// 
 			this.imageList32x32.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList32x32.ImageStream")));
+			// Placeholder art: the .resx holds no ImageStream, so the list gets 2 blank images.
+			for (int i = 0; i < 2; i++) this.imageList32x32.Images.Add(new System.Drawing.Bitmap(16, 16));
 			this.imageList32x32.TransparentColor = System.Drawing.Color.Transparent;
 			this.imageList32x32.Images.SetKeyName(0, "");
 			this.imageList32x32.Images.SetKeyName(1, "");

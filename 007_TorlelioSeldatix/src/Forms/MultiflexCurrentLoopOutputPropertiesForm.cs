@@ -7,7 +7,6 @@ namespace Torlelio.Seldatix.Forms
 	using System.Collections;
 	using System.ComponentModel;
 	using System.Windows.Forms;
-	using GO = Northwoods.Go;
 
 	#endregion
 

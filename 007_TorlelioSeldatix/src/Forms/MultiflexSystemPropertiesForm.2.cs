@@ -253,7 +253,7 @@ namespace Torlelio.Seldatix.Forms
                     try
                     {
                         // Dialout 1
-                        comboBoxDialOut1Type.SelectedIndex = c.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.FourZeros ? 1 : 0;
+                        comboBoxDialOut1Type.SelectedIndex = c.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
                         textBoxDialOut1Number.Text = c.DialOut1.NumberToDial;
 
                         numericUpDownPagerDelay1.Value = c.DialOut1.PagerDelayInSeconds;
@@ -263,7 +263,7 @@ namespace Torlelio.Seldatix.Forms
                         groupBoxPagerInfo1.Enabled = c.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 2
-                        comboBoxDialOut2Type.SelectedIndex = c.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.FourZeros ? 1 : 0;
+                        comboBoxDialOut2Type.SelectedIndex = c.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
                         textBoxDialOut2Number.Text = c.DialOut2.NumberToDial;
 
                         numericUpDownPagerDelay2.Value = c.DialOut2.PagerDelayInSeconds;
@@ -271,7 +271,7 @@ namespace Torlelio.Seldatix.Forms
                         groupBoxPagerInfo2.Enabled = c.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 3
-                        comboBoxDialOut3Type.SelectedIndex = c.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.FourZeros ? 1 : 0;
+                        comboBoxDialOut3Type.SelectedIndex = c.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
                         textBoxDialOut3Number.Text = c.DialOut3.NumberToDial;
 
                         numericUpDownPagerDelay3.Value = c.DialOut3.PagerDelayInSeconds;
@@ -279,7 +279,7 @@ namespace Torlelio.Seldatix.Forms
                         groupBoxPagerInfo3.Enabled = c.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 4
-                        comboBoxDialOut4Type.SelectedIndex = c.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.FourZeros ? 1 : 0;
+                        comboBoxDialOut4Type.SelectedIndex = c.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
                         textBoxDialOut4Number.Text = c.DialOut4.NumberToDial;
 
                         numericUpDownPagerDelay4.Value = c.DialOut4.PagerDelayInSeconds;
@@ -526,7 +526,7 @@ namespace Torlelio.Seldatix.Forms
 				// Dialout 1
 				mdp = new Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty();
 				// Combo index 0 is stored as enum value 1 and index 1 as value 0. This is the
-				// reverse of the order on load, where FourZeros selects index 1 and every other
+				// reverse of the order on load, where Phone selects index 1 and every other
 				// type selects index 0. For example, SelectedIndex 0 is cast to (DialOutTypes)1.
 				// Keep this mapping in step with InitializeAlarmDialOutTab and
 				// OnDialOutTypeGroupBoxChange.

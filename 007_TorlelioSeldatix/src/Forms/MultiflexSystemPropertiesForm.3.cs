@@ -1,10 +1,6 @@
 #define DEBUG
 using System;
-using c1lib = C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid;
 using System.Windows.Forms;
-using Localizer;
-using Torlelio.Seldatix.GarlaTro;
 using dbWrapper;
 
 namespace Torlelio.Seldatix.Forms {

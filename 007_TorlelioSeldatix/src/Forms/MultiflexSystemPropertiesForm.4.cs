@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using Torlelio.Seldatix.BaseClasses;
 using Torlelio.Seldatix.Controller;
 
 using dbWrapper;
@@ -169,7 +168,7 @@ namespace Torlelio.Seldatix.Forms
 
 						// A special-control row is written only when a type other than None is
 						// set. On reload, a missing row for an OutputID therefore stands for None.
-						if (relayOutput.SpecialControl.SpecialControlType != MultiflexSpecialControl.MultiflexSpecialControlType.None)
+						if (relayOutput.SpecialControl.SpecialControlType != MultiflexSpecialControl.SpecialControlTypes.None)
 						{
 							MultiflexConfigurationSchema.MultiflexSpecialControlRow specialControlRow =
 								multiflexConfigurationSchema1.MultiflexSpecialControl.NewMultiflexSpecialControlRow();

@@ -1,8 +1,8 @@
 using System;
 using System.Windows.Forms;
 using Torlelio.Seldatix.Controller;
-using Torlelio.Seldatix.Controller.Input;
-using Torlelio.Seldatix.Controller.Output;
+using static Torlelio.Seldatix.Controller.Input;
+using static Torlelio.Seldatix.Controller.Output;
 
 namespace Torlelio.Seldatix.Forms
 {

@@ -1448,6 +1448,8 @@ namespace Torlelio.Seldatix.Forms
             // imageList16x16
             // 
             this.imageList16x16.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList16x16.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 3 blank images.
+            for (int i = 0; i < 3; i++) this.imageList16x16.Images.Add(new System.Drawing.Bitmap(16, 16));
             this.imageList16x16.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList16x16.Images.SetKeyName(0, "");
             this.imageList16x16.Images.SetKeyName(1, "");
@@ -2477,6 +2479,8 @@ namespace Torlelio.Seldatix.Forms
             // imageList32x32
             // 
             this.imageList32x32.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList32x32.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 5 blank images.
+            for (int i = 0; i < 5; i++) this.imageList32x32.Images.Add(new System.Drawing.Bitmap(16, 16));
             this.imageList32x32.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList32x32.Images.SetKeyName(0, "");
             this.imageList32x32.Images.SetKeyName(1, "");

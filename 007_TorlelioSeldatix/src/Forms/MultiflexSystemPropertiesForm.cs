@@ -7,12 +7,10 @@ using System.Net.NetworkInformation;
 using System.Reflection;
 
 using GarlaTro;
-using dbWrapperBase;
 using Torlelio;
 
 using Torlelio.Seldatix;
 using Torlelio.Seldatix.Controller;
-using Torlelio.Seldatix.Modem;
 using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.Forms

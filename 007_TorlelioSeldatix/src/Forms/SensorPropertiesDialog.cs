@@ -309,6 +309,8 @@ namespace Torlelio.Seldatix.Forms
             // imageListSensorProperties
             // 
             this.imageListSensorProperties.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageListSensorProperties.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 2 blank images.
+            for (int i = 0; i < 2; i++) this.imageListSensorProperties.Images.Add(new System.Drawing.Bitmap(16, 16));
             this.imageListSensorProperties.TransparentColor = System.Drawing.Color.Transparent;
             this.imageListSensorProperties.Images.SetKeyName(0, "");
             this.imageListSensorProperties.Images.SetKeyName(1, "");
@@ -1247,6 +1249,8 @@ namespace Torlelio.Seldatix.Forms
             // imageList32x32
             // 
             this.imageList32x32.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList32x32.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 2 blank images.
+            for (int i = 0; i < 2; i++) this.imageList32x32.Images.Add(new System.Drawing.Bitmap(16, 16));
             this.imageList32x32.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList32x32.Images.SetKeyName(0, "");
             this.imageList32x32.Images.SetKeyName(1, "");
