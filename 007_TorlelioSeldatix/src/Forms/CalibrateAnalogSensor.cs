@@ -622,6 +622,12 @@ namespace Torlelio.Seldatix.Forms
 
                     textBoxNewGain.Text = sensor.Gain.ToString();
                     textBoxNewOffset.Text = sensor.OffsetAdjust.ToString();
+
+                    // The entered value is the new 'K' factor, on OK as on Apply.
+                    if (sensor.SensorType == MultiflexSeriesController.SensorType.RateToStroke)
+                    {
+                        sensor.Gain = Convert.ToSingle(numericUpDownRealValue.Value);
+                    }
                     
                     if (closeWindowWhenDone)
                     {
@@ -629,11 +635,6 @@ namespace Torlelio.Seldatix.Forms
                     }
                     else
                     {
-                        if (sensor.SensorType == MultiflexSeriesController.SensorType.RateToStroke)
-                        {
-                            sensor.Gain = Convert.ToSingle(numericUpDownRealValue.Value);
-                        }
-  
                         MessageBox.Show("Calibration was successfull.", "Calibration Response",
                                         MessageBoxButtons.OK, MessageBoxIcon.Information);
                     }

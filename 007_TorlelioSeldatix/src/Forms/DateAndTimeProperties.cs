@@ -84,6 +84,7 @@ namespace Torlelio.Seldatix.Forms
 			this.monthCalendarControllerDate.Name = "monthCalendarControllerDate";
 			this.monthCalendarControllerDate.TabIndex = 1;
 			this.monthCalendarControllerDate.MouseUp += new System.Windows.Forms.MouseEventHandler(this.monthCalendarControllerDate_MouseUp);
+			this.monthCalendarControllerDate.KeyUp += new System.Windows.Forms.KeyEventHandler(this.clock_KeyUp);
 			// 
 			// dateTimePickerControllerTime
 			// 
@@ -96,6 +97,7 @@ namespace Torlelio.Seldatix.Forms
 			this.dateTimePickerControllerTime.TabIndex = 0;
 			this.dateTimePickerControllerTime.Value = new System.DateTime(2005, 7, 19, 12, 17, 0, 0);
 			this.dateTimePickerControllerTime.MouseUp += new System.Windows.Forms.MouseEventHandler(this.dateTimePickerControllerTime_MouseUp);
+			this.dateTimePickerControllerTime.KeyUp += new System.Windows.Forms.KeyEventHandler(this.clock_KeyUp);
 			// 
 			// buttonOK
 			// 
@@ -258,6 +260,14 @@ namespace Torlelio.Seldatix.Forms
 		}
 
 		private void dateTimePickerControllerTime_MouseUp(object sender, System.Windows.Forms.MouseEventArgs e)
+		{
+			EnableApplyButton();
+		}
+
+		/// <summary>
+		/// A date or time typed with the keyboard is an edit as much as one made with the mouse.
+		/// </summary>
+		private void clock_KeyUp(object sender, System.Windows.Forms.KeyEventArgs e)
 		{
 			EnableApplyButton();
 		}

@@ -275,6 +275,7 @@ namespace Torlelio.Seldatix.Forms
             this.textBoxManualLevelPercent.TabIndex = 106;
             this.textBoxManualLevelPercent.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             this.textBoxManualLevelPercent.KeyUp += new System.Windows.Forms.KeyEventHandler(this.textBoxManualLevelPercent_KeyUp);
+            this.textBoxManualLevelPercent.TextChanged += new System.EventHandler(this.textBoxManualLevelPercent_TextChanged);
             // 
             // trackBarManualLevelPercent
             // 
@@ -809,18 +810,18 @@ namespace Torlelio.Seldatix.Forms
                 {
                     currentLoop.ControlByValueChanged = true;
                 }
+                if (currentLoop.AutoControl && (!currentLoop.ToggleControlMode && currentLoop.ControlByValueChanged)
+                    && (currentLoop.ControlledByIO == null))
+                {
+                    currentLoop.AutoControl = false;
+                }   
+
                 //CHANGEDEVENT
                 if (OnChanged != null)
                 {
                     OnChanged(this, EventArgs.Empty);  // this is called when the delegate because assigned in the parent
                 }
                 //CHANGEDEVENT
-
-                if (currentLoop.AutoControl && (!currentLoop.ToggleControlMode && currentLoop.ControlByValueChanged)
-                    && (currentLoop.ControlledByIO == null))
-                {
-                    currentLoop.AutoControl = false;
-                }   
               
                 
                 // Setting the check box here can raise its CheckedChanged handler, which flips

@@ -192,13 +192,6 @@ namespace Torlelio.Seldatix.Forms
 				dataTableActivity.Rows.Add(row);
 			}
 
-			// This method runs after InitializeActiveAlarmsTab in InitializeAllTabs, so after load
-			// this assignment is the one that decides the state of buttonClearAlarms.
-			if (dataTableActivity.Rows.Count > 0)
-				buttonClearAlarms.Enabled = true;
-			else
-				buttonClearAlarms.Enabled = false;
-
 			dataGridActivityLog.DataSource = dataTableActivity;
 		}
 		private void InitializeSaveAndRestoreTab()
@@ -491,6 +484,8 @@ namespace Torlelio.Seldatix.Forms
 			}
 
             // Handle the controller's system update notification
+            // Removed first, so that repeated Applies leave one subscription.
+            controller.OnSystemPropertyChange -= new Torlelio.Seldatix.Controller.MultiflexSeriesController.SystemPropertyChangeHandler(controller_OnSystemPropertyChange);
             controller.OnSystemPropertyChange += new Torlelio.Seldatix.Controller.MultiflexSeriesController.SystemPropertyChangeHandler(controller_OnSystemPropertyChange);
             
 			// Save the changes

@@ -24,9 +24,9 @@ namespace Torlelio.Seldatix.Forms {
         private void SaveConfigurationFileToDisk()
         {
             string fileName = this.textBoxConfigurationName.Text;
-            // Only path characters are checked here. The name is also used unchanged as the file
-            // name with ".txc" appended.
-            if ((fileName.IndexOfAny(Path.GetInvalidPathChars())) >= 0)
+            // The name is used unchanged as the file name with ".txc" appended, so it may hold no
+            // character that a file name cannot (a path separator included).
+            if ((fileName.IndexOfAny(Path.GetInvalidFileNameChars())) >= 0)
             {
                 MessageBox.Show("The file name you have entered contains one or more invalid characters.\rPlease enter a new name.", "File Name Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return;
@@ -274,6 +274,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to enable all IO\'s on the physical controller.\r\n\r\nAborting Controller Restore\r\n\r\n" + ex), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Downloading Sensor Input Types...";
                 try
@@ -285,6 +286,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to download Sensor Input Types from physical controller.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Initializing Outputs on physical controller...";
                 try
@@ -296,6 +298,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to initialize Outputs on the physical controller.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Checking Input Card Types...";
                 try
@@ -321,6 +324,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to compare Input Card Types.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Initialize virtual I/O\'s...";
                 try
@@ -332,6 +336,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to initialize virtual IO\'s.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Load .txc file into virtual controller...";
                 try
@@ -343,6 +348,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to load the .txc Configuration File.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Load Current Loop Outputs...";
                 try
@@ -354,6 +360,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to load Current Loop Outputs.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Configure Relay Special Control...";
                 try
@@ -365,6 +372,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to configure Relay Special Control.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Configure Output dependencies...";
                 try
@@ -376,6 +384,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to configure Output dependencies.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Configure Input dependencies...";
                 try
@@ -387,6 +396,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to configure Input dependencies.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Restoring Contacts and Meters...";
                 try
@@ -398,6 +408,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to restore Contacts and Meters .\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Restoring Analog Sensors...";
                 try
@@ -409,6 +420,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to restore Analog Sensors .\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Restoring Relay Outputs...";
                 try
@@ -420,6 +432,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to restore Relay Outputs .\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Restoring 4-20mA Outputs...";
                 try
@@ -431,6 +444,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to restore 4-20mA Outputs .\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Restoring System Level Properties...";
                 try
@@ -442,6 +456,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to restore System Level Properties .\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Status = "Disabling non-used I/O...";
                 try
@@ -453,6 +468,7 @@ namespace Torlelio.Seldatix.Forms {
                 {
                     progressForm.Close();
                     MessageBox.Show(this, ("An error occurred attempting to disable non-used IO.\r\n\r\n" + ex + "\r\n\r\nAborting Controller Restore"), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return;
                 }
                 progressForm.Close();
                 // The user is asked to reconnect after the restore finishes.

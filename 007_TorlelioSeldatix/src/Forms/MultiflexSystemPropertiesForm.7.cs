@@ -213,11 +213,8 @@ namespace Torlelio.Seldatix.Forms
                                 }
                                 break;
                             case Torlelio.Seldatix.Controller.MultiflexSensorInput.SensorCompensationType.CalculatedValue:
-                                // The guard checks the column against InputLocation, but the Parse
-                                // below reads it as an OutputLocation. A name present only in
-                                // OutputLocation is therefore skipped, and one missing from
-                                // OutputLocation throws.
-                                if (!row.IsFeedVerifyOutputNull() && System.Enum.IsDefined(typeof(Torlelio.Seldatix.Controller.Input.InputLocation), row.FeedVerifyOutput))
+                                // The column holds the output's OutputLocation name, as saved.
+                                if (!row.IsFeedVerifyOutputNull() && System.Enum.IsDefined(typeof(Torlelio.Seldatix.Controller.Output.OutputLocation), row.FeedVerifyOutput))
                                 {
                                     Torlelio.Seldatix.Controller.Output.OutputLocation outputLocation;
                                     outputLocation =

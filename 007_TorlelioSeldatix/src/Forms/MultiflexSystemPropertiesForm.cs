@@ -307,6 +307,9 @@ namespace Torlelio.Seldatix.Forms
 			{
 				if( components != null )
 					components.Dispose();
+				// CommitChanges subscribes to the controller, which outlives this form.
+				if( controller != null )
+					controller.OnSystemPropertyChange -= new Torlelio.Seldatix.Controller.MultiflexSeriesController.SystemPropertyChangeHandler(controller_OnSystemPropertyChange);
 			}
 			// Called last, so the base form still disposes its child controls and window handle
 			// after the container's components are released.

@@ -1545,6 +1545,10 @@ namespace Torlelio.Seldatix.Forms
 				// Index 2 is "ManualEntry" only in the Unused list. For Input420mA and
 				// RateToStroke the same index maps to RateToVolume.
 				comboBoxCompensationCompensationType.SelectedIndex = 2;
+				// The stored value is shown, so that Apply sends it back unless the user edits it.
+				MultiflexManualEntryCompensation mfManualEntryCompensation = sensor.Compensation as MultiflexManualEntryCompensation;
+				if (mfManualEntryCompensation != null)
+					numericUpDownCompensationManualEntryValue.Value = Convert.ToDecimal(mfManualEntryCompensation.ManualEntryValue);
 			}
 
 			//
