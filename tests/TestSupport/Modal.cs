@@ -57,7 +57,13 @@ namespace Seldatix.TestSupport
 
 		private static DialogResult DefaultAnswer(Form form)
 		{
-			return IsMessageBox(form) ? YesNoAnswer : DialogResult.OK;
+			if (!IsMessageBox(form))
+				return DialogResult.OK;
+			// a box that asks OK or Cancel (no Yes) gets OK, or Cancel where the answer is No
+			FieldInfo field = form.GetType().GetField("msgbox_buttons", BindingFlags.NonPublic | BindingFlags.Instance);
+			if (field != null && (MessageBoxButtons)field.GetValue(form) == MessageBoxButtons.OKCancel)
+				return YesNoAnswer == DialogResult.Yes ? DialogResult.OK : DialogResult.Cancel;
+			return YesNoAnswer;
 		}
 
 		private static IEnumerable<Form> OpenForms()
