@@ -243,6 +243,8 @@ Partial Class frmComponentSetup
         'ImageList1
         '
         Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' The tree's icons are not part of the source: ten blank 16x16 placeholders stand in for them.
+        If Me.ImageList1.Images.Count = 0 Then Me.ImageList1.Images.AddStrip(New System.Drawing.Bitmap(160, 16))
         Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageList1.Images.SetKeyName(0, "AquaDrop16x16.ico")
         Me.ImageList1.Images.SetKeyName(1, "AquaDrop16x16.ico")
