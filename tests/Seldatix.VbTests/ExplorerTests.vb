@@ -1,0 +1,211 @@
+Imports System.Reflection
+Imports dbWrapper
+Imports Seldatix.TestSupport
+Imports Torlelio
+Imports Torlelio.Seldatix
+
+''' <summary>
+''' The Explorer (001 frmComponentSetup) on a fresh database: the form is shown and driven through
+''' its own controls and handlers, as a user would.
+''' </summary>
+Public Class ExplorerTests
+    Implements IDisposable
+
+    Private ReadOnly _form As frmComponentSetup
+
+    Public Sub New()
+        TestDatabase.Create()
+        _form = New frmComponentSetup()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ApplyingNewSystemAndControllerWritesRowsTheTreeLists()
+        Show()
+        ClickNode(_form.tvParent)
+        Ctl(Of Button)("btnNewSystem").PerformClick()
+        Ctl(Of TextBox)("txtSystemName").Text = "North Plant"
+        Ctl(Of TextBox)("txtSysCity").Text = "Springfield"
+        Ctl(Of Button)("btnApplySystem").PerformClick()
+
+        Ctl(Of Button)("btnNewController").PerformClick()
+        Ctl(Of TextBox)("txtControllerName").Text = "Tower 1"
+        Ctl(Of TextBox)("txtIPAddress").Text = "127.0.0.1"
+        Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnApplyController").PerformClick())
+        Assert.Empty(seen)
+
+        Dim systems = Query("SELECT S.lSystemID, S.lParentSystemID, I.sCity FROM tblSystem S INNER JOIN tblSystemInfo I ON S.lSystemID = I.lSystemID")
+        Assert.Equal(1, systems.Rows.Count)
+        Assert.True(IsDBNull(systems.Rows(0)("lParentSystemID")))
+        Assert.Equal("Springfield", systems.Rows(0)("sCity"))
+        Dim controller = Query("SELECT * FROM tblController").Rows(0)
+        Assert.Equal(systems.Rows(0)("lSystemID"), controller("lSystemID"))
+        Assert.Equal(4, CInt(controller("lControllerTypeID")))      ' M10 MultiFlex, the default type
+        Assert.Equal(2, CInt(controller("lDefaultConnectMethodID"))) ' TCP/IP, as an address is given
+        Assert.Equal("23", controller("sIPPort"))
+        Assert.Equal(1, Query("SELECT * FROM tblObject WHERE lObjectTypeID = 2 AND lObjectID = " & controller("lObjectID")).Rows.Count)
+
+        ' The saved node now stands for its row: a second Apply updates it.
+        Ctl(Of TextBox)("txtControllerName").Text = "Tower 2"
+        Ctl(Of Button)("btnApplyController").PerformClick()
+        Assert.Equal("Tower 2", Query("SELECT sControllerName FROM tblController").Rows(0)(0))
+        Assert.Equal(1, Query("SELECT * FROM tblController").Rows.Count)
+
+        Using again As New frmComponentSetup()
+            again.Show()
+            Dim plant = again.tvParent.Nodes(0)
+            Assert.Equal("North Plant", plant.Text)
+            Assert.Equal("Tower 2", plant.Nodes(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletingSystemMarksItsChildrenDeleted()
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, lParentSystemID, bActive) VALUES (2, 'Cooling', 1, TRUE)")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (3, 'Other', TRUE)")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (11, 1, 'In Plant', 1)")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (12, 2, 'In Cooling', 2)")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (13, 3, 'In Other', 3)")
+        Show()
+
+        ClickNode(FindNode(_form.tvParent, "Plant"))
+        Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnDeleteSystem").PerformClick())
+
+        Assert.Equal(2, seen.Count)
+        Assert.StartsWith("Delete Confirmation", seen(0))
+        Assert.Equal("System Delete: The System has successfully been deleted", seen(1))
+        Assert.Equal("1,2", Ids("SELECT lSystemID FROM tblSystem WHERE bDeleted = TRUE ORDER BY lSystemID"))
+        Assert.Equal("11,12", Ids("SELECT lControllerID FROM tblController WHERE bDeleted = TRUE ORDER BY lControllerID"))
+        Assert.Equal(1, _form.tvParent.Nodes.Count)
+        Assert.Equal("Other", _form.tvParent.Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub AlarmScheduleSetupSavesMinutelyScheduleAndEmailList()
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (7, 1, 'Boiler')")
+        Show()
+        ClickNode(FindNode(_form.tvParent, "Boiler"))
+
+        Dim seen = Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
+            Sub(dialog)
+                Ctl(Of ComboBox)(dialog, "ComboBoxRecurrence").SelectedIndex = 5 ' Every 3 hours
+                Ctl(Of TextBox)(dialog, "txtPassword").Text = "alarmpw"
+                For Each address In {"ops@example.com", "chief@example.com"}
+                    Ctl(Of TextBox)(dialog, "TextBoxNotifyEmailAddress").Text = address
+                    Ctl(Of Button)(dialog, "ButtonAddEmailToList").Enabled = True ' as typing does (KeyUp)
+                    Ctl(Of Button)(dialog, "ButtonAddEmailToList").PerformClick()
+                Next
+                Ctl(Of Button)(dialog, "ButtonApply").PerformClick()
+            End Sub)
+
+        Assert.Equal(1, seen.Count)
+        Dim schedule = Query("SELECT AP.lAutoPollID, AP.lRecurTypeID, AP.sPassword, M.lEveryXMinutes FROM tblAutoPoll AP INNER JOIN tblAutoPoll_Minutely M ON AP.lAutoPollID = M.lAutoPollID WHERE AP.lControllerID = 7")
+        Assert.Equal(1, schedule.Rows.Count)
+        Assert.Equal(6, CInt(schedule.Rows(0)("lRecurTypeID")))
+        Assert.Equal(180, CInt(schedule.Rows(0)("lEveryXMinutes")))
+        Assert.Equal("alarmpw", schedule.Rows(0)("sPassword"))
+        Assert.Equal("chief@example.com,ops@example.com", Ids("SELECT sEmailAddress FROM tblAutoPollNotify WHERE lControllerID = 7 AND lAutoPollID = " & schedule.Rows(0)("lAutoPollID") & " ORDER BY sEmailAddress"))
+        Assert.Equal("Occurs every 180 minutes.", Ctl(Of Label)("LabelAutoPollAlarmInfo").Text)
+
+        ' Opened again, the dialog shows what was saved.
+        Dim shown As String = Nothing
+        Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
+            Sub(dialog)
+                shown = Ctl(Of ComboBox)(dialog, "ComboBoxRecurrence").Text & "|" & Ctl(Of ListBox)(dialog, "ListBoxNotificationList").Items.Count
+                dialog.Close()
+            End Sub)
+        Assert.Equal("Every 3 hours|2", shown)
+    End Sub
+
+    <Fact>
+    Public Sub AutoPollSetupSavesWeeklySchedule()
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (8, 1, 'Tower')")
+        Show()
+        ClickNode(FindNode(_form.tvParent, "Tower"))
+
+        For Each everyXWeeks In {2, 3}
+            Dim weeks = everyXWeeks
+            Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(),
+                Sub(dialog)
+                    Ctl(Of RadioButton)(dialog, "rbtWeekly").Checked = True
+                    Ctl(Of NumericUpDown)(dialog, "nudEveryX").Value = weeks
+                    Ctl(Of CheckBox)(dialog, "chkMon").Checked = True
+                    Ctl(Of CheckBox)(dialog, "chkThu").Checked = True
+                    Ctl(Of DateTimePicker)(dialog, "dtpStartTime").Value = New DateTime(2026, 1, 5, 6, 30, 0)
+                    Ctl(Of Button)(dialog, "btnApply").PerformClick()
+                End Sub)
+            Assert.Equal(New String() {"AutoPoll Setup"}, seen.ToArray())
+        Next
+
+        Dim schedule = Query("SELECT AP.lRecurTypeID, W.* FROM tblAutoPoll AP INNER JOIN tblAutoPoll_Weekly W ON AP.lAutoPollID = W.lAutoPollID WHERE AP.lControllerID = 8")
+        Assert.Equal(1, schedule.Rows.Count)
+        Dim row = schedule.Rows(0)
+        Assert.Equal(3, CInt(row("lRecurTypeID")))
+        Assert.Equal(3, CInt(row("lEveryXWeeks")))
+        Assert.Equal("Mon,Thu", String.Join(",", From d In {"Sun", "Mon", "Tue", "Wed", "Thu", "Fri", "Sat"} Where CBool(row("bRunOn" & d))))
+        Assert.Equal("Occurs every 3 week(s) on Monday, Thursday,  at 6:30 AM", Ctl(Of Label)("lblAutoPollInfo").Text)
+    End Sub
+
+#Region " Helpers "
+
+    Private Sub Show()
+        _form.Show()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Presses the mouse on the node, as a user selects it (the tree's MouseDown handler).</summary>
+    Private Sub ClickNode(ByVal node As TreeNode)
+        node.EnsureVisible()
+        Application.DoEvents()
+        Dim centre = New System.Drawing.Point(node.Bounds.Left + node.Bounds.Width \ 2, node.Bounds.Top + node.Bounds.Height \ 2)
+        GetType(frmComponentSetup).GetMethod("tvSeldatixExplorer_MouseDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(_form, New Object() {Ctl(Of TreeView)("tvSeldatixExplorer"), New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function FindNode(ByVal parent As TreeNode, ByVal text As String) As TreeNode
+        For Each node As TreeNode In parent.Nodes
+            If node.Text = text Then Return node
+            Dim found = FindNode(node, text)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Private Function Ctl(Of T)(ByVal name As String) As T
+        Return Ctl(Of T)(_form, name)
+    End Function
+
+    ''' <summary>A control of the form: the designer's Friend WithEvents members, read by name.</summary>
+    Private Shared Function Ctl(Of T)(ByVal form As Form, ByVal name As String) As T
+        Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(form, Nothing), T)
+    End Function
+
+    Private Shared Function Query(ByVal sql As String) As DataTable
+        Dim db As New DataAccessOleDbStyle()
+        Try
+            db.NewConnection()
+            Return db.QueryWithDataset(sql, "t").Tables(0)
+        Finally
+            db.CloseConnection()
+        End Try
+    End Function
+
+    Private Shared Sub Exec(ByVal sql As String)
+        Dim db As New DataAccessOleDbStyle()
+        db.NewConnection()
+        Assert.True(db.ExecuteNonQuery(sql))
+        db.CloseConnection()
+    End Sub
+
+    Private Shared Function Ids(ByVal sql As String) As String
+        Return String.Join(",", From r In Query(sql).Rows.Cast(Of DataRow)() Select CStr(r(0)))
+    End Function
+
+#End Region
+
+End Class
