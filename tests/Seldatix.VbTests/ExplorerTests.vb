@@ -59,6 +59,8 @@ Public Class ExplorerTests
             Dim plant = again.tvParent.Nodes(0)
             Assert.Equal("North Plant", plant.Text)
             Assert.Equal("Tower 2", plant.Nodes(0).Text)
+            ClickNode(plant)
+            Assert.Equal("Springfield", Ctl(Of TextBox)(again, "txtSysCity").Text)
         End Using
     End Sub
 
@@ -82,6 +84,22 @@ Public Class ExplorerTests
         Assert.Equal("11,12", Ids("SELECT lControllerID FROM tblController WHERE bDeleted = TRUE ORDER BY lControllerID"))
         Assert.Equal(1, _form.tvParent.Nodes.Count)
         Assert.Equal("Other", _form.tvParent.Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingControllerOntoSystemOrRootMovesIt()
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (2, 'Other', TRUE)")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (11, 1, 'Unit', 2)")
+        Show()
+
+        For Each target In {"Plant", "Seldatix Components"}
+            _form.tvParent.ExpandAll()
+            ClickNode(FindNode(_form.tvParent, "Unit"))
+            Assert.Equal(DragDropEffects.Move, Drag(If(target = "Plant", FindNode(_form.tvParent, target), _form.tvParent)))
+        Next
+        Assert.True(IsDBNull(Query("SELECT lSystemID FROM tblController WHERE lControllerID = 11").Rows(0)(0)))
+        Assert.Equal("Unit", _form.tvParent.LastNode.Text)
     End Sub
 
     <Fact>
@@ -163,9 +181,25 @@ Public Class ExplorerTests
         Application.DoEvents()
         Dim centre = New System.Drawing.Point(node.Bounds.Left + node.Bounds.Width \ 2, node.Bounds.Top + node.Bounds.Height \ 2)
         GetType(frmComponentSetup).GetMethod("tvSeldatixExplorer_MouseDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Invoke(_form, New Object() {Ctl(Of TreeView)("tvSeldatixExplorer"), New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)})
+            .Invoke(node.TreeView.FindForm(), New Object() {node.TreeView, New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)})
         Application.DoEvents()
     End Sub
+
+    ''' <summary>
+    ''' Drags the selected node over the target and, when the tree allows the move there, drops it
+    ''' (the tree's DragOver and DragDrop handlers, the mouse on the target). Returns the effect allowed.
+    ''' </summary>
+    Private Function Drag(ByVal target As TreeNode) As DragDropEffects
+        Dim tree = Ctl(Of TreeView)("tvSeldatixExplorer")
+        Dim screen = tree.PointToScreen(New System.Drawing.Point(target.Bounds.Left + 2, target.Bounds.Top + 2))
+        Cursor.Position = screen
+        Dim e As New DragEventArgs(New DataObject(), 0, screen.X, screen.Y, DragDropEffects.Move, DragDropEffects.Move)
+        For Each handler In {"tvSeldatixExplorer_DragOver", "tvSeldatixExplorer_DragDrop"}
+            If e.Effect = DragDropEffects.None Then Exit For
+            GetType(frmComponentSetup).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {tree, e})
+        Next
+        Return e.Effect
+    End Function
 
     Private Shared Function FindNode(ByVal parent As TreeNode, ByVal text As String) As TreeNode
         For Each node As TreeNode In parent.Nodes
