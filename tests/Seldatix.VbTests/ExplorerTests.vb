@@ -168,6 +168,33 @@ Public Class ExplorerTests
         Assert.Equal("Occurs every 3 week(s) on Monday, Thursday,  at 6:30 AM", Ctl(Of Label)("lblAutoPollInfo").Text)
     End Sub
 
+    <Fact>
+    Public Sub ConnectExportSmtpAndScheduleChangesReachTheMainWindow()
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (9, 1, 'Well')")
+        Dim requests As New List(Of String)
+        AddHandler _form.OnControllerConnect, Sub() requests.Add("connect " & _form.ControllerID)
+        AddHandler _form.OnExportToTrack2, Sub() requests.Add("export " & _form.ControllerID)
+        AddHandler _form.OnOpenSmtpServer, Sub() requests.Add("smtp")
+        AddHandler _form.AutoPollChanged, Sub() requests.Add("autopoll changed")
+        Show()
+        ClickNode(FindNode(_form.tvParent, "Well"))
+
+        Ctl(Of Button)("ButtonConnectToController").PerformClick()
+        Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
+        GetType(frmComponentSetup).GetMethod("tvContextMenu_Popup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {menu, EventArgs.Empty})
+        menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Export Data To Track3...").PerformClick()
+        Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
+            Sub(dialog)
+                Ctl(Of Button)(dialog, "btnOpenSmtp").PerformClick()
+                dialog.Close()
+            End Sub)
+        Ctl(Of Button)("btnApplyController").PerformClick()
+        Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(), Sub(dialog) Ctl(Of Button)(dialog, "btnApply").PerformClick())
+        Ctl(Of Button)("btnApplyController").PerformClick()
+
+        Assert.Equal("connect 9|export 9|smtp|autopoll changed", String.Join("|", requests))
+    End Sub
+
 #Region " Helpers "
 
     Private Sub Show()
