@@ -284,7 +284,7 @@ Partial Public Class frmComponentSetup
                         ' The parent must be read before Remove, because a detached TreeNode
                         ' reports Nothing as its Parent.
                         parentNode = selectedSeldatixNode.Parent
-                        tvSeldatixExplorer.Nodes.Remove(selectedSeldatixNode)
+                        selectedSeldatixNode.Remove()
                         tvSeldatixExplorer.SelectedNode = parentNode
 
                     Catch ex As Exception

@@ -87,6 +87,25 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub DeletingControllerMarksItAndItsTestsDeleted()
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (5, 1, 'Old Unit')")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (6, 2, 'Kept Unit')")
+        Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (51, 5, 'Conductivity')")
+        Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (61, 6, 'pH')")
+        Show()
+        ClickNode(FindNode(_form.tvParent, "Old Unit"))
+
+        Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnDeleteController").PerformClick())
+
+        Assert.Equal(2, seen.Count)
+        Assert.Equal("Controller Update Success: The Controller and all of its Test's have been successfully deleted", seen(1))
+        Assert.Equal("5", Ids("SELECT lControllerID FROM tblController WHERE bDeleted = TRUE"))
+        Assert.Equal("51", Ids("SELECT lTestID FROM tblTest WHERE bDeleted = TRUE"))
+        Assert.Null(FindNode(_form.tvParent, "Old Unit"))
+        Assert.Equal("", Ctl(Of TextBox)("txtControllerName").Text)
+    End Sub
+
+    <Fact>
     Public Sub DraggingControllerOntoSystemOrRootMovesIt()
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (2, 'Other', TRUE)")
