@@ -1,7 +1,6 @@
 Imports System.Reflection
 Imports dbWrapper
 Imports Seldatix.TestSupport
-Imports Torlelio
 Imports Torlelio.Seldatix
 
 ''' <summary>
