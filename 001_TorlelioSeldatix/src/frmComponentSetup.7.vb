@@ -262,8 +262,13 @@ Partial Public Class frmComponentSetup
         If strMode = "update" Then
 
             intControllerID = selectedSeldatixNode.nodeIndex
+            ' A GPRS (PPP) controller is shown with the phone option: saved by phone, it stays GPRS.
+            Dim strUpdate As String = "UPDATE tblController SET " & columns.Replace(",", " = ?,") & " = ? WHERE lControllerID = ?"
+            strUpdate = strUpdate.Replace("lDefaultConnectMethodID = ?", "lDefaultConnectMethodID = IIF(? = " & CInt(CommInterface.DefConnect.Modem) & _
+                " AND lDefaultConnectMethodID = " & CInt(CommInterface.DefConnect.GPRS) & ", " & CInt(CommInterface.DefConnect.GPRS) & ", ?)")
+            values.Insert(3, connectMethod)
             values.Add(intControllerID)
-            blnSuccess = ExecuteNonQuery("UPDATE tblController SET " & columns.Replace(",", " = ?,") & " = ? WHERE lControllerID = ?", values.ToArray())
+            blnSuccess = ExecuteNonQuery(strUpdate, values.ToArray())
 
         Else
 

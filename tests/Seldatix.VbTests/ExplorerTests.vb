@@ -64,6 +64,19 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub ApplyingGprsControllerByPhoneKeepsGprs()
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lDefaultConnectMethodID, sPhoneNumber) VALUES (4, 1, 'Remote', 12, '5550100')")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lDefaultConnectMethodID, sPhoneNumber) VALUES (5, 2, 'Dialled', 2, '5550101')")
+        Show()
+        For Each name In {"Remote", "Dialled"}
+            ClickNode(FindNode(_form.tvParent, name))
+            Ctl(Of RadioButton)("rbtDefaultPhone").Checked = True
+            Ctl(Of Button)("btnApplyController").PerformClick()
+        Next
+        Assert.Equal("12,1", Ids("SELECT lDefaultConnectMethodID FROM tblController ORDER BY lControllerID"))
+    End Sub
+
+    <Fact>
     Public Sub DeletingSystemMarksItsChildrenDeleted()
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, lParentSystemID, bActive) VALUES (2, 'Cooling', 1, TRUE)")
