@@ -79,13 +79,10 @@ namespace Seldatix.Tests
 			{
 				form.Show();
 				Find(form, "txtSourceDatabasePath").Text = copy;
-				// "Click OK to update the database" is answered OK.
-				Modal.YesNoAnswer = DialogResult.OK;
 				seen = Modal.Run(delegate { ((Button)Find(form, "btnReplaceDatabase")).PerformClick(); });
 			}
 			finally
 			{
-				Modal.YesNoAnswer = DialogResult.Yes;
 				Environment.CurrentDirectory = directory;
 				form.Close();
 			}
