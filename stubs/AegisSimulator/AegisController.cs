@@ -44,7 +44,7 @@ namespace AegisSimulator
 			AegisIO ph = new AegisIO("B", "pH", "S", "pH");
 			ph.AlarmHigh = 8.5;
 			ph.AlarmLow = 6.5;
-			AegisIO meter = new AegisIO("C", "Makeup", "M", "gal");
+			AegisIO meter = new AegisIO("O", "Makeup", "M", "gal");
 			AegisIO bleed = new AegisIO("1", "Bleed", "R", "min");
 			bleed.ControlSensor = "A";
 			bleed.SetpointUpper = 2500;

@@ -2,11 +2,13 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Windows.Forms;
-using Torlelio.Seldatix.AutoPolling.Communication;
-using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.Data
 {
+	// Inside the namespace, so that Schedule names the class and not the namespace Torlelio.Seldatix.Schedule (001).
+	using Torlelio.Seldatix.AutoPolling.Communication;
+	using Torlelio.Seldatix.AutoPolling.Schedules;
+
 	/// <summary>
 	/// Data > Direct Download: downloads one controller's historical data now, over the
 	/// controller's own connection (TCP/IP, modem or PPP, as AutoPoll does), and imports it into
