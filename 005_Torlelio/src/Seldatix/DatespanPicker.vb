@@ -424,8 +424,8 @@ Partial Public Class DatespanPicker
     ''' picker raises ValueChanged only when the value actually differs.
     ''' </summary>
     Private Sub ResetTimeValues()
-        Me.dtpStartDate.Value = New Date(Year(Me.dtpStartDate.Value), Month(Me.dtpStartDate.Value), Day(Me.dtpStartDate.Value), Hour(Me.dtpStartDate.Value), Minute(Me.dtpStartDate.Value), Second(Me.dtpStartDate.Value))
-        Me.dtpEndDate.Value = New Date(Year(Me.dtpEndDate.Value), Month(Me.dtpEndDate.Value), Day(Me.dtpEndDate.Value), Hour(Me.dtpEndDate.Value), Minute(Me.dtpEndDate.Value), Second(Me.dtpEndDate.Value))
+        Me.dtpStartDate.Value = New Date(Year(Me.dtpStartDate.Value), Month(Me.dtpStartDate.Value), DateAndTime.Day(Me.dtpStartDate.Value), Hour(Me.dtpStartDate.Value), Minute(Me.dtpStartDate.Value), Second(Me.dtpStartDate.Value))
+        Me.dtpEndDate.Value = New Date(Year(Me.dtpEndDate.Value), Month(Me.dtpEndDate.Value), DateAndTime.Day(Me.dtpEndDate.Value), Hour(Me.dtpEndDate.Value), Minute(Me.dtpEndDate.Value), Second(Me.dtpEndDate.Value))
     End Sub
 
 End Class

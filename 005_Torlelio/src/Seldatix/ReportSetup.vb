@@ -204,7 +204,7 @@ Public Class ReportSetup
     Dim bEditReportPage As Boolean = False
     Public db As New dbWrapper.DataAccessOleDbStyle()
 
-    Private WithEvents _FormulaSetup As FormulaSetup.frmFormulaSetup
+    Private WithEvents _FormulaSetup As frmFormulaSetup
     'These Constants are imagelist indexes for the treeview
     Const ROOT_NORMAL As Integer = 0
     ''' <summary>
@@ -757,7 +757,7 @@ Public Class ReportSetup
         AddFormulaToList()
     End Sub
     Private Sub btnOpenFormulaEditor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenFormulaEditor.Click
-        _FormulaSetup = New FormulaSetup.frmFormulaSetup()
+        _FormulaSetup = New frmFormulaSetup()
         _FormulaSetup.ShowDialog()
     End Sub
     ''' <summary>
