@@ -426,7 +426,7 @@ namespace Gigasoft.ProEssentials
 				bool stepped = this.pePlot.SubsetLineTypes[s] == LineType.Stepped_Down_Line;
 				Region clip = g.Clip;
 				g.SetClip(this.axisRects[axis]);
-				using (Pen pen = new Pen(SubsetColors[s % SubsetColors.Length], 1.5f))
+				using (Pen pen = new Pen(SubsetColors[s % SubsetColors.Length], 2f))
 				{
 					List<PointF> run = new List<PointF>();
 					for (int p = 0; p <= this.state.points; p++)

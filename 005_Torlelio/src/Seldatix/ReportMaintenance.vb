@@ -10,7 +10,7 @@ Public Class ReportMaintenance
   ' ==================================================
   ' Purpose: Write info to database for a Report.
   ' ==================================================
-  Public Shared Sub InsertPageInfo(ByVal PageStructure As ReportViewer.ReportPageInfo, ByVal ReportGroupID As Integer)
+  Public Shared Sub InsertPageInfo(ByRef PageStructure As ReportViewer.ReportPageInfo, ByVal ReportGroupID As Integer)
 
     ' A positive ReportID marks a page that is already saved, so it is updated in place.
     ' ReportGroupID is not passed on, and an existing page keeps its group.

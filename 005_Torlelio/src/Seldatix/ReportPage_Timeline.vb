@@ -698,7 +698,7 @@ Public Class ReportPage_Timeline
                             ' The label is set on every frequency point, so the axis shows the
                             ' unit of the last frequency point in the subset.
                             Pesgo1.PeString.YAxisLabel = unitDesc
-                        ElseIf CInt(item.Item("ControllerType")) = ControllerType.DCM500 And CInt(item.Item("ChannelType")) = ChannelType.WATERMETER Then
+                        ElseIf Not item.IsNull("ControllerType") AndAlso CInt(item.Item("ControllerType")) = ControllerType.DCM500 AndAlso CInt(item.Item("ChannelType")) = ChannelType.WATERMETER Then
                             ' LogPeriod is in seconds, and the reading is spread over the logging
                             ' interval in minutes. For example, a 1800 s period gives 30 minutes,
                             ' so a value of 600 plots as 20.
@@ -1255,6 +1255,10 @@ Public Class ReportPage_Timeline
     End Sub
 
     Private Sub DatespanPicker1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DatespanPicker1.Load
+        ' The pickers start at the page's date span, which Update and the setpoint and alarm boxes
+        ' rebuild from.
+        Me.DatespanPicker1.dtpStartDate.Value = Me.StartDate
+        Me.DatespanPicker1.dtpEndDate.Value = Me.EndDate
         'Set testIDList of the DSP
         If Not TestIDList Is Nothing AndAlso TestIDList.Count > 0 Then
             Me.DatespanPicker1.TestIDList = Me.TestIDList

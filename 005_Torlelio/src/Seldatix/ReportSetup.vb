@@ -54,8 +54,8 @@ Public Class ReportSetup
             ' Every control on the page must be a ReportPage_Timeline, because the loop variable
             ' has that type. When there are several, the titles and dates of the last one win.
             For Each tmpTimeline In ReportPage.Controls
-                MainTitle = tmpTimeline.Pesgo1.PeString.MainTitle
-                SubTitle = tmpTimeline.Pesgo1.PeString.SubTitle
+                MainTitle = tmpTimeline.PageMainTitle
+                SubTitle = tmpTimeline.PageSubTitle
                 ' The pickers are set directly, so dtStartDate and dtEndDate keep their default
                 ' values in this mode.
                 DatespanPicker1.dtpStartDate.Value = tmpTimeline.StartDate
@@ -69,6 +69,7 @@ Public Class ReportSetup
         ' whatever order they were added in before.
         LoadTestIDListIntoListBox()
         LoadFormulaIDListIntoListBox()
+        SetDatePickerTestIDList(TestIDList, FormulaIDList)
     End Sub
 
     ''' <summary>

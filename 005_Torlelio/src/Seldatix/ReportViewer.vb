@@ -83,10 +83,10 @@ Public Class ReportViewer
     End Sub
     ''' <summary>
     ''' This overload replaces the content of an existing tab rather than adding a new one. The new
-    ''' page gets no group or page ID from this call.
+    ''' page keeps the group and page ID of the one it replaces.
     ''' </summary>
     Public Sub CreateTimeline(ByVal FormulaIDList As ArrayList, ByVal ReportPage As TabPage, ByVal TestIDList As ArrayList, ByVal StartDate As Date, ByVal EndDate As Date, ByVal PageMainTitle As String, ByVal PageSubTitle As String)
-        Dim rpReportPage As New ReportPage_Timeline(FormulaIDList, TestIDList, StartDate, EndDate, PageMainTitle, PageSubTitle)
+        Dim rpReportPage As New ReportPage_Timeline(Me.ReportGroupID, GetReportPageID(ReportPage), FormulaIDList, TestIDList, StartDate, EndDate, PageMainTitle, PageSubTitle)
 
         ReportPage.Controls.Clear()
         ReportPage.Controls.Add(rpReportPage)
@@ -255,6 +255,7 @@ Public Class ReportViewer
 
         ' The dirty flag is cleared only when SaveReport raises OnReportSaved.
         AddHandler dlg.OnReportSaved, New SaveReport.OnReportSavedEventHandler(AddressOf ReportSaved)
+        AddHandler dlg.OnReportSaved, Sub() TakeSavedIDs(dlg.ReportGroupID, al)
 
         dlg.ShowDialog()
     End Sub
@@ -263,11 +264,27 @@ Public Class ReportViewer
         Me.IsDirty = False
     End Sub
 
+    ''' <summary>
+    ''' After a save, the viewer and its pages take the IDs they were stored under, so the next
+    ''' Save updates them instead of inserting the report again.
+    ''' </summary>
+    Private Sub TakeSavedIDs(ByVal ReportGroupID As Integer, ByVal ReportPageList As ArrayList)
+        Me.ReportGroupID = ReportGroupID
+        For i As Integer = 0 To ReportPageList.Count - 1
+            For Each oControl As Object In tcReportPages.TabPages(i).Controls
+                oControl.ReportGroupID = ReportGroupID
+                oControl.ReportPageID = CType(ReportPageList(i), ReportPageInfo).ReportID
+            Next
+        Next
+        Me.SetFormTitle(ReportGroupID)
+    End Sub
+
     Private Sub mnuSaveAs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSaveAs.Click
         Dim al As ArrayList = StructurizeReport(True)    ' Pass True for SaveAs... method
         Dim dlg As New SaveReport(al)
 
         AddHandler dlg.OnReportSaved, New SaveReport.OnReportSavedEventHandler(AddressOf ReportSaved)
+        AddHandler dlg.OnReportSaved, Sub() TakeSavedIDs(dlg.ReportGroupID, al)
 
         dlg.ShowDialog()
     End Sub
@@ -392,8 +409,8 @@ Public Class ReportViewer
                     ' next Save.
                     If ReportPageID > 0 Then
                         ReportMaintenance.DeleteEntireReportPage(ReportPageID)
-                        tcReportPages.TabPages.Remove(TabPageToRemove)
                     End If
+                    tcReportPages.TabPages.Remove(TabPageToRemove)
 
                     RefreshPageNumbers()
                     bIsDirty = True

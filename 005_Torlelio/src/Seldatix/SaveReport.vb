@@ -82,6 +82,8 @@ Public Class SaveReport
             ' The new ID is stored before the pages are inserted so they attach to this group. A
             ' second save would then update the group instead of inserting again.
             ReportGroupID = ReportMaintenance.InsertReportGroup(txtReportName.Text, txtReportNotes.Text)
+            ' No group was made (no name given): nothing is saved and the dialog stays open.
+            If ReportGroupID <= 0 Then Return
         End If
         ' With no list, only the group's name and notes are saved.
         If Not ReportArrayList Is Nothing Then
@@ -90,6 +92,8 @@ Public Class SaveReport
                 ' has already been written.
                 Dim ReportInfo As ReportViewer.ReportPageInfo = CType(ReportArrayList(intreport), ReportViewer.ReportPageInfo)
                 ReportMaintenance.InsertPageInfo(ReportInfo, ReportGroupID)
+                ' The list keeps the page's ID as stored, which the viewer takes on.
+                ReportArrayList(intreport) = ReportInfo
             Next
         End If
 
