@@ -57,6 +57,9 @@ Public Class ReportTests
         Assert.Equal(1, chart.PeData.Subsets)
         Assert.Equal("Tower pH", chart.PeString.MainTitle)
         Assert.Equal(Day1Readings(1), Points(chart, 0))
+        ' The page's Update rebuilds it from its own date pickers, which hold its span.
+        Click(Pages(OpenViewer())(0), "btnUpdateDatespan")
+        Assert.Equal(Day1Readings(1), Points(chart, 0))
     End Sub
 
     <Fact>
@@ -93,10 +96,10 @@ Public Class ReportTests
                                  Click(form, "btnOK")
                              End Sub)
         ' Saved twice: the second Save updates what the first one stored.
-        For Each name As String In {"Tower day", ""}
+        For i As Integer = 1 To 2
             seen.AddRange(Modal.Run(Sub() Member(Of MenuItem)(viewer, "mnuSave").PerformClick(),
                                     Sub(form)
-                                        If name <> "" Then Member(Of TextBox)(form, "txtReportName").Text = name
+                                        Member(Of TextBox)(form, "txtReportName").Text = "Tower day"
                                         Click(form, "btnSave")
                                     End Sub))
         Next
