@@ -5,7 +5,6 @@ using System.Data;
 using dbWrapper;
 using nsoftware.IPWorks;
 using ICSharpCode.SharpZipLib.Zip;
-using ICSharpCode.SharpZipLib.Checksums;
 namespace Torlelio.Seldatix.Email.Accounts
 {
 	/// <summary>
