@@ -441,7 +441,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 		/// ErrorCode name as text on timeout, error or no connection, so callers get a string in
 		/// both cases.
 		/// </summary>
-		public string SendCommandAndWaitForResponse(string commandString, string waitForResponse)
+		public virtual string SendCommandAndWaitForResponse(string commandString, string waitForResponse)
 		{
             // Clear inbound data buffer on modem
             FlushModemBuffer();
