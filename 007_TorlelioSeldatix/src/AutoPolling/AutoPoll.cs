@@ -22,8 +22,7 @@ namespace Torlelio.Seldatix.AutoPolling
 	public class AutoPoll
 	{
 		/// <summary>
-		/// One shared timer for every instance; Start and Stop attach and detach the handler, so
-		/// each Start must be matched by a Stop or timer_Elapsed runs once per extra attach.
+		/// One shared timer for every instance; Start and Stop attach and detach the handler.
 		/// </summary>
 		private static System.Timers.Timer timer = new System.Timers.Timer();
 		/// <summary>
@@ -178,8 +177,8 @@ namespace Torlelio.Seldatix.AutoPolling
 						foreach (Result r in results)
 						{
 							// A Result is reused only when controller and both task flags match;
-							// its old alarms and data are cleared so this run's mail holds only
-							// new items.
+							// its old alarms, data and success flags are cleared so this run's
+							// mail and outcome hold only new items.
 							if (r.Schedule.ControllerID == schedule.ControllerID 
 								&& r.Schedule.GetAlarms == schedule.GetAlarms 
 								&& r.Schedule.GetDataHistory == schedule.GetDataHistory)
@@ -189,6 +188,12 @@ namespace Torlelio.Seldatix.AutoPolling
 									r.Alarms.Clear();
 								if (r.HistoricalData != null)
 									r.HistoricalData = null;
+								r.ConnectSuccess = false;
+								r.LogonSuccess = false;
+								r.DownloadAlarmsSuccess = false;
+								r.DownloadDataSuccess = false;
+								r.EmailNotificationSuccess = false;
+								r.AllTasksSuccessful = false;
 
 								result = r;
 								break;
@@ -257,8 +262,6 @@ namespace Torlelio.Seldatix.AutoPolling
 								if(result.Schedule.GetType() == typeof(Hourly))
 								{
 									Hourly hour = (Hourly)result.Schedule;								
-									// The Calculate methods return null when they throw, so a bad
-									// StartDate leaves result.Schedule null at this point.
 									result.Schedule = CalculateNextHourlyRuntime(hour);
 								}
 								else if(result.Schedule.GetType() == typeof(Daily))
@@ -282,13 +285,23 @@ namespace Torlelio.Seldatix.AutoPolling
 									result.Schedule = CalculateNextMinutelyRuntime(minute);
 								}
 
-								// remove the completed schedule from the queue if it's
-								// not set to run while autopolling is still active
-								DateTime nextDateTime = result.Schedule.NextRunTime;
-								// A next run on a later day drops the schedule from today's queue;
-								// the day's refresh adds it back when that day comes.
-								if(nextDateTime.Date != DateTime.Now.Date)
-									RemoveFromQueue(result.Schedule);
+								// The Calculate methods return null when they throw (a bad StartDate or
+								// interval); such a run is handled as a failed one, so it is retried.
+								if(result.Schedule == null)
+								{
+									result.Schedule = schedule;
+									ManageFailedSchedule(schedule);
+								}
+								else
+								{
+									// remove the completed schedule from the queue if it's
+									// not set to run while autopolling is still active
+									DateTime nextDateTime = result.Schedule.NextRunTime;
+									// A next run on a later day drops the schedule from today's queue;
+									// the day's refresh adds it back when that day comes.
+									if(nextDateTime.Date != DateTime.Now.Date)
+										RemoveFromQueue(result.Schedule);
+								}
 							}
 							else
 							{
@@ -298,29 +311,33 @@ namespace Torlelio.Seldatix.AutoPolling
 							}							
 								
 							result.DateOfResult = DateTime.Now;						
-							results.Add(result);
+							if(!results.Contains(result))
+								results.Add(result);
+							AddResultToDatabase(result);
 						}
 						else
 							ManageFailedSchedule(result.Schedule);
 					}
 					catch
 					{
-						// result is still null when the exception comes before a Result is chosen,
-						// for example from a bad cast of a queue entry.
-						ManageFailedSchedule(result.Schedule);
+						// result may still be null here, so the queued schedule itself is used.
+						ManageFailedSchedule(schedule);
 					}
 					finally
 					{
 
 						// IsBusy must be cleared even after a failure, or this schedule would
 						// never run again in this process.
-						result.Schedule.IsBusy = false;
-						// notify the host app that the schedule has finished executing
-						if (ScheduleExecuted != null)
-							ScheduleExecuted(result, EventArgs.Empty);
+						schedule.IsBusy = false;
+						if (result != null)
+						{
+							// notify the host app that the schedule has finished executing
+							if (ScheduleExecuted != null)
+								ScheduleExecuted(result, EventArgs.Empty);
 
-						// free the memory used by the HistoricalData object
-						result.HistoricalData = null;
+							// free the memory used by the HistoricalData object
+							result.HistoricalData = null;
+						}
 					}
 				}
 			}
@@ -592,17 +609,18 @@ namespace Torlelio.Seldatix.AutoPolling
 
 		/// <summary>
 		/// Dials a PPP link, runs the same task as a network schedule over it, then removes the
-		/// link. The schedule's IP address is replaced with the fixed address used on the link.
+		/// link. The schedule's IP address is replaced with the address used on the link.
 		/// </summary>
 		public void ExecuteViaPPP(Result result)
 		{
 			Torlelio.Seldatix.AutoPolling.Communication.Aegis.PPP pppInstance = null;
 
-			// the controller is reached at a fixed address over the PPP link
-			result.Schedule.IPAddress = "10.10.6.106";
+			// the controller is reached at a fixed address over the PPP link (setting AegisAddress)
+			string aegisAddress = System.Configuration.ConfigurationManager.AppSettings["AegisAddress"] ?? "127.0.0.1";
+			result.Schedule.IPAddress = aegisAddress;
 
 			pppInstance = new Torlelio.Seldatix.AutoPolling.Communication.Aegis.PPP(result.Schedule.PhoneNumber, 80,
-				"10.10.6.106", "Aegis Direct Download");
+				aegisAddress, "Aegis Direct Download");
 
 			// make a PPP connection to the controller; the password is used
 			// in the task (ExecuteViaTelnet()) that is called after the connection is established
@@ -2045,11 +2063,12 @@ namespace Torlelio.Seldatix.AutoPolling
 		}
 		
 		/// <summary>
-		/// Attaches the handler each time, so calling Start twice without Stop makes every tick run
-		/// the queue twice.
+		/// Detaches the handler before attaching it, so calling Start again while started still
+		/// runs the queue once per tick.
 		/// </summary>
 		public void Start()
 		{
+			timer.Elapsed -= new System.Timers.ElapsedEventHandler(timer_Elapsed);
 			timer.Elapsed += new System.Timers.ElapsedEventHandler(timer_Elapsed);
 			timer.Start();			
 			stopRunning = false;
