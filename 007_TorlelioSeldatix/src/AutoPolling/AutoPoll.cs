@@ -943,7 +943,7 @@ namespace Torlelio.Seldatix.AutoPolling
 
 				TimeSpan difference = start.Subtract(startDate);
 
-				int value = Convert.ToInt32(difference.TotalMinutes);
+				int value = (int) difference.TotalMinutes;
 				// value / everyXMinutes is integer division, so the fraction is already gone
 				// before Ceiling; addOne supplies the step into the future.
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
@@ -1002,7 +1002,7 @@ namespace Torlelio.Seldatix.AutoPolling
 				
 				TimeSpan difference = start.Subtract(startDate);
 
-				int value = Convert.ToInt32(difference.TotalMinutes);
+				int value = (int) difference.TotalMinutes;
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
 				double addHowMany = Convert.ToDouble(modifier * everyXMinutes);
 
@@ -1060,7 +1060,7 @@ namespace Torlelio.Seldatix.AutoPolling
 
 				TimeSpan difference = start.Subtract(startDate);
 
-				int value = Convert.ToInt32(difference.TotalMinutes);
+				int value = (int) difference.TotalMinutes;
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
 				double addHowMany = Convert.ToDouble(modifier * everyXMinutes);
 
