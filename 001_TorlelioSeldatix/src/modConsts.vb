@@ -83,13 +83,21 @@ Public Module modConsts
     ''' </summary>
     Public Const AUTOPOLLRECURTYPE_MINUTELY As Integer = 6
 
+    Public Enum udtAutoPollRecurType
+        Hourly = AUTOPOLLRECURTYPE_HOURLY
+        Daily = AUTOPOLLRECURTYPE_DAILY
+        Weekly = AUTOPOLLRECURTYPE_WEEKLY
+        Monthly = AUTOPOLLRECURTYPE_MONTHLY
+        Minutely = AUTOPOLLRECURTYPE_MINUTELY
+    End Enum
+
     'The following is a minutes based schedule.
     Public Const EveryMinute As Integer = 1
     Public Const Every5Minutes As Integer = 5
     Public Const Every15Minutes As Integer = 15
     Public Const Every30Minutes As Integer = 30
     Public Const EveryHour As Integer = 60
-    Public Const Every3Hours As Integer = 2 * 60
+    Public Const Every3Hours As Integer = 3 * 60
     Public Const Every6Hours As Integer = 6 * 60
     ''' <summary>
     ''' 1440 = 24 * 60 minutes.
