@@ -77,12 +77,18 @@ namespace CommStudio.Connections
 			}
 		}
 
-		/// <summary>Reads one line without its terminator; empty when nothing comes within the timeout.</summary>
+		/// <summary>Reads one line without its terminator, or the text received so far when no whole line has come;
+		/// empty at once when nothing is pending (the SmartSeries link empties its input by reading until empty).</summary>
 		public string ReadLine()
 		{
-			bool found = false;
-			string line = this.ReadUntil(4096, "\n", ref found);
-			return line.TrimEnd('\r', '\n');
+			lock (this.received)
+			{
+				string text = this.received.ToString();
+				int end = text.IndexOf('\n');
+				end = end < 0 ? text.Length : end + 1;
+				this.received.Remove(0, end);
+				return text.Substring(0, end).TrimEnd('\r', '\n');
+			}
 		}
 
 		/// <summary>Drops received data that was not read (with true, the inbound buffer).</summary>

@@ -7,6 +7,7 @@ using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.AutoPolling.Communication.Multiflex
 {
+	using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
 	/// <summary>
 	/// The AutoPoll tasks of a logged-on Multiflex session, the same over telnet and modem: the
 	/// controller echoes each command on the first line of its reply and ends it with "&gt;&gt;".
