@@ -223,6 +223,7 @@ namespace Torlelio.Seldatix.AutoPolling
 								break;
 
 							case Schedule.ConnectMethod.Modem:
+							case Schedule.ConnectMethod.Serial:
 								ExecuteViaModem(result);
 								break;					
 			
@@ -777,8 +778,9 @@ namespace Torlelio.Seldatix.AutoPolling
 		}
 
 		/// <summary>
-		/// Modem version of ExecuteViaTelnet with the same task rules; only Multiflex and
-		/// SmartSeries controllers can be reached this way, other types return with nothing set.
+		/// Modem (and SmartSeries serial cable) version of ExecuteViaTelnet with the same task
+		/// rules; only Multiflex and SmartSeries controllers can be reached this way, other types
+		/// return with nothing set.
 		/// </summary>
 		private void ExecuteViaModem(Result result)
 		{			
@@ -786,9 +788,12 @@ namespace Torlelio.Seldatix.AutoPolling
 			// earlier run.
 			modem = null;
 
-			// initialize the desired controller type
-			if(result.Schedule.ControllerType == Schedule.ControllerTypeEnum.Multiflex)
+			// initialize the desired controller type; a SmartSeries controller may also be cabled
+			// to the serial port directly
+			if(result.Schedule.ControllerType == Schedule.ControllerTypeEnum.Multiflex && result.Schedule.ConnectionMethod == Schedule.ConnectMethod.Modem)
 				modem = new Torlelio.Seldatix.AutoPolling.Communication.Multiflex.Modem();
+			else if(result.Schedule.ControllerType == Schedule.ControllerTypeEnum.SmartSeries && result.Schedule.ConnectionMethod == Schedule.ConnectMethod.Serial)
+				modem = new Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Serial();
 			else if(result.Schedule.ControllerType == Schedule.ControllerTypeEnum.SmartSeries)
 				modem = new Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Modem();
 			else

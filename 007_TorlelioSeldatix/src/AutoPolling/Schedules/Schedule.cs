@@ -41,13 +41,15 @@ namespace Torlelio.Seldatix.AutoPolling.Schedules
           }
 
           /// <summary>
-          /// Members are 1, 2 and 12 and are not marked as flags. An unset field is 0, which
-          /// matches none of them and is logged by DebugSchedule as having no method defined.
+          /// Members are 1, 2, 3 and 12 (tlkpConnectMethod) and are not marked as flags. An unset
+          /// field is 0, which matches none of them and is logged by DebugSchedule as having no
+          /// method defined.
           /// </summary>
           public enum ConnectMethod
           {
                Modem = 1,
                Telnet = 0x00000002,
+               Serial = 3,
                PPP = 0x0000000C
           }
 
