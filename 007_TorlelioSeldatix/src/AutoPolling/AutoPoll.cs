@@ -374,8 +374,8 @@ namespace Torlelio.Seldatix.AutoPolling
 				return;
 			}
 
-			// if it's been a day, notify user that it seems as if the app isn't running
-			if((DateTime.Now - lastRunTime) == TimeSpan.FromDays(1) && schedule.FailedAttempts > 1)
+			// if it's been a day since the last failed try, notify user that it seems as if the app isn't running
+			if((DateTime.Now - lastRunTime) >= TimeSpan.FromDays(1) && schedule.FailedAttempts > 1)
 				EmailScheduleDisabled(schedule);
 		}
 
