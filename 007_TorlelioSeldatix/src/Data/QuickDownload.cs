@@ -2,12 +2,12 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Windows.Forms;
+using Torlelio.Seldatix.AutoPolling.Communication;
+using Torlelio.Seldatix.AutoPolling.Schedules;
 
 namespace Torlelio.Seldatix.Data
 {
-	// Inside the namespace, so that Schedule names the class and not the namespace Torlelio.Seldatix.Schedule (001).
-	using Torlelio.Seldatix.AutoPolling.Communication;
-	using Torlelio.Seldatix.AutoPolling.Schedules;
+	using Schedule = Torlelio.Seldatix.AutoPolling.Schedules.Schedule;
 
 	/// <summary>
 	/// Data > Direct Download: downloads one controller's historical data now, over the
