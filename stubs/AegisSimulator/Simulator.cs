@@ -55,7 +55,10 @@ namespace AegisSimulator
 			try {
 				while (true) {
 					TcpClient client = current.AcceptTcpClient();
-					ThreadPool.QueueUserWorkItem(delegate { this.Serve(client); });
+					// A thread of its own, so that a busy thread pool does not keep the controller from answering.
+					Thread serve = new Thread(delegate () { this.Serve(client); });
+					serve.IsBackground = true;
+					serve.Start();
 				}
 			} catch (SocketException) {
 			} catch (ObjectDisposedException) {

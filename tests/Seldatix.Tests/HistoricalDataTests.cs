@@ -12,6 +12,35 @@ namespace Seldatix.Tests
 	public class HistoricalDataTests
 	{
 		[Fact]
+		public void ImportingAHistoryFileStoresItOnceOnly()
+		{
+			TestDatabase.Create();
+			// Another object first, so that the new controller's object ID differs from its controller ID.
+			Execute("INSERT INTO tblObject (lObjectTypeID) VALUES (1)");
+			FileInfo file = new FileInfo(TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd"));
+			for (int i = 0; i < 2; i++)
+			{
+				// As Data > Import Historical Data File imports a .txd.
+				List<string> seen = Modal.Run(delegate
+				{
+					DataSet history = Torlelio.Seldatix.AutoPolling.Communication.Multiflex.Parser.ConvertHistoricalDataToDataSet(file);
+					new Torlelio.Seldatix.Database.MultiflexHistoricalDataProcessor().ProcessMultiflexHistoryFile(history, true);
+				});
+				Assert.Equal(new string[] { "Historical Data Import: Historical Data has been inserted into your local database successfully.\r\nThe data has been inserted into Multiflex M10\\Tower 1" }, seen.ToArray());
+			}
+			Assert.Equal("Multiflex M10\\Tower 1=4=1=2", Describe(Query("SELECT s.sSystemName + '\\' + c.sControllerName, c.lControllerTypeID, c.lControllerID, c.lObjectID FROM tblController c INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID WHERE c.sSerialNumber = 'M00012345'")));
+			// Each reading names the controller's object as the one that added it.
+			Assert.Equal("2", Describe(Query("SELECT DISTINCT lAddedByObjectID FROM tblTestData")));
+			// The relay channel 0 is stored as 1; a sensor's readings as average, maximum and minimum.
+			Assert.Equal("1=Bleed=2024-03-05 14:00=3"
+				+ " A=Conductivity Average=2024-03-05 14:00=1500 A=Conductivity Average=2024-03-05 14:15=1510"
+				+ " A=Conductivity Maximum=2024-03-05 14:00=1600 A=Conductivity Maximum=2024-03-05 14:15=1620"
+				+ " A=Conductivity Minimum=2024-03-05 14:00=1400 A=Conductivity Minimum=2024-03-05 14:15=1405"
+				+ " O=Makeup=2024-03-05 14:00=12",
+				Describe(Query("SELECT t.sChannel, t.sTestName, d.dtAdded, d.lTestData FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID ORDER BY t.sChannel, t.sTestName, d.dtAdded")));
+		}
+
+		[Fact]
 		public void ExportDataWritesTheControllersReadingsOnly()
 		{
 			TestDatabase.Create();
@@ -105,6 +134,39 @@ namespace Seldatix.Tests
 			}
 			Assert.Equal(36, version);
 			Assert.Empty(Query("SELECT lSystemID FROM tblSystem WHERE sSystemName = 'Working'").Rows);
+		}
+
+		[Fact]
+		public void DirectDownloadImportsAnAegisReachedByTcpIp()
+		{
+			TestDatabase.Create();
+			using (AegisSimulator.Simulator simulator = AegisTests.StartSimulator())
+			{
+				Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Plant', 1)",
+					"INSERT INTO tblObject (lObjectTypeID) VALUES (2)",
+					"INSERT INTO tblController (lObjectID, lSystemID, lControllerTypeID, sControllerName, lDefaultConnectMethodID, sIPAddress, sIPPort, bActive) VALUES (1, 1, 5, 'Tower 1', 2, '127.0.0.1', '" + simulator.Port + "', 1)");
+
+				Form form = new Torlelio.Seldatix.Data.QuickDownload();
+				form.Show();
+				Assert.Equal("Plant\\Tower 1", ((ComboBox)Find(form, "comboBoxController")).Text);
+				Find(form, "textBoxPassword").Text = "aegis";
+				List<string> seen = Modal.Run(delegate { ((Button)Find(form, "buttonDownload")).PerformClick(); });
+				string status = Find(form, "labelStatus").Text;
+				form.Close();
+
+				Assert.Equal(1, seen.Count);
+				Assert.StartsWith("Historical Data Import: Historical Data has been inserted", seen[0]);
+				Assert.Equal("The historical data of Plant\\Tower 1 has been downloaded.", status);
+				Assert.Equal("2=96 3=96 A=288 B=288 O=96", Describe(Query("SELECT t.sChannel, COUNT(*) FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID WHERE t.lControllerID = 1 GROUP BY t.sChannel ORDER BY t.sChannel")));
+			}
+		}
+
+		private static string Describe(DataTable table)
+		{
+			List<string> rows = new List<string>();
+			foreach (DataRow row in table.Rows)
+				rows.Add(string.Join("=", Array.ConvertAll(row.ItemArray, delegate(object value) { return value is DateTime ? ((DateTime)value).ToString("yyyy-MM-dd HH:mm") : Convert.ToString(value); })));
+			return string.Join(" ", rows.ToArray());
 		}
 
 		private static Control Find(Control parent, string name)

@@ -834,7 +834,7 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                         DataRow testDataRow = workingDataSet.Tables["TestData"].NewRow();
                         workingDataSet.Tables["TestData"].Rows.Add(testDataRow);
                         testDataRow["Channel"] = controllerTestDataRow["Channel"];
-                        testDataRow["AddedByObjectID"] = controllerTestDataRow["ControllerID"];
+                        testDataRow["AddedByObjectID"] = workingDataSet.Tables["Controller"].Rows[0]["ObjectID"];
                         foreach (DataColumn dc in rawDataSet.Tables[2].Columns)
                         {
                             switch (dc.ColumnName)
