@@ -266,11 +266,9 @@ namespace Torlelio.Seldatix.Forms {
 								//If the extension type is either .txz or .txd then its a historical data file.
 								case ".txz":
 								case ".txd":
-									// Imports without ever running the main form's message loop.
-									// The constructor still builds the explorer form and may open
-									// the AutoPoll Manager.
-									SeldatixForm seldatix = new SeldatixForm();
-									seldatix.ImportHistoricalDataFile(arg);
+									// Imports without a main window: no explorer, no AutoPoll
+									// Manager.
+									SeldatixForm.ImportHistoricalDataFile(arg);
 									break;
 								//If the .txb (Seldatix Binary File), open a binary view
 								case ".txb":
@@ -783,13 +781,14 @@ namespace Torlelio.Seldatix.Forms {
 		}
 
 		/// <summary>
-		/// A running AutoPoll Manager takes priority over the connected-controller prompt.
+		/// A running AutoPoll Manager takes priority over the connected-controller prompt. The
+		/// manager is asked only when it was opened (AutoPollIsRunning).
 		/// Answering No brings the manager forward and cancels the close. Answering Yes closes the
 		/// manager first.
 		/// </summary>
 		private void Seldatix_Closing(object sender, CancelEventArgs e)
 		{
-			if (Torlelio.Seldatix.AutoPolling.Forms.Manager.Instance.IsStarted) {
+			if (this.autoPollIsRunning && Torlelio.Seldatix.AutoPolling.Forms.Manager.Instance.IsStarted) {
 				DialogResult response = MessageBox.Show("Seldatix has detected that the AutoPoll Manager is running and/or open.\r\nIf you close Seldatix, AutoPoll will also be closed and will stop executing any schedules that may be in the que.\r\n\r\nAre you sure you want to close Seldatix?\r\nClick Yes to close Seldatix.\r\nClick No to keep Seldatix open and continue running the AutoPoll Manager.", "Closing Seldatix Confirmation", MessageBoxButtons.YesNo, MessageBoxIcon.Warning);
 				if (response != DialogResult.Yes) {
 					Torlelio.Seldatix.AutoPolling.Forms.Manager.Instance.Show();
@@ -988,7 +987,7 @@ namespace Torlelio.Seldatix.Forms {
 					//Check the connectivity
 					if (!(this.controller.Connected)) {
 						// result1 records Connect and then Logon. It stays false unless both
-						// succeed on this path.
+						// succeed on this path; an already connected controller counts as success.
 						if (result1 = this.controller.Connect()) {
 							if (result1 = this.controller.Logon(this.controller.Password)) {
 								if (this.controller != null) {
@@ -1011,6 +1010,7 @@ namespace Torlelio.Seldatix.Forms {
 							this.componentSetupForm.Show();
 						}
 					} else {
+						result1 = true;
 						this.liveViewForm.Start(this.controller, viewFilePath);
 						//Store the LastConnectedLiveViewPath in the database
 						database.UpdateLastConnectedLiveViewPath(this.controller.ControllerID, viewFilePath);
@@ -1068,8 +1068,10 @@ namespace Torlelio.Seldatix.Forms {
 						if (this.ppp != null) {
 							this.ppp.DeletePppConnection();
 						}
-						this.aegisBrowser.OnDisconnect -= new AegisBrowser.OnDisconnectHandler(aegisBrowser_OnDisconnect);
-						this.aegisBrowser.Close();
+						if (this.aegisBrowser != null) {
+							this.aegisBrowser.OnDisconnect -= new AegisBrowser.OnDisconnectHandler(aegisBrowser_OnDisconnect);
+							this.aegisBrowser.Close();
+						}
 					}
 				}
 			}
@@ -1296,13 +1298,13 @@ namespace Torlelio.Seldatix.Forms {
 		}
 
 		#region Import Historical Data File Methods
-		private void ImportHistoricalDataFile(string fileFullPath)
+		private static void ImportHistoricalDataFile(string fileFullPath)
 		{
 			try {
 				string operatingFilePath = fileFullPath;
 				// Any path containing ".txz", not only the extension, is treated as a zipped file.
 				if (operatingFilePath.IndexOf(".txz") >= 0) {
-					operatingFilePath = this.DecompressTxzFile(operatingFilePath);
+					operatingFilePath = SeldatixForm.DecompressTxzFile(operatingFilePath);
 					if (operatingFilePath == null) {
 						MessageBox.Show("An error occurred trying to unzip the .txz file.", "Decompress Historical Data File", MessageBoxButtons.OK, MessageBoxIcon.Error);
 						return;
@@ -1335,7 +1337,7 @@ namespace Torlelio.Seldatix.Forms {
 		/// GetTempFileName also creates the zero-length .tmp file itself. Returns null on any
 		/// failure.
 		/// </summary>
-		private string DecompressTxzFile(string filePath)
+		private static string DecompressTxzFile(string filePath)
 		{
 			try {
 				ICSharpCode.SharpZipLib.Zip.ZipInputStream s = new ICSharpCode.SharpZipLib.Zip.ZipInputStream(File.OpenRead(filePath));

@@ -7,9 +7,6 @@ using System.Threading;
 
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.AutoPolling.Schedules;
-using Torlelio.Seldatix.Miscellaneous;
-using Torlelio.Seldatix.Miscellaneous.Communication;
-using Torlelio.Seldatix.Miscellaneous.Controls;
 
 namespace Torlelio.Seldatix.AutoPolling.Forms
 {
@@ -1335,6 +1332,8 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
             // imageList16x16
             // 
             this.imageList16x16.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList16x16.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 5 blank images.
+            for (int i = 0; i < 5; i++) this.imageList16x16.Images.Add(new System.Drawing.Bitmap(16, 16));
             this.imageList16x16.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList16x16.Images.SetKeyName(0, "");
             this.imageList16x16.Images.SetKeyName(1, "");
@@ -1400,6 +1399,8 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
             // imageList32x32
             // 
             this.imageList32x32.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imageList32x32.ImageStream")));
+            // Placeholder art: the .resx holds no ImageStream, so the list gets 7 blank images.
+            for (int i = 0; i < 7; i++) this.imageList32x32.Images.Add(new System.Drawing.Bitmap(32, 32));
             this.imageList32x32.TransparentColor = System.Drawing.Color.Transparent;
             this.imageList32x32.Images.SetKeyName(0, "");
             this.imageList32x32.Images.SetKeyName(1, "");
@@ -2451,7 +2452,7 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
                 }
                 catch
                 {
-                    MessageBox.Show("Exception Caught in AutoPolling.Forms.Manager.autoPoll_ScheduleExecuted.\r\nResult Object Info:\r\nController Name:" +result.Schedule.ControllerName);
+                    MessageBox.Show("Exception Caught in AutoPolling.Forms.Manager.autoPoll_ScheduleExecuted.\r\nResult Object Info:\r\nController Name:" + (result != null && result.Schedule != null ? result.Schedule.ControllerName : ""));
                     ScheduleExecutedExceptionHandler safely = new ScheduleExecutedExceptionHandler(SyncWithMasterLists);
                     this.Invoke(safely);
                 }
@@ -2523,6 +2524,7 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
             for (int t = listViewQueue.SelectedItems.Count - 1; t >= 0; t--)
             {
                 AutoPolling.Schedules.Schedule schedule = (AutoPolling.Schedules.Schedule)listViewQueue.SelectedItems[t].Tag;
+                autoPoll.Queue.Remove(schedule);
                 RemoveFromQueue(schedule);                
             }
         }
@@ -2834,12 +2836,18 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
         }
 
         /// <summary>
-        /// Dispatches by the selected page's Name. Only the daily, monthly, weekly and minutely
-        /// tabs are handled here.
+        /// Dispatches by the selected page's Name.
         /// </summary>
         private void menuItemSchedProperties_Click(object sender, EventArgs e)
         {
-            if (this.tabControlSchedules.SelectedTab.Name == this.tabPageDaily.Name)
+            if (this.tabControlSchedules.SelectedTab.Name == this.tabPageHourly.Name)
+            {
+                foreach (ListViewItem item in listViewHourly.SelectedItems)
+                {
+                    this.OpenScheduleInfo((Torlelio.Seldatix.AutoPolling.Schedules.Schedule)item.Tag);
+                }
+            }
+            else if (this.tabControlSchedules.SelectedTab.Name == this.tabPageDaily.Name)
             {
                 foreach (ListViewItem item in listViewDaily.SelectedItems)
                 {
@@ -2918,12 +2926,13 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
         }
 
         /// <summary>
-        /// Adds the row to the queue view only, not to autoPoll's queue.
+        /// Adds the schedule to autoPoll's queue and its row to the queue view.
         /// </summary>
         private void menuItemResultsAddToQueue_Click(object sender, EventArgs e)
         {
             foreach (ListViewItem item in listViewResults.SelectedItems)
             {
+                autoPoll.AddScheduleToQueue(((Result)item.Tag).Schedule);
                 AddScheduleToQueue(((Result)item.Tag).Schedule);
             }
         }
@@ -2955,12 +2964,22 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
         }
 
         /// <summary>
-        /// Recolours matching rows in the daily, weekly, monthly, queue and results lists: black
-        /// when active, grey when not. When the schedule is active, each loop stops at its first
-        /// match; otherwise it greys every match.
+        /// Recolours matching rows in the schedule, queue and results lists: black when active,
+        /// grey when not. When the schedule is active, each loop stops at its first match;
+        /// otherwise it greys every match.
         /// </summary>
         private void ChangeForeColorOfListViewItem(Schedule schedule)
         {
+              foreach (ListView listView in new ListView[] { listViewHourly, listViewMinutely })
+              {
+                  foreach (ListViewItem listItem in listView.Items)
+                  {
+                      if (((Schedule)listItem.Tag).AutoPollID == schedule.AutoPollID)
+                      {
+                          listItem.ForeColor = schedule.Active ? Color.Black : Color.Gray;
+                      }
+                  }
+              }
 
               foreach (ListViewItem listItem in listViewDaily.Items)
                 {
@@ -3056,6 +3075,7 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
                 DialogResult result = MessageBox.Show("AutoPoll is about to exit.\r\n\r\nClick OK to stop and close the AutoPoll application.\r\nClick Cancel to keep AutoPoll open.", "AutoPoll", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation);
                 if (result == DialogResult.OK)
                 {
+                    this.Stop();
                     // Tells the main form that polling has ended and shows it again.
                     this.seldatixForm.AutoPollIsRunning = false;
                     this.seldatixForm.Show();
