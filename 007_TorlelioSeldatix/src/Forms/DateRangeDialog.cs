@@ -1,14 +1,11 @@
 using System;
-using System.Drawing;
-using System.ComponentModel;
 using System.Windows.Forms;
 
 namespace Torlelio.Seldatix.Forms
 {
 	/// <summary>
-	/// Asks for the first and last day of the history to download from the controller (Live View >
-	/// Download Data). Start and End are whole days; the controller's download takes in the whole
-	/// end day.
+	/// Asks for the span of the controller's I/O log to download: from the given start to now,
+	/// unless the user picks other dates. OK returns DialogResult.OK with Start and End set.
 	/// </summary>
 	public class DateRangeDialog : System.Windows.Forms.Form
 	{
@@ -19,30 +16,22 @@ namespace Torlelio.Seldatix.Forms
 		private System.Windows.Forms.Button buttonOK;
 		private System.Windows.Forms.Button buttonCancel;
 
-		/// <summary>
-		/// The range starts on the day of <paramref name="defaultStart"/> and ends today.
-		/// </summary>
 		public DateRangeDialog(DateTime defaultStart)
 		{
-			this.InitializeComponent();
-			this.dateTimePickerStart.Value = defaultStart.Date;
-			this.dateTimePickerEnd.Value = DateTime.Today;
+			InitializeComponent();
+
+			this.dateTimePickerStart.Value = defaultStart;
+			this.dateTimePickerEnd.Value = DateTime.Now;
 		}
 
 		public DateTime Start
 		{
-			get
-			{
-				return this.dateTimePickerStart.Value.Date;
-			}
+			get { return this.dateTimePickerStart.Value; }
 		}
 
 		public DateTime End
 		{
-			get
-			{
-				return this.dateTimePickerEnd.Value.Date;
-			}
+			get { return this.dateTimePickerEnd.Value; }
 		}
 
 		#region Windows Form Designer generated code
@@ -58,38 +47,40 @@ namespace Torlelio.Seldatix.Forms
 			// 
 			// labelStart
 			// 
-			this.labelStart.Location = new System.Drawing.Point(12, 16);
+			this.labelStart.Location = new System.Drawing.Point(12, 15);
 			this.labelStart.Name = "labelStart";
-			this.labelStart.Size = new System.Drawing.Size(60, 16);
+			this.labelStart.Size = new System.Drawing.Size(40, 20);
 			this.labelStart.Text = "From:";
 			// 
 			// dateTimePickerStart
 			// 
-			this.dateTimePickerStart.Format = System.Windows.Forms.DateTimePickerFormat.Short;
-			this.dateTimePickerStart.Location = new System.Drawing.Point(76, 12);
+			this.dateTimePickerStart.CustomFormat = "MMMM d, yyyy h:mm tt";
+			this.dateTimePickerStart.Format = System.Windows.Forms.DateTimePickerFormat.Custom;
+			this.dateTimePickerStart.Location = new System.Drawing.Point(60, 12);
 			this.dateTimePickerStart.Name = "dateTimePickerStart";
-			this.dateTimePickerStart.Size = new System.Drawing.Size(120, 20);
+			this.dateTimePickerStart.Size = new System.Drawing.Size(200, 20);
 			this.dateTimePickerStart.TabIndex = 0;
 			// 
 			// labelEnd
 			// 
-			this.labelEnd.Location = new System.Drawing.Point(12, 44);
+			this.labelEnd.Location = new System.Drawing.Point(12, 45);
 			this.labelEnd.Name = "labelEnd";
-			this.labelEnd.Size = new System.Drawing.Size(60, 16);
+			this.labelEnd.Size = new System.Drawing.Size(40, 20);
 			this.labelEnd.Text = "To:";
 			// 
 			// dateTimePickerEnd
 			// 
-			this.dateTimePickerEnd.Format = System.Windows.Forms.DateTimePickerFormat.Short;
-			this.dateTimePickerEnd.Location = new System.Drawing.Point(76, 40);
+			this.dateTimePickerEnd.CustomFormat = "MMMM d, yyyy h:mm tt";
+			this.dateTimePickerEnd.Format = System.Windows.Forms.DateTimePickerFormat.Custom;
+			this.dateTimePickerEnd.Location = new System.Drawing.Point(60, 42);
 			this.dateTimePickerEnd.Name = "dateTimePickerEnd";
-			this.dateTimePickerEnd.Size = new System.Drawing.Size(120, 20);
+			this.dateTimePickerEnd.Size = new System.Drawing.Size(200, 20);
 			this.dateTimePickerEnd.TabIndex = 1;
 			// 
 			// buttonOK
 			// 
 			this.buttonOK.DialogResult = System.Windows.Forms.DialogResult.OK;
-			this.buttonOK.Location = new System.Drawing.Point(40, 76);
+			this.buttonOK.Location = new System.Drawing.Point(104, 76);
 			this.buttonOK.Name = "buttonOK";
 			this.buttonOK.Size = new System.Drawing.Size(75, 23);
 			this.buttonOK.TabIndex = 2;
@@ -98,7 +89,7 @@ namespace Torlelio.Seldatix.Forms
 			// buttonCancel
 			// 
 			this.buttonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel;
-			this.buttonCancel.Location = new System.Drawing.Point(121, 76);
+			this.buttonCancel.Location = new System.Drawing.Point(185, 76);
 			this.buttonCancel.Name = "buttonCancel";
 			this.buttonCancel.Size = new System.Drawing.Size(75, 23);
 			this.buttonCancel.TabIndex = 3;
@@ -108,7 +99,7 @@ namespace Torlelio.Seldatix.Forms
 			// 
 			this.AcceptButton = this.buttonOK;
 			this.CancelButton = this.buttonCancel;
-			this.ClientSize = new System.Drawing.Size(212, 111);
+			this.ClientSize = new System.Drawing.Size(272, 111);
 			this.Controls.Add(this.labelStart);
 			this.Controls.Add(this.dateTimePickerStart);
 			this.Controls.Add(this.labelEnd);
@@ -121,7 +112,7 @@ namespace Torlelio.Seldatix.Forms
 			this.Name = "DateRangeDialog";
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
-			this.Text = "Download Data";
+			this.Text = "Download I/O Log";
 			this.ResumeLayout(false);
 		}
 		#endregion
