@@ -7,12 +7,10 @@ using System.Net.NetworkInformation;
 using System.Reflection;
 
 using GarlaTro;
-using dbWrapperBase;
 using Torlelio;
 
 using Torlelio.Seldatix;
 using Torlelio.Seldatix.Controller;
-using Torlelio.Seldatix.Modem;
 using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.Forms
@@ -309,6 +307,9 @@ namespace Torlelio.Seldatix.Forms
 			{
 				if( components != null )
 					components.Dispose();
+				// CommitChanges subscribes to the controller, which outlives this form.
+				if( controller != null )
+					controller.OnSystemPropertyChange -= new Torlelio.Seldatix.Controller.MultiflexSeriesController.SystemPropertyChangeHandler(controller_OnSystemPropertyChange);
 			}
 			// Called last, so the base form still disposes its child controls and window handle
 			// after the container's components are released.
