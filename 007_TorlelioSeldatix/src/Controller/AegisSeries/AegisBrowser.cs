@@ -11,7 +11,6 @@ using System.Text.RegularExpressions;
 using Torlelio.Seldatix.Controller.AegisSeries.Communications;
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.Controller.AegisSeries;
-using Torlelio.Seldatix.Controller.AegisSeries.Communications.Requests;
 using Torlelio.Seldatix.Database;
 
 namespace Torlelio.Seldatix.Controller.AegisSeries
@@ -27,7 +26,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
         public delegate void ConnectionErrorHandler(object sender, EventArgs e);
         public event ConnectionErrorHandler OnConnectionError;
 
-        private Uri aegisUri = new Uri("http://10.10.6.106:80");
+        private Uri aegisUri = new Uri("http://" + System.Configuration.ConfigurationManager.AppSettings["AegisAddress"] + ":80");
         private string serialNumber = String.Empty;
         private Http http;
         private BackgroundWorker downloadDataThread;
@@ -91,6 +90,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             {
                 wbAegis.DocumentCompleted += new WebBrowserDocumentCompletedEventHandler(wbAegis_DocumentCompleted);
                 wbAegis.Url = result;
+                this.aegisUri = result;
                 this.password = password;
             }
             else
@@ -161,7 +161,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
 
                     try
                     {
-                        url = wbAegis.Url.AbsoluteUri.ToString().Replace(wbAegis.Url.PathAndQuery, @"/");
+                        url = aegisUri.AbsoluteUri.ToString().Replace(aegisUri.PathAndQuery, @"/");
                         http = new Http();
                         url += @"taco.cgi?F0=AH&F4=1";
                         http.UrlRequest(url);
@@ -226,7 +226,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             string url = string.Empty;
             try
             {
-                string controllerIp = wbAegis.Url.AbsoluteUri.ToString().Replace(wbAegis.Url.PathAndQuery, @"/");
+                string controllerIp = aegisUri.AbsoluteUri.ToString().Replace(aegisUri.PathAndQuery, @"/");
                 http = new Http();
                 url = controllerIp + @"taco.cgi?F0=CL&F1=" + password + @"&F2=" + ioLocation.ToUpper() + @"&F4=600";
                 historicalData = http.UrlRequest(url);
@@ -455,7 +455,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
             this.wbAegis.Name = "wbAegis";
             this.wbAegis.Size = new System.Drawing.Size(993, 760);
             this.wbAegis.TabIndex = 5;
-            this.wbAegis.Url = new System.Uri("http://10.10.6.106", System.UriKind.Absolute);
+            this.wbAegis.Url = new System.Uri("http://" + System.Configuration.ConfigurationManager.AppSettings["AegisAddress"], System.UriKind.Absolute);
             // 
             // statusStrip1
             // 
