@@ -9,6 +9,7 @@ using System.Windows.Forms;
 using Northwoods.Go;
 
 using Torlelio.Seldatix.GoDiagram.LiveView;
+using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.GoDiagram
 {

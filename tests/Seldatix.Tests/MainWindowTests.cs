@@ -1,0 +1,165 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using dbWrapper;
+using MultiflexSimulator;
+using Seldatix.TestSupport;
+using Torlelio.Seldatix;
+using Torlelio.Seldatix.AutoPolling.Forms;
+using Torlelio.Seldatix.Forms;
+using Xunit;
+
+namespace Seldatix.Tests
+{
+	/// <summary>
+	/// The main window (007 Forms/SeldatixForm) and the AutoPoll Manager (AutoPolling/Forms), as the
+	/// program starts them.
+	/// </summary>
+	public class MainWindowTests : IDisposable
+	{
+		// Where the program looks for it (under the test runner BaseDirectory has no final separator).
+		private readonly string configIni = AppDomain.CurrentDomain.BaseDirectory + "config.ini";
+
+		public MainWindowTests()
+		{
+			TestDatabase.Create();
+		}
+
+		public void Dispose()
+		{
+			File.Delete(this.configIni);
+			Manager manager = (Manager)typeof(Manager).GetField("instance", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+			if (manager != null && !manager.IsDisposed)
+			{
+				Call(manager, "Stop");
+				manager.Dispose();
+			}
+			Modal.YesNoAnswer = DialogResult.Yes;
+		}
+
+		private static T Field<T>(object owner, string name)
+		{
+			return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+		}
+
+		private static void Call(object owner, string name, params object[] args)
+		{
+			owner.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(owner, args);
+		}
+
+		private static bool WaitFor(Func<bool> condition, int milliseconds)
+		{
+			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
+			while (!condition())
+			{
+				if (DateTime.Now > end) return false;
+				Application.DoEvents();
+				Thread.Sleep(20);
+			}
+			return true;
+		}
+
+		[Fact]
+		public void MainWindowStartsWithItsExplorer()
+		{
+			SeldatixForm form = null;
+			List<string> boxes = Modal.Run(delegate
+			{
+				form = new SeldatixForm();
+				form.Show();
+				Application.DoEvents();
+			});
+			Assert.Empty(boxes);
+			Assert.True(form.IsMdiContainer);
+			Form explorer = Array.Find(form.MdiChildren, child => child is frmComponentSetup);
+			Assert.NotNull(explorer);
+			Assert.True(explorer.Visible);
+			Assert.Contains(form.MdiChildren, child => child is LiveViewForm && !child.Visible);
+			form.Dispose();
+		}
+
+		[Fact]
+		public void ConfigIniOpensAndStartsTheManagerAndExitAsksWhileItRuns()
+		{
+			File.WriteAllText(this.configIni, "AutoPoll-Open=True\r\nautopoll-start=true\r\n");
+			SeldatixForm form = null;
+			Modal.Run(delegate
+			{
+				form = new SeldatixForm();
+				form.Show();
+				Application.DoEvents();
+			});
+			Assert.True(Manager.Instance.Visible);
+			Assert.True(Manager.Instance.IsStarted);
+			Assert.True(form.AutoPollIsRunning);
+
+			// Exit while AutoPoll runs: No keeps Seldatix open and brings the manager forward.
+			Modal.YesNoAnswer = DialogResult.No;
+			List<string> boxes = Modal.Run(delegate { form.Close(); Application.DoEvents(); });
+			Assert.Contains(boxes, box => box.StartsWith("Closing Seldatix Confirmation"));
+			Assert.False(form.IsDisposed);
+			Assert.True(Manager.Instance.IsStarted);
+			form.Dispose();
+		}
+
+		[Fact]
+		public void ManagerListsTheSchedulesAndRunNowExecutesOne()
+		{
+			Simulator simulator = new Simulator("secret");
+			simulator.Start(0, -1);
+			try
+			{
+				// A minutely alarm poll of a Multiflex over TCP/IP, first due a few minutes from now.
+				DataAccessOleDbStyle db = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
+				db.NewConnection();
+				db.ExecuteNonQuery("INSERT INTO tblSystem (sSystemName, bActive, bDeleted) VALUES ('Plant', yes, no)");
+				db.ExecuteNonQuery("INSERT INTO tblController (lSystemID, lControllerTypeID, sControllerName, bActive, bDeleted, lDefaultConnectMethodID, sIPAddress, sIPPort, lModemComPort, sPhoneNumber) VALUES (1, 4, 'Tower 1', yes, no, 2, '127.0.0.1', '" + simulator.TelnetPort + "', 1, '')");
+				db.ExecuteNonQuery("INSERT INTO tblAutoPoll (lControllerID, sPassword, dtStartDate, lRecurTypeID, bActive) VALUES (1, 'secret', #" + DateTime.Now.AddMinutes(3).ToString("MM/dd/yyyy HH:mm:ss") + "#, 6, yes)");
+				db.ExecuteNonQuery("INSERT INTO tblAutoPoll_Minutely (lAutoPollID, lEveryXMinutes) VALUES (1, 15)");
+				db.CloseConnection();
+
+				Manager manager = null;
+				Modal.Run(delegate { manager = Manager.Instance; manager.Show(); Application.DoEvents(); });
+				ListView minutely = Field<ListView>(manager, "listViewMinutely");
+				Assert.Single(minutely.Items);
+				Assert.Equal("Plant", minutely.Items[0].Text);
+				Assert.Equal("Tower 1", minutely.Items[0].SubItems[1].Text);
+				ListView queue = Field<ListView>(manager, "listViewQueue");
+				Assert.Single(queue.Items);
+				ListView results = Field<ListView>(manager, "listViewResults");
+				Assert.Empty(results.Items);
+
+				List<string> boxes = Modal.Run(delegate
+				{
+					manager.ExecuteAutoPollSchedules();
+					queue.Items[0].Selected = true;
+					Call(manager, "menuItemRunNow_Click", null, EventArgs.Empty);
+					Assert.True(WaitFor(() => results.Items.Count > 0, 20000));
+				});
+				Assert.Empty(boxes);
+				Assert.Equal("Tower 1", results.Items[0].SubItems[1].Text);
+				// Connect, Logon and Get Alarms succeeded.
+				Assert.Equal("Success", results.Items[0].SubItems[2].Text);
+				Assert.Equal("Success", results.Items[0].SubItems[3].Text);
+				Assert.Equal("Success", results.Items[0].SubItems[4].Text);
+				db.NewConnection();
+				DataSet ds = db.QueryWithDataset("SELECT dtLastRuntime FROM tblAutoPoll WHERE lAutoPollID = 1", "run");
+				db.CloseConnection();
+				Assert.NotEqual(DBNull.Value, ds.Tables[0].Rows[0]["dtLastRuntime"]);
+
+				// Closing the manager (answered OK) stops AutoPoll.
+				boxes = Modal.Run(delegate { manager.Close(); Application.DoEvents(); });
+				Assert.Single(boxes);
+				Assert.False(manager.IsStarted);
+			}
+			finally
+			{
+				simulator.Stop();
+			}
+		}
+	}
+}
