@@ -143,7 +143,92 @@ Public Class ReportTests
         Assert.Equal("Fri Mar 1, 2024 || 12:00 AM || 7", chart.PeAnnotation.Table.Text(1, 0))
     End Sub
 
+    <Fact>
+    Public Sub EditedPageIsSavedOverItsStoredPage()
+        Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
+        Dim viewer = OpenViewer()
+        Save(viewer, "Tower day")
+        Dim seen = Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsEditPage").PerformClick(),
+                             Sub(form)
+                                 Member(Of TextBox)(form, "txtMainTitle").Text = "Tower pH, edited"
+                                 Click(form, "btnOK")
+                             End Sub)
+        Save(viewer, "Tower day")
+
+        Assert.Equal({"Tower pH, edited"}, Query("SELECT sMainTitle FROM tblReport").Rows.Cast(Of DataRow)().Select(Function(row) row(0).ToString()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DeletedPagesLeaveTheViewerAndTheSavedReport()
+        Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
+        Dim viewer = OpenViewer()
+        Dim tabs = Member(Of TabControl)(viewer, "tcReportPages")
+        For i As Integer = 1 To 2
+            Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
+                      Sub(form)
+                          FillSetup(form, "Bleed [A]", Day1, Day1.AddHours(11))
+                          Click(form, "btnOK")
+                      End Sub)
+        Next
+        Save(viewer, "Tower day")
+
+        ' Page 3 is stored, then a new page 4 is not: both go.
+        Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
+                  Sub(form)
+                      FillSetup(form, "Bleed [A]", Day1, Day1.AddHours(11))
+                      Click(form, "btnOK")
+                  End Sub)
+        For Each page As Integer In {2, 2}
+            tabs.SelectedIndex = page
+            Assert.Equal({"Confirm Delete: Are you sure you want to delete this report page?"}, Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsDeletePage").PerformClick()).ToArray())
+        Next
+
+        Assert.Equal({"Page 1", "Page 2"}, tabs.TabPages.Cast(Of TabPage)().Select(Function(tab) tab.Text).ToArray())
+        Assert.Equal(2, Query("SELECT lReportID FROM tblReport").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DeletedReportLeavesTheListWithItsPages()
+        Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
+        Save(OpenViewer(), "Tower day")
+        OpenViewer().Close()
+        Dim open As New OpenReportTemplate()
+        open.Show()
+        Dim reports = Member(Of ListView)(open, "lsvReports")
+        reports.Items(0).Selected = True
+
+        Assert.Equal({"Confirm Delete: Are you sure you want to delete the report ""Tower day"" and all its pages?"}, Modal.Run(Sub() Click(open, "btnDelete")).ToArray())
+        Assert.Empty(reports.Items)
+        Assert.Equal(0, Query("SELECT lReportID FROM tblReport").Rows.Count)
+        Assert.Equal(0, Query("SELECT lReportTestID FROM tblReportTest").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesThePagesData()
+        Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
+        Dim file As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "seldatix-page.csv")
+        System.IO.File.Delete(file)
+        Dim seen = Modal.Run(Sub() Member(Of MenuItem)(OpenViewer(), "mnuExportReportData").PerformClick(),
+                             Sub(form)
+                                 Controls(Of TextBox)(form).Single().Text = file
+                                 Controls(Of Button)(form).Single(Function(b) b.Text = "Export").PerformClick()
+                             End Sub)
+
+        Assert.Equal({"Export"}, seen.ToArray())
+        Dim expected = {"Subset,Date,Value"}.Concat(Enumerable.Range(0, 12).Select(Function(i) """[1] North.Tower.pH""," & Day1.AddHours(2 * i).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "," & CSng(7 + i / 10).ToString(CultureInfo.InvariantCulture)))
+        Assert.Equal(expected.ToArray(), System.IO.File.ReadAllLines(file))
+    End Sub
+
 #Region " Helpers "
+    ''' <summary>File > Save Report, named.</summary>
+    Private Shared Sub Save(viewer As ReportViewer, name As String)
+        Modal.Run(Sub() Member(Of MenuItem)(viewer, "mnuSave").PerformClick(),
+                  Sub(form)
+                      Member(Of TextBox)(form, "txtReportName").Text = name
+                      Click(form, "btnSave")
+                  End Sub)
+    End Sub
+
     Private Shared Sub Execute(ParamArray sql() As String)
         Dim db As New DataAccessOleDbStyle
         db.Verbose = False
