@@ -239,6 +239,12 @@ namespace Gigasoft.ProEssentials
 			return e.NumberString;
 		}
 
+		/// <summary>Text is not clipped to its layout box (a printer's Graphics places it lower than a screen's).</summary>
+		private static StringFormat NoClip()
+		{
+			return new StringFormat(StringFormatFlags.NoClip);
+		}
+
 		private static Color Opaque(Color color)
 		{
 			return Color.FromArgb(255, color);
@@ -285,7 +291,7 @@ namespace Gigasoft.ProEssentials
 			using (Font subFont = new Font(this.Font.FontFamily, 9f))
 			using (Font numberFont = new Font(this.Font.FontFamily, 7.5f))
 			{
-				StringFormat center = new StringFormat();
+				StringFormat center = NoClip();
 				center.Alignment = StringAlignment.Center;
 				float top = bounds.Top + 4;
 				if (this.peString.MainTitle.Length > 0)
@@ -457,7 +463,7 @@ namespace Gigasoft.ProEssentials
 
 		private void DrawYNumbers(Graphics g, List<List<int>> bands, List<int> axisOfSubset, Font font, int axisWidth)
 		{
-			StringFormat rightAlign = new StringFormat();
+			StringFormat rightAlign = NoClip();
 			rightAlign.Alignment = StringAlignment.Far;
 			rightAlign.LineAlignment = StringAlignment.Center;
 			int saved = this.peGrid.WorkingAxis;
@@ -492,7 +498,7 @@ namespace Gigasoft.ProEssentials
 							GraphicsState gs = g.Save();
 							g.TranslateTransform(columnRight - axisWidth + 2, r.Top + r.Height / 2f);
 							g.RotateTransform(-90);
-							StringFormat center = new StringFormat();
+							StringFormat center = NoClip();
 							center.Alignment = StringAlignment.Center;
 							g.DrawString(label, font, brush, new RectangleF(-r.Height / 2f, 0, r.Height, font.Height), center);
 							g.Restore(gs);
@@ -508,7 +514,7 @@ namespace Gigasoft.ProEssentials
 			List<double> ticks;
 			string format;
 			this.XTicks(out ticks, out format);
-			StringFormat center = new StringFormat();
+			StringFormat center = NoClip();
 			center.Alignment = StringAlignment.Center;
 			foreach (double v in ticks)
 			{
@@ -592,14 +598,12 @@ namespace Gigasoft.ProEssentials
 					using (SolidBrush back = new SolidBrush(Opaque(table.BackColor)))
 						g.FillRectangle(back, box);
 					g.DrawRectangle(Pens.Black, box.X, box.Y, box.Width, box.Height);
-					Region clip = g.Clip;
-					g.SetClip(box);
 					for (int r = 0; r < table.Rows; r++)
 					{
 						float x = box.X + 3;
 						for (int c = 0; c < table.Columns; c++)
 						{
-							StringFormat format = new StringFormat();
+							StringFormat format = NoClip();
 							TAJustification j = table.Justification[r, c];
 							format.Alignment = j == TAJustification.Right ? StringAlignment.Far : j == TAJustification.Center ? StringAlignment.Center : StringAlignment.Near;
 							using (SolidBrush brush = new SolidBrush(Opaque(table.Color[r, c])))
@@ -607,7 +611,6 @@ namespace Gigasoft.ProEssentials
 							x += widths[c];
 						}
 					}
-					g.Clip = clip;
 				}
 			}
 			this.state.Set("Table.Working", saved);
@@ -856,7 +859,17 @@ namespace Gigasoft.ProEssentials
 					Rectangle area = e.MarginBounds;
 					area.Width = area.Width * widthPercent / 100;
 					area.Height = area.Height * heightPercent / 100;
-					this.owner.Render(e.Graphics, area);
+					// Drawn as a picture at twice the page's units (1/100 inch): Mono places a
+					// printer's text apart from its lines.
+					using (Bitmap image = new Bitmap(Math.Max(1, area.Width * 2), Math.Max(1, area.Height * 2)))
+					{
+						using (Graphics g = Graphics.FromImage(image))
+						{
+							g.ScaleTransform(2f, 2f);
+							this.owner.Render(g, new Rectangle(0, 0, area.Width, area.Height));
+						}
+						e.Graphics.DrawImage(image, area);
+					}
 					e.HasMorePages = false;
 				};
 				if (showDialog)
