@@ -23,7 +23,7 @@ Public Class HowToReadGraph
         Me.lblHelp.Name = "lblHelp"
         Me.lblHelp.Size = New System.Drawing.Size(396, 200)
         Me.lblHelp.Text = "Relays and contacts are logged as the time they were on (closed) during each log interval." & ControlChars.NewLine & ControlChars.NewLine & _
-            "The graph shows that time in minutes (the ""min"" axis): a point at 15 means the relay or contact was on for 15 minutes of the interval that ends at that point's date and time. " & _
+            "The graph shows that time in minutes (the ""min"" axis): a point at 15 means the relay or contact was on for 15 minutes in that log interval. " & _
             "The line is stepped: each value is held until the next reading." & ControlChars.NewLine & ControlChars.NewLine & _
             "A value of 0 is shown as OFF: the relay or contact was not on at all in that interval. " & _
             "The summary above each graph gives the minimum, maximum and average minutes per interval, and the total minutes on over the whole date span."
