@@ -67,12 +67,13 @@ namespace Seldatix.Tests
 
 		/// <summary>
 		/// An active schedule of the controller (recurrence 1 hourly .. 6 minutely) and its row in
-		/// the recurrence table; history range 3 (midnight to now). Returns the AutoPollID.
+		/// the recurrence table; history range 3 (midnight to now) unless another is given.
+		/// Returns the AutoPollID.
 		/// </summary>
-		private static int AddSchedule(int controllerID, int recurTypeID, DateTime start, string lastRun, string recurrenceInsert)
+		private static int AddSchedule(int controllerID, int recurTypeID, DateTime start, string lastRun, string recurrenceInsert, int historyRange = 3)
 		{
 			Execute("INSERT INTO tblAutoPoll (lControllerID, dtStartDate, dtLastRuntime, bActive, lRecurTypeID, bGetDataHistory, bGetActiveAlarms, lDataHistoryRangeID, bPollForNewAlarms, sPassword)"
-				+ " VALUES (" + controllerID + ", " + Jet(start) + ", " + lastRun + ", True, " + recurTypeID + ", " + (recurTypeID != 6) + ", " + (recurTypeID == 6) + ", 3, False, '1234')");
+				+ " VALUES (" + controllerID + ", " + Jet(start) + ", " + lastRun + ", True, " + recurTypeID + ", " + (recurTypeID != 6) + ", " + (recurTypeID == 6) + ", " + historyRange + ", False, '1234')");
 			int autoPollID = LastID("tblAutoPoll", "lAutoPollID");
 			Execute(string.Format(recurrenceInsert, autoPollID));
 			return autoPollID;
@@ -264,12 +265,13 @@ namespace Seldatix.Tests
 		[Fact]
 		public void DailySchedulePollsTheMultiflexSimulatorOverTelnetAndImportsItsHistory()
 		{
+			// the simulator has logged its inputs since a day ago: the last seven days hold them
 			MultiflexSimulator.Simulator simulator = new MultiflexSimulator.Simulator("1234");
 			simulator.Start(0, -1);
 			try
 			{
 				int controllerID = AddController(4, 2, simulator.TelnetPort);
-				int autoPollID = AddSchedule(controllerID, 2, DateTime.Now.Date.AddDays(-3), "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)");
+				int autoPollID = AddSchedule(controllerID, 2, DateTime.Now.Date.AddDays(-3), "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)", 4);
 
 				Result result = null;
 				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
@@ -296,7 +298,7 @@ namespace Seldatix.Tests
 			{
 				int controllerID = AddController(4, 1, 23);
 				// every day of the week, never run: due at once
-				AddSchedule(controllerID, 3, DateTime.Now.Date.AddDays(-7), "NULL", "INSERT INTO tblAutoPoll_Weekly (lAutoPollID, lEveryXWeeks, bRunOnSun, bRunOnMon, bRunOnTue, bRunOnWed, bRunOnThu, bRunOnFri, bRunOnSat) VALUES ({0}, 1, True, True, True, True, True, True, True)");
+				AddSchedule(controllerID, 3, DateTime.Now.Date.AddDays(-7), "NULL", "INSERT INTO tblAutoPoll_Weekly (lAutoPollID, lEveryXWeeks, bRunOnSun, bRunOnMon, bRunOnTue, bRunOnWed, bRunOnThu, bRunOnFri, bRunOnSat) VALUES ({0}, 1, True, True, True, True, True, True, True)", 4);
 
 				Result result = null;
 				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
