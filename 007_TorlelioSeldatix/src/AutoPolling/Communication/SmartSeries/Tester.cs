@@ -214,12 +214,12 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
             if (rbtMultiflex.Checked)
             {
                 txtTelnetPort.Text = "23";
-                txtIpAddress.Text = "10.10.7.106";
+                txtIpAddress.Text = System.Configuration.ConfigurationManager.AppSettings["TesterMultiflexAddress"];
             }
             else
             {
                 txtTelnetPort.Text = "3001";
-                txtIpAddress.Text = "10.10.7.108";
+                txtIpAddress.Text = System.Configuration.ConfigurationManager.AppSettings["TesterSmartSeriesAddress"];
             }
         }
         private void btnDisconnect_Click(object sender, EventArgs e)
@@ -368,7 +368,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
             this.txtIpAddress.Name = "txtIpAddress";
             this.txtIpAddress.Size = new Size(100, 20);
             this.txtIpAddress.TabIndex = 3;
-            this.txtIpAddress.Text = "10.10.7.108";
+            this.txtIpAddress.Text = System.Configuration.ConfigurationManager.AppSettings["TesterSmartSeriesAddress"];
             // 
             // txtTelnetPort
             // 
