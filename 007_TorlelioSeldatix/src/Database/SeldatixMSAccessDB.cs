@@ -75,6 +75,7 @@ namespace Torlelio.Seldatix.Database
 				// A null path is stored as database NULL.
 				command.Parameters.AddWithValue("@path",path==null?(object)DBNull.Value:path);
 				command.Parameters.AddWithValue("@controllerID",controllerID);
+				this.oleDbConnection.ConnectionString=this.ConnectionString;
 				if(this.oleDbConnection.State!=ConnectionState.Open)
 					this.oleDbConnection.Open();
 				command.ExecuteNonQuery();
