@@ -1,0 +1,133 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Windows.Forms;
+using Seldatix.TestSupport;
+using Xunit;
+
+namespace Seldatix.Tests
+{
+	/// <summary>Historical data: import, export to Track3, database copy and replace.</summary>
+	public class HistoricalDataTests
+	{
+		[Fact]
+		public void ExportDataWritesTheControllersReadingsOnly()
+		{
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('North, Plant', 1)",
+				"INSERT INTO tblController (lSystemID, sControllerName, bActive) VALUES (1, 'Tower 1', 1)",
+				"INSERT INTO tblController (lSystemID, sControllerName, bActive) VALUES (1, 'Tower 2', 1)",
+				"INSERT INTO tblTest (lControllerID, sTestName, sChannel, sUOM, bActive, bDeleted) VALUES (1, 'pH Average', 'B', 'pH', 1, 0)",
+				"INSERT INTO tblTest (lControllerID, sTestName, sChannel, sUOM, bActive, bDeleted) VALUES (1, 'Old', 'C', 'gal', 0, 1)",
+				"INSERT INTO tblTest (lControllerID, sTestName, sChannel, sUOM, bActive, bDeleted) VALUES (2, 'pH Average', 'B', 'pH', 1, 0)",
+				"INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (1, 7.25, '2024-03-05 14:15:00')",
+				"INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (1, 7.5, '2024-03-05 14:00:00')",
+				"INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (2, 99, '2024-03-05 14:00:00')",
+				"INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (3, 8, '2024-03-05 14:00:00')");
+			string file = Path.Combine(Path.GetTempPath(), "seldatix-export-test.csv");
+			File.Delete(file);
+
+			Form form = new Torlelio.Seldatix.Forms.Export.ExportData(1);
+			form.Show();
+			Assert.Equal("Controller: North, Plant\\Tower 1", Find(form, "labelController").Text);
+			Find(form, "textBoxFilePath").Text = file;
+			List<string> seen = Modal.Run(delegate { ((Button)Find(form, "buttonExport")).PerformClick(); });
+			form.Close();
+
+			Assert.Equal(new string[] { "Export Data: 2 readings have been exported to " + file }, seen.ToArray());
+			Assert.Equal(new string[] {
+				"System,Controller,Test,Channel,Unit,Date,Value",
+				"\"North, Plant\",Tower 1,pH Average,B,pH,2024-03-05 14:00:00,7.5",
+				"\"North, Plant\",Tower 1,pH Average,B,pH,2024-03-05 14:15:00,7.25" }, File.ReadAllLines(file));
+		}
+
+		[Fact]
+		public void ExportingTheDatabaseSavesACopy()
+		{
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Exported', 1)");
+			string copy = Path.Combine(Path.GetTempPath(), "seldatix-export-copy.mdb");
+			File.Delete(copy);
+
+			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
+			form.Show();
+			Find(form, "textBoxFilePath").Text = copy;
+			List<string> seen = Modal.Run(delegate { ((Button)Find(form, "buttonCreate")).PerformClick(); });
+			form.Close();
+
+			Assert.Equal(new string[] { "Database Copy: You have successfully saved a copy of the Seldatix database at " + copy }, seen.ToArray());
+			Assert.Equal(File.ReadAllBytes(TestDatabase.DefaultPath), File.ReadAllBytes(copy));
+		}
+
+		[Fact]
+		public void ReplacingTheDatabaseFromAVersion1CopyEndsAtVersion36()
+		{
+			string copy = Path.Combine(Path.GetTempPath(), "seldatix-v1-copy.mdb");
+			File.Copy(TestDatabase.CreateFrom("tests/Seldatix.VbTests/Data/schema_base_v1.sql"), copy, true);
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Working', 1)");
+			string backup = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Seldatix Database Backup"), "seldatix.mdb");
+			File.Delete(backup);
+
+			// DBUpdater.exe is started from the current folder, as beside the installed program.
+			string directory = Environment.CurrentDirectory;
+			Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
+			List<string> seen;
+			try
+			{
+				form.Show();
+				Find(form, "txtSourceDatabasePath").Text = copy;
+				seen = Modal.Run(delegate { ((Button)Find(form, "btnReplaceDatabase")).PerformClick(); });
+			}
+			finally
+			{
+				Environment.CurrentDirectory = directory;
+				form.Close();
+			}
+			Assert.Equal(3, seen.Count);
+			Assert.StartsWith("Replace Seldatix Database: You have successfully replaced", seen[0]);
+			Assert.StartsWith("Run DBUpdater.exe: Seldatix needs to update", seen[1]);
+			// The working database was moved to the backup folder.
+			Assert.True(File.Exists(backup));
+
+			// DBUpdater runs in its own process; its one error box (version 10 adds a column twice) is answered like a user would.
+			DateTime end = DateTime.Now.AddSeconds(120);
+			int version = 0;
+			while (version < 36 && DateTime.Now < end)
+			{
+				System.Threading.Thread.Sleep(500);
+				System.Diagnostics.Process.Start("xdotool", "search --name \"^DBWrapper\" key --window %@ Return").WaitForExit();
+				DataTable versions = Query("SELECT MAX(lDBVersionNumber) AS v FROM tblDatabaseVersion");
+				if (versions != null && versions.Rows[0]["v"] != DBNull.Value)
+					version = Convert.ToInt32(versions.Rows[0]["v"]);
+			}
+			Assert.Equal(36, version);
+			Assert.Empty(Query("SELECT lSystemID FROM tblSystem WHERE sSystemName = 'Working'").Rows);
+		}
+
+		private static Control Find(Control parent, string name)
+		{
+			return parent.Controls.Find(name, true)[0];
+		}
+
+		private static void Execute(params string[] statements)
+		{
+			dbWrapper.DataAccessOleDbStyle db = new dbWrapper.DataAccessOleDbStyle();
+			db.NewConnection();
+			foreach (string sql in statements)
+				Assert.True(db.ExecuteNonQuery(sql), sql);
+			db.CloseConnection();
+		}
+
+		private static DataTable Query(string sql)
+		{
+			dbWrapper.DataAccessOleDbStyle db = new dbWrapper.DataAccessOleDbStyle();
+			db.NewConnection();
+			DataSet ds = db.QueryWithDataset(sql, "t");
+			db.CloseConnection();
+			return ds.Tables["t"];
+		}
+	}
+}
