@@ -363,7 +363,7 @@ namespace Gigasoft.ProEssentials
 		{
 			List<double> ticks = new List<double>();
 			double min = this.axisMin[axis], max = this.axisMax[axis];
-			double step = NiceStep(max - min, Math.Max(2, Math.Min(8, this.axisRects[axis].Height / 28)));
+			double step = NiceStep(max - min, Math.Max(4, Math.Min(8, this.axisRects[axis].Height / 28)));
 			for (double v = Math.Ceiling(min / step) * step; v <= max + step * 1e-9 && ticks.Count < 50; v += step)
 				ticks.Add(Math.Abs(v) < step * 1e-9 ? 0 : v);
 			return ticks;
