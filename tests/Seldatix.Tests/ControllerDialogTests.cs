@@ -222,7 +222,7 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
-		public void ContactProperties_Apply_SendsNameAndAlarms()
+		public void ContactProperties_Apply_SendsNameLogPeriodAndAlarms()
 		{
 			this.Connect();
 			ContactPropertiesDialog form = new ContactPropertiesDialog((MultiflexContactInput)this.controller.Inputs['P' - 'A'], this.controller);
@@ -230,6 +230,7 @@ namespace Seldatix.Tests
 			Open(form);
 			Assert.Equal("Flow Switch", Get<TextBox>(form, "textBoxName").Text);
 			Get<TextBox>(form, "textBoxName").Text = "Tower Flow";
+			Get<NumericUpDown>(form, "numericUpDownLogPeriod").Value = 30;
 			Get<NumericUpDown>(form, "numericUpDownOnTimeAlarm").Value = 90;
 			Get<CheckBox>(form, "checkBoxAlarmRelay").Checked = true;
 
@@ -237,6 +238,7 @@ namespace Seldatix.Tests
 
 			SimulatedInput contact = this.simulator.State.Input('P');
 			Assert.Equal("Tower Flow", contact.Name);
+			Assert.Equal(30, contact.LogPeriodMinutes);
 			Assert.Equal(90, contact.OnTimeAlarmMinutes);
 			Assert.True(contact.AlarmRelay);
 			Close(form);

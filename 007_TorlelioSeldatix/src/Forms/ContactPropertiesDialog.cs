@@ -247,7 +247,7 @@ namespace Torlelio.Seldatix.Forms
 			this.labelOnTimeAlarm.Location = new System.Drawing.Point(12, 16);
 			this.labelOnTimeAlarm.Name = "labelOnTimeAlarm";
 			this.labelOnTimeAlarm.Size = new System.Drawing.Size(180, 20);
-			this.labelOnTimeAlarm.Text = "On-time alarm (minutes, 0 = off):";
+			this.labelOnTimeAlarm.Text = "On-time alarm (minutes):";
 			// 
 			// numericUpDownOnTimeAlarm
 			// 
@@ -263,7 +263,7 @@ namespace Torlelio.Seldatix.Forms
 			this.labelOffTimeAlarm.Location = new System.Drawing.Point(12, 46);
 			this.labelOffTimeAlarm.Name = "labelOffTimeAlarm";
 			this.labelOffTimeAlarm.Size = new System.Drawing.Size(180, 20);
-			this.labelOffTimeAlarm.Text = "Off-time alarm (minutes, 0 = off):";
+			this.labelOffTimeAlarm.Text = "Off-time alarm (minutes):";
 			// 
 			// numericUpDownOffTimeAlarm
 			// 

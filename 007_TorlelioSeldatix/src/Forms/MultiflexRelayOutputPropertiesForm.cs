@@ -148,7 +148,7 @@ namespace Torlelio.Seldatix.Forms
 			this.numericUpDownLogPeriod.ValueChanged += new System.EventHandler(this.EnableApplyButton);
 			this.numericUpDownPrimeMinutes = AddRow(this.tabPageGeneral, 4, "Prime for (minutes):", NewNumber(1, 60, 0));
 			this.numericUpDownPrimeMinutes.Value = 1;
-			this.buttonPrime = NewButton(this.tabPageGeneral, "Prime", 290, 4);
+			this.buttonPrime = NewButton(this.tabPageGeneral, "Prime", 330, 4);
 			this.buttonPrime.Click += new System.EventHandler(this.buttonPrime_Click);
 			// 
 			// tabPageControl
@@ -186,13 +186,13 @@ namespace Torlelio.Seldatix.Forms
 			this.checkBoxDialOutOnAlarm = AddRow(this.tabPageAlarms, 4, "", NewCheck("Dial out on alarm"));
 			this.checkBoxDialOutOnAlarm.CheckedChanged += new System.EventHandler(this.EnableApplyButton);
 			this.textBoxAlarmStatus = AddRow(this.tabPageAlarms, 5, "Alarm status:", ReadOnlyBox());
-			this.buttonClearAlarm = NewButton(this.tabPageAlarms, "Clear Alarm", 290, 6);
+			this.buttonClearAlarm = NewButton(this.tabPageAlarms, "Clear Alarm", 330, 6);
 			this.buttonClearAlarm.Click += new System.EventHandler(this.buttonClearAlarm_Click);
 			// 
 			// tabPageTimedEvents
 			// 
 			this.comboBoxEventCycle = AddRow(this.tabPageTimedEvents, 0, "Event cycle:", NewList("Daily (1 day)", "Weekly (7 days)", "Monthly (28 days)"));
-			this.buttonSetEventCycle = NewButton(this.tabPageTimedEvents, "Set Cycle", 290, 0);
+			this.buttonSetEventCycle = NewButton(this.tabPageTimedEvents, "Set Cycle", 330, 0);
 			this.buttonSetEventCycle.Click += new System.EventHandler(this.buttonSetEventCycle_Click);
 			this.textBoxCurrentDay = AddRow(this.tabPageTimedEvents, 1, "Current day of cycle:", ReadOnlyBox());
 			this.listViewTimedEvents = new System.Windows.Forms.ListView();
@@ -217,13 +217,13 @@ namespace Torlelio.Seldatix.Forms
 			this.numericUpDownEventMinutes = AddRow(this.tabPageTimedEvents, 8, "On for (minutes):", NewNumber(1, 1440, 0));
 			this.comboBoxEventFrequency = AddRow(this.tabPageTimedEvents, 9, "Repeat (new events):", NewList("Once", "Alternate", "Every"));
 			this.comboBoxEventFrequency.SelectedIndex = 0;
-			this.buttonAddEvent = NewButton(this.tabPageTimedEvents, "Add", 290, 6);
+			this.buttonAddEvent = NewButton(this.tabPageTimedEvents, "Add", 330, 6);
 			this.buttonAddEvent.Click += new System.EventHandler(this.buttonAddEvent_Click);
-			this.buttonChangeEvent = NewButton(this.tabPageTimedEvents, "Change", 290, 7);
+			this.buttonChangeEvent = NewButton(this.tabPageTimedEvents, "Change", 330, 7);
 			this.buttonChangeEvent.Click += new System.EventHandler(this.buttonChangeEvent_Click);
-			this.buttonDeleteEvent = NewButton(this.tabPageTimedEvents, "Delete", 290, 8);
+			this.buttonDeleteEvent = NewButton(this.tabPageTimedEvents, "Delete", 330, 8);
 			this.buttonDeleteEvent.Click += new System.EventHandler(this.buttonDeleteEvent_Click);
-			this.buttonDeleteAllEvents = NewButton(this.tabPageTimedEvents, "Delete All", 290, 9);
+			this.buttonDeleteAllEvents = NewButton(this.tabPageTimedEvents, "Delete All", 330, 9);
 			this.buttonDeleteAllEvents.Click += new System.EventHandler(this.buttonDeleteAllEvents_Click);
 			// 
 			// tabPageDiagnostics
@@ -234,7 +234,7 @@ namespace Torlelio.Seldatix.Forms
 			this.textBoxTimeOnToday = AddRow(this.tabPageDiagnostics, 3, "Time on today:", ReadOnlyBox());
 			this.textBoxTimeOnThisActuation = AddRow(this.tabPageDiagnostics, 4, "Time on this actuation:", ReadOnlyBox());
 			this.textBoxTimeOwed = AddRow(this.tabPageDiagnostics, 5, "Time owed:", ReadOnlyBox());
-			this.buttonRefreshDiagnostics = NewButton(this.tabPageDiagnostics, "Refresh", 290, 6);
+			this.buttonRefreshDiagnostics = NewButton(this.tabPageDiagnostics, "Refresh", 330, 6);
 			this.buttonRefreshDiagnostics.Click += new System.EventHandler(this.buttonRefreshDiagnostics_Click);
 			// 
 			// buttonOK, buttonCancel, buttonApply
@@ -289,7 +289,7 @@ namespace Torlelio.Seldatix.Forms
 				caption.Text = label;
 				page.Controls.Add(caption);
 				control.Location = new System.Drawing.Point(190, y);
-				control.Size = new System.Drawing.Size(control is CheckBox ? 210 : 92, 20);
+				control.Size = new System.Drawing.Size(control is CheckBox ? 210 : (control is ComboBox ? 130 : 92), 20);
 			}
 			else
 			{
