@@ -205,6 +205,23 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void SensorProperties_ClearAlarm_ClearsItOnTheController()
+		{
+			this.simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 9.9; });
+			this.Connect();
+			SensorPropertiesDialog form = new SensorPropertiesDialog((MultiflexSensorInput)this.controller.Inputs[0], this.controller);
+			form.Inputs = this.controller.Inputs;
+			Open(form);
+			Assert.True(Get<Button>(form, "buttonClearAlarm").Enabled);
+
+			Assert.Equal(new string[] { "Clear Alarm: Alarm cleared successfully" }, Click(form, "buttonClearAlarm").ToArray());
+
+			Assert.DoesNotContain("pH Tower", this.Device("AR"));
+			Assert.False(Get<Button>(form, "buttonClearAlarm").Enabled);
+			Close(form);
+		}
+
+		[Fact]
 		public void MeterProperties_Apply_SendsNameAndGain()
 		{
 			this.Connect();
