@@ -205,6 +205,23 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void SensorProperties_ClearAlarm_ClearsItOnTheController()
+		{
+			this.simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 9.9; });
+			this.Connect();
+			SensorPropertiesDialog form = new SensorPropertiesDialog((MultiflexSensorInput)this.controller.Inputs[0], this.controller);
+			form.Inputs = this.controller.Inputs;
+			Open(form);
+			Assert.True(Get<Button>(form, "buttonClearAlarm").Enabled);
+
+			Assert.Equal(new string[] { "Clear Alarm: Alarm cleared successfully" }, Click(form, "buttonClearAlarm").ToArray());
+
+			Assert.DoesNotContain("pH Tower", this.Device("AR"));
+			Assert.False(Get<Button>(form, "buttonClearAlarm").Enabled);
+			Close(form);
+		}
+
+		[Fact]
 		public void MeterProperties_Apply_SendsNameAndGain()
 		{
 			this.Connect();
@@ -222,7 +239,7 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
-		public void ContactProperties_Apply_SendsNameAndAlarms()
+		public void ContactProperties_Apply_SendsNameLogPeriodAndAlarms()
 		{
 			this.Connect();
 			ContactPropertiesDialog form = new ContactPropertiesDialog((MultiflexContactInput)this.controller.Inputs['P' - 'A'], this.controller);
@@ -230,6 +247,7 @@ namespace Seldatix.Tests
 			Open(form);
 			Assert.Equal("Flow Switch", Get<TextBox>(form, "textBoxName").Text);
 			Get<TextBox>(form, "textBoxName").Text = "Tower Flow";
+			Get<NumericUpDown>(form, "numericUpDownLogPeriod").Value = 30;
 			Get<NumericUpDown>(form, "numericUpDownOnTimeAlarm").Value = 90;
 			Get<CheckBox>(form, "checkBoxAlarmRelay").Checked = true;
 
@@ -237,6 +255,7 @@ namespace Seldatix.Tests
 
 			SimulatedInput contact = this.simulator.State.Input('P');
 			Assert.Equal("Tower Flow", contact.Name);
+			Assert.Equal(30, contact.LogPeriodMinutes);
 			Assert.Equal(90, contact.OnTimeAlarmMinutes);
 			Assert.True(contact.AlarmRelay);
 			Close(form);
