@@ -338,7 +338,9 @@ namespace MultiflexSimulator
 
 		private void Log(string user, string ioName, string activity)
 		{
-			this.activityLog.Add((user ?? "LCD") + "," + ioName + "," + this.Now.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + "," + activity);
+			// The device logs the user's index (0 administrator .. 8), which the program names from its user list.
+			int index = user == null ? -1 : Array.IndexOf(this.userNames, user);
+			this.activityLog.Add((index < 0 ? "LCD" : index.ToString()) + "," + ioName + "," + this.Now.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + "," + activity);
 			if (this.activityLog.Count > 50) this.activityLog.RemoveAt(0);
 		}
 
