@@ -8,6 +8,7 @@ using System.Windows.Forms;
 
 using Northwoods.Go;
 
+using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram.LiveView;
 
 namespace Torlelio.Seldatix.GoDiagram
@@ -139,6 +140,7 @@ namespace Torlelio.Seldatix.GoDiagram
 								ioLabel.Top = int.Parse(nodeRow["Y"].ToString());
                                 
 								ioLabel.IOBinding = nodeRow["IOBinding"].ToString();
+								ioLabel.PartID = partID;
 
 								doc.Add(ioLabel);
 
@@ -259,6 +261,7 @@ namespace Torlelio.Seldatix.GoDiagram
 								{
 									annotation.Movable = true;
 								}
+								annotation.PartID = partID;
 
 								doc.Add(annotation);
 
@@ -552,7 +555,7 @@ namespace Torlelio.Seldatix.GoDiagram
 		/// </summary>
 		public bool SaveDocument(AquaDoc doc, string savePath)
 		{
-            CheckDirectoryPermissions(savePath);
+            CheckDirectoryPermissions(Path.GetDirectoryName(savePath));
 			// Create Data Set and add doc data to data set
 			SeldatixLiveViewDocumentDataSet ds = new SeldatixLiveViewDocumentDataSet();
 
