@@ -79,6 +79,7 @@ namespace Torlelio.Seldatix.Forms
 			this.Text = "Live View - " + this.controller.Name;
 			this.controller.LastConnectedLiveViewPath = liveViewDocPath;
 
+			this.controller.OnUpdated -= new Controller.Controller.UpdatedEventHandler(controller_OnUpdated );
 			this.controller.OnUpdated += new Controller.Controller.UpdatedEventHandler(controller_OnUpdated );
 		}
 
@@ -296,7 +297,7 @@ namespace Torlelio.Seldatix.Forms
 			this.Name = "LiveViewForm";
 			this.Text = "LiveViewForm";
 			this.WindowState = System.Windows.Forms.FormWindowState.Maximized;
-			this.Closing += new System.ComponentModel.CancelEventHandler(this.LiveViewForm_Closing);
+			this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.LiveViewForm_Closing);
 			this.Load += new System.EventHandler(this.LiveViewForm_Load);
 			this.statusStrip1.ResumeLayout(false);
 			this.statusStrip1.PerformLayout();
@@ -344,11 +345,12 @@ namespace Torlelio.Seldatix.Forms
 
 
 		/// <summary>
-		/// Both branches cancel the close, so this handler never lets the form close. On Yes the
-		/// form is only hidden.
+		/// On Yes the form disconnects and is only hidden, to be started again on the next
+		/// connection; it closes without asking once disconnected, and closes with the main window.
 		/// </summary>
-		private void LiveViewForm_Closing(object sender, System.ComponentModel.CancelEventArgs e)
+		private void LiveViewForm_Closing(object sender, FormClosingEventArgs e)
 		{
+			if(this.controller == null) return;
 			DialogResult result = MessageBox.Show("Are you sure you want to disconnect from the controller?\r\n\r\nClick Yes to disconnect. Click No to stay connected.", "Controller Disconnect", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
 
 			if(result == DialogResult.Yes)
@@ -360,7 +362,7 @@ namespace Torlelio.Seldatix.Forms
 				this.controller = null;
 
 				// Hide LiveView
-				e.Cancel = true;
+				e.Cancel = e.CloseReason != CloseReason.MdiFormClosing;
 				this.Hide();
 
 			}

@@ -422,13 +422,40 @@ namespace Torlelio.Seldatix.GoDiagram
             // A live document gets an empty menu; the items are rebuilt on every popup.
             if (((AquaDoc)this.Document).IsLive) return;
 
-            // The Add items have no click handlers attached here.
+            // The new item goes where the background was right-clicked.
+            Point clicked = this.PointToClient(Control.MousePosition);
+            addPoint = new PointF(clicked.X - this.AutoScrollPosition.X, clicked.Y - this.AutoScrollPosition.Y);
             MenuItem addItem = new MenuItem("Add");
             contextMenu.MenuItems.Add(addItem);
             MenuItem subItem = new MenuItem("Annotation");
+            subItem.Click += new System.EventHandler(AddAnnotation_Click);
             addItem.MenuItems.Add(subItem);
             subItem = new MenuItem("I/O Data Label");
+            subItem.Click += new System.EventHandler(AddIODataLabel_Click);
             addItem.MenuItems.Add(subItem);
+        }
+
+        private PointF addPoint;
+
+        private void AddAnnotation_Click(object sender, System.EventArgs e) {
+            Annotation annotation = new Annotation("Annotation");
+            annotation.Shadowed = false;
+            ((GoRectangle)annotation.Background).Brush = Brushes.WhiteSmoke;
+            ((GoRectangle)annotation.Background).Pen = Pens.Black;
+            annotation.Position = addPoint;
+            this.Document.Add(annotation);
+        }
+
+        private void AddIODataLabel_Click(object sender, System.EventArgs e) {
+            IODataLabel label = new IODataLabel();
+            label.Text = "I/O\nData\nLabel";
+            label.Shadowed = false;
+            label.Resizable = false;
+            label.Editable = false;
+            label.Label.Editable = false;
+            ((GoRectangle)label.Background).Pen = Pens.Black;
+            label.Position = addPoint;
+            this.Document.Add(label);
         }
 
         /// <summary>

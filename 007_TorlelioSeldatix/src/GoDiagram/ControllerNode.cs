@@ -58,12 +58,11 @@ namespace Torlelio.Seldatix.GoDiagram
 		#region Go event functions
 
 		/// <summary>
-		/// A double-click always opens the controller dialog, even on a palette or in a non-live
-		/// document, unlike the context menu.
+		/// A double-click opens the controller dialog in a live document, like the context menu.
 		/// </summary>
 		public override bool OnDoubleClick (GoInputEventArgs evt, GoView view)
 		{
-			this.Properties_Click(null, null);
+			if (!(view is GoPalette) && ((AquaDoc)this.Document).IsLive) this.Properties_Click(null, null);
 			return true;
 		}
 

@@ -113,17 +113,20 @@ namespace Torlelio.Seldatix.GoDiagram
                 }
                 else // not in live mode
                 {
-                    // These four items have no click handlers attached here.
                     menu = new MenuItem("Cut");
+                    menu.Click += new EventHandler(Cut_Click);
                     cMenu.MenuItems.Add(menu);
 
                     menu = new MenuItem("Copy");
+                    menu.Click += new EventHandler(Copy_Click);
                     cMenu.MenuItems.Add(menu);
 
                     menu = new MenuItem("Paste");
+                    menu.Click += new EventHandler(Paste_Click);
                     cMenu.MenuItems.Add(menu);
 
                     menu = new MenuItem("Delete");
+                    menu.Click += new EventHandler(Delete_Click);
                     cMenu.MenuItems.Add(menu);
 
                     menu = new MenuItem("-");
@@ -410,6 +413,27 @@ namespace Torlelio.Seldatix.GoDiagram
             MenuItem item = (MenuItem)sender;
             this.ioBinding = item.Text;
             SetText();
+        }
+
+        // The view selects the label under a right-click, so these act on it.
+        private void Cut_Click(Object sender, EventArgs e)
+        {
+            cMenu.View.EditCut();
+        }
+
+        private void Copy_Click(Object sender, EventArgs e)
+        {
+            cMenu.View.EditCopy();
+        }
+
+        private void Paste_Click(Object sender, EventArgs e)
+        {
+            cMenu.View.EditPaste();
+        }
+
+        private void Delete_Click(Object sender, EventArgs e)
+        {
+            cMenu.View.EditDelete();
         }
         
     }
