@@ -79,7 +79,14 @@ namespace Seldatix.Tests
 			Assert.NotNull(explorer);
 			Assert.True(explorer.Visible);
 			Assert.Contains(form.MdiChildren, child => child is LiveViewForm && !child.Visible);
-			form.Dispose();
+
+			// File > Exit with nothing connected and no AutoPoll Manager opened: the window closes
+			// without asking, and builds no Manager on its way out.
+			boxes = Modal.Run(delegate { form.Close(); Application.DoEvents(); });
+			Assert.Empty(boxes);
+			Assert.True(form.IsDisposed);
+			Manager manager = (Manager)typeof(Manager).GetField("instance", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+			Assert.True(manager == null || manager.IsDisposed);
 		}
 
 		[Fact]
@@ -100,7 +107,8 @@ namespace Seldatix.Tests
 			// Exit while AutoPoll runs: No keeps Seldatix open and brings the manager forward.
 			Modal.YesNoAnswer = DialogResult.No;
 			List<string> boxes = Modal.Run(delegate { form.Close(); Application.DoEvents(); });
-			Assert.Contains(boxes, box => box.StartsWith("Closing Seldatix Confirmation"));
+			Assert.Single(boxes);
+			Assert.StartsWith("Closing Seldatix Confirmation", boxes[0]);
 			Assert.False(form.IsDisposed);
 			Assert.True(Manager.Instance.IsStarted);
 			form.Dispose();

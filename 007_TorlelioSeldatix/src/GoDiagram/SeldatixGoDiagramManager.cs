@@ -10,7 +10,6 @@ using Northwoods.Go;
 
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram.LiveView;
-using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.GoDiagram
 {
