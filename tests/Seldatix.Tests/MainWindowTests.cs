@@ -10,7 +10,9 @@ using MultiflexSimulator;
 using Seldatix.TestSupport;
 using Torlelio.Seldatix;
 using Torlelio.Seldatix.AutoPolling.Forms;
+using Torlelio.Seldatix.Controller;
 using Torlelio.Seldatix.Forms;
+using Torlelio.Seldatix.GoDiagram;
 using Xunit;
 
 namespace Seldatix.Tests
@@ -61,6 +63,16 @@ namespace Seldatix.Tests
 				Thread.Sleep(20);
 			}
 			return true;
+		}
+
+		private static IEnumerable<Control> AllControls(Control parent)
+		{
+			foreach (Control child in parent.Controls)
+			{
+				yield return child;
+				foreach (Control grandChild in AllControls(child))
+					yield return grandChild;
+			}
 		}
 
 		[Fact]
@@ -167,6 +179,83 @@ namespace Seldatix.Tests
 			finally
 			{
 				simulator.Stop();
+			}
+		}
+
+		[Fact]
+		public void ConnectOpensTheControllersLastLiveViewAndKeepsTheConnectedController()
+		{
+			Simulator simulator = new Simulator("secret");
+			simulator.Start(0, -1);
+			string view = Path.Combine(Path.GetTempPath(), "seldatix-mainwindow-test.txv");
+			SeldatixForm form = null;
+			try
+			{
+				AquaDoc design = new AquaDoc(false);
+				IODataLabel label = new IODataLabel();
+				design.Add(label);
+				label.IOBinding = "A";
+				Modal.Run(delegate { new SeldatixGoDiagramManager().SaveDocument(design, view); });
+				// A Multiflex over TCP/IP whose last Live View is that file.
+				DataAccessOleDbStyle db = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
+				db.NewConnection();
+				db.ExecuteNonQuery("INSERT INTO tblSystem (sSystemName, bActive, bDeleted) VALUES ('Plant', yes, no)");
+				db.ExecuteNonQuery("INSERT INTO tblObject (lObjectTypeID) VALUES (2)");
+				db.ExecuteNonQuery("INSERT INTO tblController (lObjectID, lSystemID, lControllerTypeID, sControllerName, bActive, bDeleted, lDefaultConnectMethodID, lDefaultPwdID, sIPAddress, sIPPort, lModemComPort, sPhoneNumber, sLastLiveViewPath) VALUES (1, 1, 4, 'Tower 1', yes, no, 2, 4, '127.0.0.1', '" + simulator.TelnetPort + "', 1, '', '" + view + "')");
+				db.CloseConnection();
+
+				Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
+				// The user clicks the controller in the Explorer.
+				frmComponentSetup explorer = Field<frmComponentSetup>(form, "componentSetupForm");
+				TreeView tree = Array.Find(new List<Control>(AllControls(explorer)).ToArray(), c => c is TreeView) as TreeView;
+				tree.ExpandAll();
+				TreeNode node = null;
+				foreach (TreeNode system in tree.Nodes[0].Nodes)
+					foreach (TreeNode controller in system.Nodes)
+						if (controller.Text == "Tower 1") node = controller;
+				tree.SelectedNode = node;
+				Call(explorer, "ImtheRealNewValue");
+				Assert.Equal(1, explorer.ControllerID);
+
+				// Connect > Live View: the password, then the controller's last view, live.
+				List<string> boxes = Modal.Run(delegate { Call(form, "menuItem3_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
+				{
+					((UserPassword)dialog).txtPassword.Text = "secret";
+					dialog.DialogResult = DialogResult.OK;
+					dialog.Close();
+				});
+				Assert.Equal(new[] { "Controller Password" }, boxes);
+				Controller connected = Field<Controller>(form, "controller");
+				Assert.True(connected.Connected);
+				LiveViewForm liveView = (LiveViewForm)Array.Find(form.MdiChildren, child => child is LiveViewForm);
+				Assert.True(liveView.Visible);
+				Assert.Same(connected, liveView.Controller);
+
+				// Connect again while connected: the view is chosen again, the controller stays.
+				boxes = Modal.Run(delegate { Call(form, "menuItem3_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
+				{
+					if (dialog is UserPassword)
+					{
+						((UserPassword)dialog).txtPassword.Text = "secret";
+						dialog.DialogResult = DialogResult.OK;
+						dialog.Close();
+						return;
+					}
+					foreach (Control c in AllControls(dialog))
+						if (c is ComboBox) c.Text = view;
+					foreach (Control c in AllControls(dialog))
+						if (c is Button && c.Text.Contains("Open")) ((Button)c).PerformClick();
+				});
+				Assert.Equal(2, boxes.Count);
+				Assert.Same(connected, Field<Controller>(form, "controller"));
+				Assert.True(connected.Connected);
+				connected.Disconnect();
+			}
+			finally
+			{
+				if (form != null) form.Dispose();
+				simulator.Stop();
+				File.Delete(view);
 			}
 		}
 	}
