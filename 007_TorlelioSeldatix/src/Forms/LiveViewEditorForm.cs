@@ -433,7 +433,7 @@ namespace Torlelio.Seldatix.Forms
 			// 
 			this.menuItemFileOpen.Index = 1;
 			this.menuItemFileOpen.MergeOrder = 3;
-			this.menuItemFileOpen.MergeType = System.Windows.Forms.MenuMerge.MergeItems;
+			this.menuItemFileOpen.MergeType = System.Windows.Forms.MenuMerge.Replace;
 			this.menuItemFileOpen.Shortcut = System.Windows.Forms.Shortcut.CtrlO;
 			this.menuItemFileOpen.Text = "&Open LiveView";
 			this.menuItemFileOpen.Click += new System.EventHandler(this.menuItemFileOpen_Click);
@@ -442,7 +442,7 @@ namespace Torlelio.Seldatix.Forms
 			// 
 			this.menuItemFileClose.Index = 2;
 			this.menuItemFileClose.MergeOrder = 4;
-			this.menuItemFileClose.MergeType = System.Windows.Forms.MenuMerge.MergeItems;
+			this.menuItemFileClose.MergeType = System.Windows.Forms.MenuMerge.Replace;
 			this.menuItemFileClose.Text = "&Close LiveView";
 			this.menuItemFileClose.Click += new System.EventHandler(this.menuItemFileClose_Click);
 			// 
@@ -583,7 +583,7 @@ namespace Torlelio.Seldatix.Forms
 			this.menuItemView.MenuItems.AddRange(new System.Windows.Forms.MenuItem[] {
 																						 this.menuItemViewPalette});
 			this.menuItemView.MergeOrder = 2;
-			this.menuItemView.MergeType = System.Windows.Forms.MenuMerge.MergeItems;
+			this.menuItemView.MergeType = System.Windows.Forms.MenuMerge.Add;
 			this.menuItemView.Text = "View";
 			// 
 			// menuItemViewPalette

@@ -147,7 +147,7 @@ namespace Torlelio.Seldatix.Forms
 			this.menuItemView.MenuItems.AddRange(new System.Windows.Forms.MenuItem[] {
 																						 this.menuItemViewToolbar});
 			this.menuItemView.MergeOrder = 2;
-			this.menuItemView.MergeType = System.Windows.Forms.MenuMerge.MergeItems;
+			this.menuItemView.MergeType = System.Windows.Forms.MenuMerge.Add;
 			this.menuItemView.Text = "&View";
 			// 
 			// menuItemViewToolbar
