@@ -76,7 +76,10 @@ namespace Torlelio.Seldatix.Database
 				command.Parameters.AddWithValue("@path",path==null?(object)DBNull.Value:path);
 				command.Parameters.AddWithValue("@controllerID",controllerID);
 				if(this.oleDbConnection.State!=ConnectionState.Open)
+				{
+					this.oleDbConnection.ConnectionString=this.ConnectionString;
 					this.oleDbConnection.Open();
+				}
 				command.ExecuteNonQuery();
 			
 			}
