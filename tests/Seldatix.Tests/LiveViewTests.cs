@@ -9,9 +9,11 @@ using MultiflexSimulator;
 using Northwoods.Go;
 using Seldatix.TestSupport;
 using Torlelio.Seldatix.Controller;
+using Torlelio.Seldatix.Database;
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram;
 using Xunit;
+using dbWrapper;
 
 namespace Seldatix.Tests
 {
@@ -155,6 +157,66 @@ namespace Seldatix.Tests
 			SeldatixSensorNode node = Assert.Single(All<SeldatixSensorNode>(live));
 			Assert.Equal(IO.IOState.Active, node.IOState);
 			Assert.False(node.Label.Visible);
+		}
+
+		[Theory]
+		[InlineData(true)]
+		[InlineData(false)]
+		public void LiveView_ClosesWithTheMainWindow_AfterOrWithoutDisconnect(bool disconnectFirst)
+		{
+			Simulator simulator = new Simulator("secret");
+			simulator.Start(0, 0);
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", simulator.TelnetPort);
+			controller.Password = "secret";
+			Assert.True(controller.Connect());
+			Assert.True(controller.Logon(controller.Password));
+			string path = Path.Combine(Path.GetTempPath(), "seldatix-liveview-close-test.txv");
+			Form main = new Form();
+			main.IsMdiContainer = true;
+			LiveViewForm form = new LiveViewForm("");
+			form.MdiParent = main;
+			bool hidden = false;
+			List<string> boxes = Modal.Run(delegate
+			{
+				new SeldatixGoDiagramManager().SaveDocument(new AquaDoc(false), path);
+				main.Show();
+				form.Start(controller, path);
+				form.Show();
+				if (disconnectFirst)
+				{
+					form.Close();	// the toolbar's Disconnect
+					hidden = !form.Visible && !form.IsDisposed;
+				}
+				main.Close();	// File > Exit
+			});
+			simulator.Stop();
+			File.Delete(path);
+
+			Assert.Equal(disconnectFirst, hidden);
+			Assert.False(controller.Connected);
+			Assert.True(main.IsDisposed);
+			Assert.StartsWith("Controller Disconnect", Assert.Single(boxes));
+		}
+
+		[Fact]
+		public void ChangedLiveView_IsStoredAsTheControllersLastOne()
+		{
+			TestDatabase.Create();
+			DataAccessOleDbStyle da = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
+			da.NewConnection();
+			Assert.True(da.ExecuteNonQuery("INSERT INTO tblController (lControllerID, lObjectID, lControllerTypeID, sControllerName) VALUES (7, 1, 4, 'Tower')"));
+			da.CloseConnection();
+
+			string read = null;
+			List<string> boxes = Modal.Run(delegate
+			{
+				// As Change LiveView does: a fresh database object, then the update.
+				new SeldatixMSAccessDB(TestDatabase.DefaultPath).UpdateLastConnectedLiveViewPath(7, "/views/Pumps.txv");
+				read = new SeldatixMSAccessDB(TestDatabase.DefaultPath).ReadLastConnectedLiveViewPath(7);
+			});
+
+			Assert.Empty(boxes);
+			Assert.Equal("/views/Pumps.txv", read);
 		}
 	}
 }
