@@ -60,7 +60,7 @@ namespace Torlelio.Seldatix.GoDiagram
                     }
                     //End Bind To Menu
                 }
-                else if (ioBinding != "") // In Live Mode
+                else if (ioBinding != "" && ioBinding != "None") // In Live Mode
                 {
                     Controller.Controller currentController = (Torlelio.Seldatix.Controller.Controller)((AquaDoc)this.Document).Controllers[0];
                     Controller.IO currentInput = null;
@@ -68,7 +68,7 @@ namespace Torlelio.Seldatix.GoDiagram
                     if (ioBinding.Length > 0)
                     {
                         // The first character minus 'A' gives the input index, so "A" is 0 and "N"
-                        // is 13. An unbound node's "None" gives index 13 through 'N'.
+                        // is 13.
                         currentInput = (Controller.IO)currentController.Inputs[ioBinding[0] - 65];
 
                         // A missing input shows Enable, the same as a disabled one.

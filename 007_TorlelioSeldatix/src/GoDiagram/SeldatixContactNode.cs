@@ -122,7 +122,7 @@ namespace Torlelio.Seldatix.GoDiagram
                     }
                     //End Bind To Menu
                 }
-                else if (ioBinding != "") // In Live Mode
+                else if (ioBinding != "" && ioBinding != "None") // In Live Mode
                 {
                     Controller.Controller currentController = (Controller.Controller)((AquaDoc)this.Document).Controllers[0];
                     Controller.IO currentInput = null;

@@ -91,14 +91,13 @@ namespace Torlelio.Seldatix.GoDiagram
                         item.MenuItems.Add(item2);
                     }
                 }
-                else if (ioBinding != "")
+                else if (ioBinding != "" && ioBinding != "None")
                 {
                     // Only the first controller in the document is consulted.
                     Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)((AquaDoc)base.Document).Controllers[0];
                     Torlelio.Seldatix.Controller.IO element = null;
                     // Test order matters: "C1" fails the digit test and reaches the length check,
-                    // while "10" passes the digit test first and is read as output 10. A binding
-                    // of "None" falls through to the inputs branch.
+                    // while "10" passes the digit test first and is read as output 10.
                     if (char.IsNumber(ioBinding, 0))
                     {
                         // Numeric bindings are 1-based, so "1" maps to Outputs[0] and "10" to

@@ -78,12 +78,11 @@ namespace Torlelio.Seldatix.GoDiagram
                 if (document.IsLive)
                 {
                     // An empty binding produces a live menu with no items.
-                    if (ioBinding != "")
+                    if (ioBinding != "" && ioBinding != "None")
                     {
                         Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)((AquaDoc)base.Document).Controllers[0];
                         Torlelio.Seldatix.Controller.IO io = null;
-                        // Only the first character of the binding is used, so "None" is read as an
-                        // input index.
+                        // Only the first character of the binding is used as the input index.
                         io = (Torlelio.Seldatix.Controller.IO)controller.Inputs[ioBinding[0] - 'A'];
                         if ((io != null) && io.Enabled)
                         {

@@ -30,12 +30,12 @@ namespace Torlelio.Seldatix.GoDiagram
                 AquaDoc document = (AquaDoc)((AquaView)view).Document;
                 if (document.IsLive)
                 {
-                    if (ioBinding != "")
+                    if (ioBinding != "" && ioBinding != "None")
                     {
                         Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)((AquaDoc)base.Document).Controllers[0];
                         Torlelio.Seldatix.Controller.IO io = null;
-                        // The binding must parse as an integer; anything else, including "None",
-                        // makes Convert.ToInt32 throw.
+                        // The binding must parse as an integer; anything else makes
+                        // Convert.ToInt32 throw.
                         io = (Torlelio.Seldatix.Controller.IO)controller.Outputs[Convert.ToInt32(ioBinding) - 1];
                         if ((io != null) && io.Enabled)
                         {

@@ -51,7 +51,7 @@ namespace Torlelio.Seldatix.GoDiagram
                         item.MenuItems.Add(item2);
                     }
                 }
-                else if (ioBinding != "")
+                else if (ioBinding != "" && ioBinding != "None")
                 {
                     Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)((AquaDoc)base.Document).Controllers[0];
                     Torlelio.Seldatix.Controller.IO element = null;
