@@ -8,8 +8,8 @@ using System.Windows.Forms;
 
 using Northwoods.Go;
 
-using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram.LiveView;
+using Torlelio.Seldatix.Forms;
 
 namespace Torlelio.Seldatix.GoDiagram
 {
