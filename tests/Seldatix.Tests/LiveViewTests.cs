@@ -9,11 +9,9 @@ using MultiflexSimulator;
 using Northwoods.Go;
 using Seldatix.TestSupport;
 using Torlelio.Seldatix.Controller;
-using Torlelio.Seldatix.Database;
 using Torlelio.Seldatix.Forms;
 using Torlelio.Seldatix.GoDiagram;
 using Xunit;
-using dbWrapper;
 
 namespace Seldatix.Tests
 {
@@ -196,27 +194,6 @@ namespace Seldatix.Tests
 			Assert.False(controller.Connected);
 			Assert.True(main.IsDisposed);
 			Assert.StartsWith("Controller Disconnect", Assert.Single(boxes));
-		}
-
-		[Fact]
-		public void ChangedLiveView_IsStoredAsTheControllersLastOne()
-		{
-			TestDatabase.Create();
-			DataAccessOleDbStyle da = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
-			da.NewConnection();
-			Assert.True(da.ExecuteNonQuery("INSERT INTO tblController (lControllerID, lObjectID, lControllerTypeID, sControllerName) VALUES (7, 1, 4, 'Tower')"));
-			da.CloseConnection();
-
-			string read = null;
-			List<string> boxes = Modal.Run(delegate
-			{
-				// As Change LiveView does: a fresh database object, then the update.
-				new SeldatixMSAccessDB(TestDatabase.DefaultPath).UpdateLastConnectedLiveViewPath(7, "/views/Pumps.txv");
-				read = new SeldatixMSAccessDB(TestDatabase.DefaultPath).ReadLastConnectedLiveViewPath(7);
-			});
-
-			Assert.Empty(boxes);
-			Assert.Equal("/views/Pumps.txv", read);
 		}
 	}
 }

@@ -77,10 +77,7 @@ namespace Torlelio.Seldatix.Database
 				command.Parameters.AddWithValue("@controllerID",controllerID);
 				this.oleDbConnection.ConnectionString=this.ConnectionString;
 				if(this.oleDbConnection.State!=ConnectionState.Open)
-				{
-					this.oleDbConnection.ConnectionString=this.ConnectionString;
 					this.oleDbConnection.Open();
-				}
 				command.ExecuteNonQuery();
 			
 			}
