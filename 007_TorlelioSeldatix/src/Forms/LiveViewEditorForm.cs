@@ -455,7 +455,6 @@ namespace Torlelio.Seldatix.Forms
 			// 
 			// menuItemFileSave
 			// 
-			this.menuItemFileSave.Enabled = false;
 			this.menuItemFileSave.Index = 4;
 			this.menuItemFileSave.MergeOrder = 20;
 			this.menuItemFileSave.MergeType = System.Windows.Forms.MenuMerge.Replace;
