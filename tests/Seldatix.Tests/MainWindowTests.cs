@@ -207,7 +207,7 @@ namespace Seldatix.Tests
 				Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
 				// The user clicks the controller in the Explorer.
 				frmComponentSetup explorer = Field<frmComponentSetup>(form, "componentSetupForm");
-				TreeView tree = Array.Find(new List<Control>(AllControls(explorer)).ToArray(), c => c is TreeView) as TreeView;
+				TreeView tree = (TreeView)new List<Control>(AllControls(explorer)).Find(c => c is TreeView);
 				tree.ExpandAll();
 				TreeNode node = null;
 				foreach (TreeNode system in tree.Nodes[0].Nodes)
