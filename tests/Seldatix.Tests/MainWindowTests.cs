@@ -127,6 +127,21 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void AutoPollChangedInTheExplorerStartsAutoPollAndExitWarns()
+		{
+			SeldatixForm form = null;
+			Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
+			Call(form, "componentSetupForm_AutoPollChanged");
+			Assert.True(Manager.Instance.IsStarted);
+
+			Modal.YesNoAnswer = DialogResult.No;
+			List<string> boxes = Modal.Run(delegate { form.Close(); Application.DoEvents(); });
+			Assert.Single(boxes);
+			Assert.StartsWith("Closing Seldatix Confirmation", boxes[0]);
+			form.Dispose();
+		}
+
+		[Fact]
 		public void ManagerListsTheSchedulesAndRunNowExecutesOne()
 		{
 			Simulator simulator = new Simulator("secret");

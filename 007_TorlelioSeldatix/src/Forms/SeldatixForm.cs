@@ -1272,6 +1272,9 @@ namespace Torlelio.Seldatix.Forms {
 			// The manager reloads its schedules before executing them, so it runs against the
 			// changed settings.
 			var manager = Torlelio.Seldatix.AutoPolling.Forms.Manager.Instance;
+			// The manager started here knows this window too, so that exiting warns that AutoPoll
+			// runs and the manager's own close and Open Seldatix reach it.
+			manager.SetParentForm(this);
 			manager.AutoPollUpdated();
 			manager.ExecuteAutoPollSchedules();
 		}
