@@ -148,6 +148,9 @@ namespace Seldatix.Tests
 			simulator.Start(0, -1);
 			try
 			{
+				// AutoPoll queues only what is due today: a start a few minutes ahead must fall on today.
+				while (DateTime.Now.AddMinutes(5).Date != DateTime.Now.Date)
+					System.Threading.Thread.Sleep(10000);
 				// A minutely alarm poll of a Multiflex over TCP/IP, first due a few minutes from now.
 				DataAccessOleDbStyle db = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
 				db.NewConnection();
