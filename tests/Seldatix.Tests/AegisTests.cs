@@ -76,6 +76,31 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void TheMainWindowStoresTheSerialNumberTheBrowserReads()
+		{
+			TestDatabase.Create();
+			Execute("INSERT INTO tblSystem (sSystemName, bActive) VALUES ('Plant', 1)",
+				"INSERT INTO tblController (lSystemID, lControllerTypeID, sControllerName, lDefaultConnectMethodID, sIPAddress, bActive) VALUES (1, 5, 'Tower 1', 2, '127.0.0.1', 1)");
+			using (Simulator simulator = StartSimulator())
+			{
+				AegisBrowser browser = new AegisBrowser(new Uri("http://127.0.0.1:" + simulator.Port), "aegis", "Tower 1");
+				Torlelio.Seldatix.Forms.SeldatixForm form = null;
+				List<string> seen = Modal.Run(delegate
+				{
+					// The browser's serial-number step, which only the page's DocumentCompleted starts (no engine under Mono).
+					typeof(AegisBrowser).GetField("serialNumber", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(browser,
+						typeof(AegisBrowser).GetMethod("GetSerialNumber", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(browser, null));
+					form = new Torlelio.Seldatix.Forms.SeldatixForm();
+					typeof(Torlelio.Seldatix.Forms.SeldatixForm).GetMethod("SetAegisSerialNumber", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { browser, 1 });
+				});
+				browser.Close();
+				form.Dispose();
+				Assert.Empty(seen);
+				Assert.Equal("A00012345", Describe(Query("SELECT sSerialNumber FROM tblController WHERE lControllerID = 1")));
+			}
+		}
+
+		[Fact]
 		public void AutoPollDownloadsAnAegisOverPppAndImportsIt()
 		{
 			TestDatabase.Create();

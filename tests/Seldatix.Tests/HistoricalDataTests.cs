@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using System.Reflection;
 using System.Windows.Forms;
 using Seldatix.TestSupport;
 using Xunit;
@@ -11,33 +12,59 @@ namespace Seldatix.Tests
 	/// <summary>Historical data: import, export to Track3, database copy and replace.</summary>
 	public class HistoricalDataTests
 	{
+		private const string ImportedReadings = "1=Bleed=2024-03-05 14:00=3"
+			+ " A=Conductivity Average=2024-03-05 14:00=1500 A=Conductivity Average=2024-03-05 14:15=1510"
+			+ " A=Conductivity Maximum=2024-03-05 14:00=1600 A=Conductivity Maximum=2024-03-05 14:15=1620"
+			+ " A=Conductivity Minimum=2024-03-05 14:00=1400 A=Conductivity Minimum=2024-03-05 14:15=1405"
+			+ " O=Makeup=2024-03-05 14:00=12";
+		private const string ReadingsQuery = "SELECT t.sChannel, t.sTestName, d.dtAdded, d.lTestData FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID ORDER BY t.sChannel, t.sTestName, d.dtAdded";
+		private const string ImportedMessage = "Historical Data Import: Historical Data has been inserted into your local database successfully.\r\nThe data has been inserted into Multiflex M10\\Tower 1";
+
 		[Fact]
-		public void ImportingAHistoryFileStoresItOnceOnly()
+		public void ImportingATxdStoresItOnceOnly()
 		{
 			TestDatabase.Create();
 			// Another object first, so that the new controller's object ID differs from its controller ID.
 			Execute("INSERT INTO tblObject (lObjectTypeID) VALUES (1)");
-			FileInfo file = new FileInfo(TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd"));
+			string file = TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd");
 			for (int i = 0; i < 2; i++)
 			{
-				// As Data > Import Historical Data File imports a .txd.
-				List<string> seen = Modal.Run(delegate
-				{
-					DataSet history = Torlelio.Seldatix.AutoPolling.Communication.Multiflex.Parser.ConvertHistoricalDataToDataSet(file);
-					new Torlelio.Seldatix.Database.MultiflexHistoricalDataProcessor().ProcessMultiflexHistoryFile(history, true);
-				});
-				Assert.Equal(new string[] { "Historical Data Import: Historical Data has been inserted into your local database successfully.\r\nThe data has been inserted into Multiflex M10\\Tower 1" }, seen.ToArray());
+				// What Data > Import Historical Data File does with the file chosen.
+				List<string> seen = Modal.Run(delegate { typeof(Torlelio.Seldatix.Forms.SeldatixForm).GetMethod("ImportHistoricalDataFile", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { file }); });
+				Assert.Equal(new string[] { ImportedMessage }, seen.ToArray());
 			}
 			Assert.Equal("Multiflex M10\\Tower 1=4=1=2", Describe(Query("SELECT s.sSystemName + '\\' + c.sControllerName, c.lControllerTypeID, c.lControllerID, c.lObjectID FROM tblController c INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID WHERE c.sSerialNumber = 'M00012345'")));
+			// The relay channel 0 is stored as 1; a sensor's readings as average, maximum and minimum.
+			Assert.Equal(ImportedReadings, Describe(Query(ReadingsQuery)));
 			// Each reading names the controller's object as the one that added it.
 			Assert.Equal("2", Describe(Query("SELECT DISTINCT lAddedByObjectID FROM tblTestData")));
-			// The relay channel 0 is stored as 1; a sensor's readings as average, maximum and minimum.
-			Assert.Equal("1=Bleed=2024-03-05 14:00=3"
-				+ " A=Conductivity Average=2024-03-05 14:00=1500 A=Conductivity Average=2024-03-05 14:15=1510"
-				+ " A=Conductivity Maximum=2024-03-05 14:00=1600 A=Conductivity Maximum=2024-03-05 14:15=1620"
-				+ " A=Conductivity Minimum=2024-03-05 14:00=1400 A=Conductivity Minimum=2024-03-05 14:15=1405"
-				+ " O=Makeup=2024-03-05 14:00=12",
-				Describe(Query("SELECT t.sChannel, t.sTestName, d.dtAdded, d.lTestData FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID ORDER BY t.sChannel, t.sTestName, d.dtAdded")));
+		}
+
+		[Fact]
+		public void SeldatixWithATxzOnTheCommandLineImportsIt()
+		{
+			TestDatabase.Create();
+			// A .txz as the AutoPoll mail attaches it: the .txd zipped.
+			string txz = Path.Combine(Path.GetTempPath(), "seldatix-history-test.txz");
+			using (ICSharpCode.SharpZipLib.Zip.ZipOutputStream zip = new ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(txz)))
+			{
+				zip.PutNextEntry(new ICSharpCode.SharpZipLib.Zip.ZipEntry("history.txd"));
+				byte[] data = File.ReadAllBytes(TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd"));
+				zip.Write(data, 0, data.Length);
+			}
+			System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+			List<string> seen;
+			try
+			{
+				seen = Modal.Run(delegate { typeof(Torlelio.Seldatix.Forms.SeldatixForm).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { new string[] { txz } }); });
+			}
+			finally
+			{
+				System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+				System.Threading.Thread.CurrentThread.CurrentUICulture = culture;
+			}
+			Assert.Equal(new string[] { ImportedMessage }, seen.ToArray());
+			Assert.Equal(ImportedReadings, Describe(Query(ReadingsQuery)));
 		}
 
 		[Fact]
