@@ -74,7 +74,7 @@ Partial Class ReportViewer
         '
         Me.mnuClose.Index = 0
         Me.mnuClose.MergeOrder = 4
-        Me.mnuClose.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.mnuClose.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.mnuClose.Text = "&Close Report"
         '
         'MenuItem10
@@ -94,14 +94,14 @@ Partial Class ReportViewer
         'mnuSaveAs
         '
         Me.mnuSaveAs.Index = 3
-        Me.mnuSaveAs.MergeOrder = 21
-        Me.mnuSaveAs.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.mnuSaveAs.MergeOrder = 20
+        Me.mnuSaveAs.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.mnuSaveAs.Text = "S&ave Report As..."
         '
         'mnuSaveBinary
         '
         Me.mnuSaveBinary.Index = 4
-        Me.mnuSaveBinary.MergeOrder = 22
+        Me.mnuSaveBinary.MergeOrder = 21
         Me.mnuSaveBinary.MergeType = System.Windows.Forms.MenuMerge.Replace
         Me.mnuSaveBinary.Text = "Save Page As &Binary..."
         '
@@ -137,22 +137,22 @@ Partial Class ReportViewer
         'menuItemReportsInsertPage
         '
         Me.menuItemReportsInsertPage.Index = 1
-        Me.menuItemReportsInsertPage.MergeOrder = 29
-        Me.menuItemReportsInsertPage.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.menuItemReportsInsertPage.MergeOrder = 25
+        Me.menuItemReportsInsertPage.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.menuItemReportsInsertPage.Text = "&Insert Page"
         '
         'menuItemReportsEditPage
         '
         Me.menuItemReportsEditPage.Index = 2
-        Me.menuItemReportsEditPage.MergeOrder = 30
-        Me.menuItemReportsEditPage.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.menuItemReportsEditPage.MergeOrder = 25
+        Me.menuItemReportsEditPage.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.menuItemReportsEditPage.Text = "&Edit Page"
         '
         'menuItemReportsDeletePage
         '
         Me.menuItemReportsDeletePage.Index = 3
-        Me.menuItemReportsDeletePage.MergeOrder = 31
-        Me.menuItemReportsDeletePage.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.menuItemReportsDeletePage.MergeOrder = 25
+        Me.menuItemReportsDeletePage.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.menuItemReportsDeletePage.Text = "&Delete Page"
         '
         'mnuData
@@ -166,8 +166,8 @@ Partial Class ReportViewer
         'mnuExportReportData
         '
         Me.mnuExportReportData.Index = 0
-        Me.mnuExportReportData.MergeOrder = 11
-        Me.mnuExportReportData.MergeType = System.Windows.Forms.MenuMerge.Replace
+        Me.mnuExportReportData.MergeOrder = 10
+        Me.mnuExportReportData.MergeType = System.Windows.Forms.MenuMerge.Add
         Me.mnuExportReportData.Text = "E&xport Report Data..."
         '
         'tcReportPages
