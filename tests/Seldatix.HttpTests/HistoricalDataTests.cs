@@ -26,7 +26,7 @@ namespace Seldatix.Tests
 			TestDatabase.Create();
 			// Another object first, so that the new controller's object ID differs from its controller ID.
 			Execute("INSERT INTO tblObject (lObjectTypeID) VALUES (1)");
-			string file = TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd");
+			string file = TestDatabase.RepositoryFile("tests/Seldatix.HttpTests/Data/history.txd");
 			for (int i = 0; i < 2; i++)
 			{
 				// What Data > Import Historical Data File does with the file chosen.
@@ -49,7 +49,7 @@ namespace Seldatix.Tests
 			using (ICSharpCode.SharpZipLib.Zip.ZipOutputStream zip = new ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(txz)))
 			{
 				zip.PutNextEntry(new ICSharpCode.SharpZipLib.Zip.ZipEntry("history.txd"));
-				byte[] data = File.ReadAllBytes(TestDatabase.RepositoryFile("tests/Seldatix.Tests/Data/history.txd"));
+				byte[] data = File.ReadAllBytes(TestDatabase.RepositoryFile("tests/Seldatix.HttpTests/Data/history.txd"));
 				zip.Write(data, 0, data.Length);
 			}
 			System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
