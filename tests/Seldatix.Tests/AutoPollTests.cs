@@ -6,7 +6,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
-using System.Threading;
 using System.Windows.Forms;
 using dbWrapper;
 using Seldatix.TestSupport;
@@ -90,12 +89,7 @@ namespace Seldatix.Tests
 			autoPoll.Start();
 			try
 			{
-				DateTime end = DateTime.Now.AddSeconds(60);
-				while (done == null && DateTime.Now < end)
-				{
-					Application.DoEvents();
-					Thread.Sleep(20);
-				}
+				Wait.Until(() => done != null, 60000);
 			}
 			finally
 			{
@@ -391,12 +385,7 @@ namespace Seldatix.Tests
 					r.Schedule.NextRunTime = DateTime.Now;
 				};
 				autoPoll.Start();
-				DateTime end = DateTime.Now.AddSeconds(60);
-				while (runs.Count < 2 && DateTime.Now < end)
-				{
-					Application.DoEvents();
-					Thread.Sleep(20);
-				}
+				Wait.Until(() => runs.Count >= 2, 60000);
 				autoPoll.Stop();
 			});
 			Assert.Empty(seen);

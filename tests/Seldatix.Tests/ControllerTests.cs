@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
-using System.Threading;
 using System.Windows.Forms;
 using MultiflexSimulator;
 using Seldatix.TestSupport;
@@ -45,18 +44,6 @@ namespace Seldatix.Tests
 		{
 			List<string> boxes = Modal.Run(delegate { controller.DownloadFullConfiguration(); });
 			Assert.Empty(boxes);
-		}
-
-		private static bool WaitFor(Func<bool> condition, int milliseconds)
-		{
-			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
-			while (!condition())
-			{
-				if (DateTime.Now > end) return false;
-				Application.DoEvents();
-				Thread.Sleep(20);
-			}
-			return true;
 		}
 
 		[Fact]
@@ -173,7 +160,7 @@ namespace Seldatix.Tests
 			controller.AutomaticUpdateInterval = 0.2f;
 			controller.StartAutomaticUpdate();
 
-			Assert.True(WaitFor(delegate { return seen == 6.1f; }, 10000));
+			Assert.True(Wait.Until(delegate { return seen == 6.1f; }, 10000));
 			controller.StopAutomaticUpdate();
 			controller.Disconnect();
 		}
@@ -187,7 +174,7 @@ namespace Seldatix.Tests
 
 			this.simulator.DropConnections();
 
-			Assert.True(WaitFor(delegate { return disconnected; }, 5000));
+			Assert.True(Wait.Until(delegate { return disconnected; }, 5000));
 			Assert.False(controller.Connected);
 		}
 
@@ -303,7 +290,7 @@ namespace Seldatix.Tests
 
 			this.simulator.DropConnections();
 
-			Assert.True(WaitFor(delegate { return disconnected; }, 5000));
+			Assert.True(Wait.Until(delegate { return disconnected; }, 5000));
 			Assert.False(controller.Connected);
 		}
 

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
-using System.Threading;
 using System.Windows.Forms;
 using MultiflexSimulator;
 using Northwoods.Go;
@@ -48,18 +47,6 @@ namespace Seldatix.Tests
 			foreach (object o in objects)
 				if (o is T) found.Add((T)o);
 			return found;
-		}
-
-		private static bool WaitFor(Func<bool> condition, int milliseconds)
-		{
-			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
-			while (!condition())
-			{
-				if (DateTime.Now > end) return false;
-				Application.DoEvents();
-				Thread.Sleep(20);
-			}
-			return true;
 		}
 
 		[Fact]
@@ -142,7 +129,7 @@ namespace Seldatix.Tests
 				simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 6.1; });
 				controller.AutomaticUpdateInterval = 0.2f;
 				controller.StartAutomaticUpdate();
-				Assert.True(WaitFor(delegate { return Assert.Single(All<IODataLabel>(live)).Text.Contains("6.10 pH"); }, 10000));
+				Assert.True(Wait.Until(delegate { return Assert.Single(All<IODataLabel>(live)).Text.Contains("6.10 pH"); }, 10000));
 				controller.StopAutomaticUpdate();
 			});
 			controller.Disconnect();

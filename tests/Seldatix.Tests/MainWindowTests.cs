@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Reflection;
-using System.Threading;
 using System.Windows.Forms;
 using dbWrapper;
 using MultiflexSimulator;
@@ -51,18 +50,6 @@ namespace Seldatix.Tests
 		private static void Call(object owner, string name, params object[] args)
 		{
 			owner.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(owner, args);
-		}
-
-		private static bool WaitFor(Func<bool> condition, int milliseconds)
-		{
-			DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
-			while (!condition())
-			{
-				if (DateTime.Now > end) return false;
-				Application.DoEvents();
-				Thread.Sleep(20);
-			}
-			return true;
 		}
 
 		private static IEnumerable<Control> AllControls(Control parent)
@@ -176,7 +163,7 @@ namespace Seldatix.Tests
 					manager.ExecuteAutoPollSchedules();
 					queue.Items[0].Selected = true;
 					Call(manager, "menuItemRunNow_Click", null, EventArgs.Empty);
-					Assert.True(WaitFor(() => results.Items.Count > 0, 20000));
+					Assert.True(Wait.Until(() => results.Items.Count > 0, 20000));
 				});
 				Assert.Empty(boxes);
 				Assert.Equal("Tower 1", results.Items[0].SubItems[1].Text);
