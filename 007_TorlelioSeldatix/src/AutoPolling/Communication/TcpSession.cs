@@ -38,6 +38,34 @@ namespace Torlelio.Seldatix.AutoPolling.Communication
 			return true;
 		}
 
+		/// <summary>
+		/// A telnet link's Connect: opens the connection and waits up to the seconds given for the
+		/// controller's greeting, read up to the marker, to hold the text given. Returns the
+		/// ErrorCode (NoError once greeted); the connection is closed when it fails.
+		/// </summary>
+		public int Connect(string host, int port, string marker, string greeting, int seconds)
+		{
+			try
+			{
+				if (!this.Open(host, port, 10))
+					return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
+
+				string text = this.ReadUntil(new string[] {marker}, seconds);
+				if (text == null || text.IndexOf(greeting) < 0)
+				{
+					this.Close();
+					return (int) Enums.ErrorCode.ConnectedToControllerButNoResponse;
+				}
+			}
+			catch (Exception ex)
+			{
+				Console.WriteLine(ex.ToString());
+				this.Close();
+				return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
+			}
+			return (int) Enums.ErrorCode.NoError;
+		}
+
 		public void Write(string text)
 		{
 			byte[] data = Encoding.ASCII.GetBytes(text);

@@ -24,29 +24,11 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Multiflex
 
 		public int Connect(string ipAddress, int port)
 		{
-			try
-			{
-				if (!this.session.Open(ipAddress, port, 10))
-					return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
-
-				// the controller greets with its banner; none within 4 seconds means it is busy
-				string banner = this.session.ReadUntil(new string[] {">>"}, 4);
-				if (banner == null || banner.IndexOf("!Telnet") < 0)
-				{
-					this.session.Close();
-					return (int) Enums.ErrorCode.ConnectedToControllerButNoResponse;
-				}
-			}
-			catch (Exception ex)
-			{
-				Console.WriteLine(ex.ToString());
-				this.session.Close();
-				return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
-			}
-
-			if (this.OnConnect != null)
+			// the controller greets with its banner; none within 4 seconds means it is busy
+			int result = this.session.Connect(ipAddress, port, ">>", "!Telnet", 4);
+			if (result == (int) Enums.ErrorCode.NoError && this.OnConnect != null)
 				this.OnConnect(this, EventArgs.Empty);
-			return (int) Enums.ErrorCode.NoError;
+			return result;
 		}
 
 		public int LogOn(string password)

@@ -24,27 +24,10 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 
 		public int Connect(string ipAddress, int port)
 		{
-			try
-			{
-				if (!this.session.Open(ipAddress, port, 10))
-					return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
-
-				if (this.session.ReadUntil(new string[] {"Password:"}, 10) == null)
-				{
-					this.session.Close();
-					return (int) Enums.ErrorCode.ConnectedToControllerButNoResponse;
-				}
-			}
-			catch (Exception ex)
-			{
-				Console.WriteLine(ex.ToString());
-				this.session.Close();
-				return (int) Enums.ErrorCode.UnknownErrorCouldNotConnectToController;
-			}
-
-			if (this.OnConnect != null)
+			int result = this.session.Connect(ipAddress, port, "Password:", "Password:", 10);
+			if (result == (int) Enums.ErrorCode.NoError && this.OnConnect != null)
 				this.OnConnect(this, EventArgs.Empty);
-			return (int) Enums.ErrorCode.NoError;
+			return result;
 		}
 
 		public int LogOn(string password)
