@@ -79,22 +79,30 @@ namespace Seldatix.Tests
 		}
 
 		/// <summary>
-		/// Starts AutoPoll as the Manager does and waits (pumping the message loop) until it has
-		/// run one schedule; returns that run's Result.
+		/// Builds AutoPoll, lets the test prepare it, starts it as the Manager does and waits
+		/// (pumping the message loop) until it has run one schedule; returns that run's Result.
+		/// No window may open meanwhile.
 		/// </summary>
-		private static Result PollOnce(AutoPoll autoPoll)
+		private static Result PollOnce(Action<AutoPoll> prepare = null)
 		{
 			Result done = null;
-			autoPoll.ScheduleExecuted += delegate(Result result, EventArgs e) { if (done == null) done = result; };
-			autoPoll.Start();
-			try
+			List<string> seen = Modal.Run(delegate
 			{
-				Wait.Until(() => done != null, 60000);
-			}
-			finally
-			{
-				autoPoll.Stop();
-			}
+				AutoPoll autoPoll = new AutoPoll();
+				if (prepare != null)
+					prepare(autoPoll);
+				autoPoll.ScheduleExecuted += delegate(Result result, EventArgs e) { if (done == null) done = result; };
+				autoPoll.Start();
+				try
+				{
+					Wait.Until(() => done != null, 60000);
+				}
+				finally
+				{
+					autoPoll.Stop();
+				}
+			});
+			Assert.Empty(seen);
 			Assert.NotNull(done);
 			return done;
 		}
@@ -211,14 +219,7 @@ namespace Seldatix.Tests
 				Execute("INSERT INTO tblAutoPollNotify (sEmailAddress, lControllerID, lAutoPollID) VALUES ('operator@example.test', " + controllerID + ", " + autoPollID + ")");
 				ConfigureMail(sink);
 
-				AutoPoll autoPoll = null;
-				Result result = null;
-				List<string> seen = Modal.Run(delegate
-				{
-					autoPoll = new AutoPoll();
-					result = PollOnce(autoPoll);
-				});
-				Assert.Empty(seen);
+				Result result = PollOnce();
 
 				Assert.True(result.ConnectSuccess && result.LogonSuccess && result.DownloadDataSuccess && result.AllTasksSuccessful);
 				Assert.Contains("DAT", simulator.Commands);
@@ -267,9 +268,7 @@ namespace Seldatix.Tests
 				int controllerID = AddController(4, 2, simulator.TelnetPort);
 				int autoPollID = AddSchedule(controllerID, 2, DateTime.Now.Date.AddDays(-3), "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)", 4);
 
-				Result result = null;
-				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
-				Assert.Empty(seen);
+				Result result = PollOnce();
 
 				Assert.True(result.ConnectSuccess && result.LogonSuccess && result.DownloadDataSuccess && result.AllTasksSuccessful);
 				Assert.True(TestDataCount(controllerID) > 0);
@@ -294,9 +293,7 @@ namespace Seldatix.Tests
 				// every day of the week, never run: due at once
 				AddSchedule(controllerID, 3, DateTime.Now.Date.AddDays(-7), "NULL", "INSERT INTO tblAutoPoll_Weekly (lAutoPollID, lEveryXWeeks, bRunOnSun, bRunOnMon, bRunOnTue, bRunOnWed, bRunOnThu, bRunOnFri, bRunOnSat) VALUES ({0}, 1, True, True, True, True, True, True, True)", 4);
 
-				Result result = null;
-				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
-				Assert.Empty(seen);
+				Result result = PollOnce();
 
 				Assert.True(result.DownloadDataSuccess && result.AllTasksSuccessful);
 				Assert.True(TestDataCount(controllerID) > 0);
@@ -319,9 +316,7 @@ namespace Seldatix.Tests
 				int controllerID = AddController(1, 1, 3001);
 				AddSchedule(controllerID, 1, DateTime.Now.Date.AddDays(-1), "NULL", "INSERT INTO tblAutoPoll_Hourly (lAutoPollID, lEveryXHours) VALUES ({0}, 1)");
 
-				Result result = null;
-				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
-				Assert.Empty(seen);
+				Result result = PollOnce();
 
 				Assert.True(result.DownloadDataSuccess && result.AllTasksSuccessful);
 				Assert.Equal("ATE0V1%C0", simulator.Commands[0]);
@@ -347,9 +342,7 @@ namespace Seldatix.Tests
 				// due today at midnight
 				AddSchedule(controllerID, 4, DateTime.Now.Date.AddMonths(-2), "NULL", "INSERT INTO tblAutoPoll_Monthly (lAutoPollID, lEveryXMonths, lDayOfMonthToRun, bLastDayOfMonth) VALUES ({0}, 1, " + DateTime.Now.Day + ", False)");
 
-				Result result = null;
-				List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
-				Assert.Empty(seen);
+				Result result = PollOnce();
 
 				Assert.True(result.DownloadDataSuccess && result.AllTasksSuccessful);
 				Assert.Equal("", simulator.Commands[0]);
@@ -406,12 +399,10 @@ namespace Seldatix.Tests
 				int controllerID = AddController(2, 2, port);
 				AddSchedule(controllerID, 4, DateTime.Now.Date.AddMonths(-2), "NULL", "INSERT INTO tblAutoPoll_Monthly (lAutoPollID, lEveryXMonths, lDayOfMonthToRun, bLastDayOfMonth) VALUES ({0}, 1, " + DateTime.Now.Day + ", False)");
 
-				Result result = null;
 				int failedAttempts = 0;
 				DateTime retry = DateTime.MinValue;
-				List<string> seen = Modal.Run(delegate
+				Result result = PollOnce(delegate(AutoPoll autoPoll)
 				{
-					AutoPoll autoPoll = new AutoPoll();
 					// queued for today; after the run there is no such day in the next month
 					((Monthly) autoPoll.MonthlySchedules[0]).DayOfMonthToRun = 0;
 					autoPoll.ScheduleExecuted += delegate(Result r, EventArgs e)
@@ -419,9 +410,7 @@ namespace Seldatix.Tests
 						failedAttempts = r.Schedule.FailedAttempts;
 						retry = r.Schedule.NextRunTime;
 					};
-					result = PollOnce(autoPoll);
 				});
-				Assert.Empty(seen);
 
 				Assert.True(result.AllTasksSuccessful);
 				Assert.Equal(1, failedAttempts);
@@ -449,12 +438,10 @@ namespace Seldatix.Tests
 				Execute("INSERT INTO tblAutoPollNotify (sEmailAddress, lControllerID, lAutoPollID) VALUES ('operator@example.test', " + controllerID + ", " + autoPollID + ")");
 				ConfigureMail(sink);
 
-				Result result = null;
 				int failedAttempts = 0;
 				DateTime retry = DateTime.MinValue;
-				List<string> seen = Modal.Run(delegate
+				Result result = PollOnce(delegate(AutoPoll autoPoll)
 				{
-					AutoPoll autoPoll = new AutoPoll();
 					// this run is the sixtieth failure in a row
 					((Schedule) autoPoll.DailySchedules[0]).FailedAttempts = 59;
 					autoPoll.ScheduleExecuted += delegate(Result r, EventArgs e)
@@ -462,9 +449,7 @@ namespace Seldatix.Tests
 						failedAttempts = r.Schedule.FailedAttempts;
 						retry = r.Schedule.NextRunTime;
 					};
-					result = PollOnce(autoPoll);
 				});
-				Assert.Empty(seen);
 
 				Assert.False(result.ConnectSuccess);
 				Assert.False(result.AllTasksSuccessful);
@@ -499,9 +484,7 @@ namespace Seldatix.Tests
 					Execute("INSERT INTO tblAutoPollNotify (sEmailAddress, lControllerID, lAutoPollID) VALUES ('operator@example.test', " + controllerID + ", " + autoPollID + ")");
 					ConfigureMail(sink);
 
-					Result result = null;
-					List<string> seen = Modal.Run(delegate { result = PollOnce(new AutoPoll()); });
-					Assert.Empty(seen);
+					Result result = PollOnce();
 
 					Assert.True(result.DownloadAlarmsSuccess);
 					Assert.True(result.EmailNotificationSuccess);
