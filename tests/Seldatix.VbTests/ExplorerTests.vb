@@ -59,7 +59,7 @@ Public Class ExplorerTests
             Assert.Equal("North Plant", plant.Text)
             Assert.Equal("Tower 2", plant.Nodes(0).Text)
             ClickNode(plant)
-            Assert.Equal("Springfield", Ctl(Of TextBox)(again, "txtSysCity").Text)
+            Assert.Equal("Springfield", Member(Of TextBox)(again, "txtSysCity").Text)
         End Using
     End Sub
 
@@ -69,7 +69,7 @@ Public Class ExplorerTests
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lDefaultConnectMethodID, sPhoneNumber) VALUES (5, 2, 'Dialled', 2, '5550101')")
         Show()
         For Each name In {"Remote", "Dialled"}
-            ClickNode(FindNode(_form.tvParent, name))
+            ClickNode(FindNode(_form.tvParent.Nodes, name))
             Ctl(Of RadioButton)("rbtDefaultPhone").Checked = True
             Ctl(Of Button)("btnApplyController").PerformClick()
         Next
@@ -86,7 +86,7 @@ Public Class ExplorerTests
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (13, 3, 'In Other', 3)")
         Show()
 
-        ClickNode(FindNode(_form.tvParent, "Plant"))
+        ClickNode(FindNode(_form.tvParent.Nodes, "Plant"))
         Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnDeleteSystem").PerformClick())
 
         Assert.Equal(2, seen.Count)
@@ -105,7 +105,7 @@ Public Class ExplorerTests
         Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (51, 5, 'Conductivity')")
         Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (61, 6, 'pH')")
         Show()
-        ClickNode(FindNode(_form.tvParent, "Old Unit"))
+        ClickNode(FindNode(_form.tvParent.Nodes, "Old Unit"))
 
         Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnDeleteController").PerformClick())
 
@@ -113,7 +113,7 @@ Public Class ExplorerTests
         Assert.Equal("Controller Update Success: The Controller and all of its Test's have been successfully deleted", seen(1))
         Assert.Equal("5", Ids("SELECT lControllerID FROM tblController WHERE bDeleted = TRUE"))
         Assert.Equal("51", Ids("SELECT lTestID FROM tblTest WHERE bDeleted = TRUE"))
-        Assert.Null(FindNode(_form.tvParent, "Old Unit"))
+        Assert.Null(FindNode(_form.tvParent.Nodes, "Old Unit"))
         Assert.Equal("", Ctl(Of TextBox)("txtControllerName").Text)
     End Sub
 
@@ -126,8 +126,8 @@ Public Class ExplorerTests
 
         For Each target In {"Plant", "Seldatix Components"}
             _form.tvParent.ExpandAll()
-            ClickNode(FindNode(_form.tvParent, "Unit"))
-            Assert.Equal(DragDropEffects.Move, Drag(If(target = "Plant", FindNode(_form.tvParent, target), _form.tvParent)))
+            ClickNode(FindNode(_form.tvParent.Nodes, "Unit"))
+            Assert.Equal(DragDropEffects.Move, Drag(If(target = "Plant", FindNode(_form.tvParent.Nodes, target), _form.tvParent)))
         Next
         Assert.True(IsDBNull(Query("SELECT lSystemID FROM tblController WHERE lControllerID = 11").Rows(0)(0)))
         Assert.Equal("Unit", _form.tvParent.LastNode.Text)
@@ -137,18 +137,18 @@ Public Class ExplorerTests
     Public Sub AlarmScheduleSetupSavesMinutelyScheduleAndEmailList()
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (7, 1, 'Boiler')")
         Show()
-        ClickNode(FindNode(_form.tvParent, "Boiler"))
+        ClickNode(FindNode(_form.tvParent.Nodes, "Boiler"))
 
         Dim seen = Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
             Sub(dialog)
-                Ctl(Of ComboBox)(dialog, "ComboBoxRecurrence").SelectedIndex = 5 ' Every 3 hours
-                Ctl(Of TextBox)(dialog, "txtPassword").Text = "alarmpw"
+                Member(Of ComboBox)(dialog, "ComboBoxRecurrence").SelectedIndex = 5 ' Every 3 hours
+                Member(Of TextBox)(dialog, "txtPassword").Text = "alarmpw"
                 For Each address In {"ops@example.com", "chief@example.com"}
-                    Ctl(Of TextBox)(dialog, "TextBoxNotifyEmailAddress").Text = address
-                    Ctl(Of Button)(dialog, "ButtonAddEmailToList").Enabled = True ' as typing does (KeyUp)
-                    Ctl(Of Button)(dialog, "ButtonAddEmailToList").PerformClick()
+                    Member(Of TextBox)(dialog, "TextBoxNotifyEmailAddress").Text = address
+                    Member(Of Button)(dialog, "ButtonAddEmailToList").Enabled = True ' as typing does (KeyUp)
+                    Member(Of Button)(dialog, "ButtonAddEmailToList").PerformClick()
                 Next
-                Ctl(Of Button)(dialog, "ButtonApply").PerformClick()
+                Member(Of Button)(dialog, "ButtonApply").PerformClick()
             End Sub)
 
         Assert.Equal(1, seen.Count)
@@ -164,7 +164,7 @@ Public Class ExplorerTests
         Dim shown As String = Nothing
         Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
             Sub(dialog)
-                shown = Ctl(Of ComboBox)(dialog, "ComboBoxRecurrence").Text & "|" & Ctl(Of ListBox)(dialog, "ListBoxNotificationList").Items.Count
+                shown = Member(Of ComboBox)(dialog, "ComboBoxRecurrence").Text & "|" & Member(Of ListBox)(dialog, "ListBoxNotificationList").Items.Count
                 dialog.Close()
             End Sub)
         Assert.Equal("Every 3 hours|2", shown)
@@ -174,18 +174,18 @@ Public Class ExplorerTests
     Public Sub AutoPollSetupSavesWeeklySchedule()
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (8, 1, 'Tower')")
         Show()
-        ClickNode(FindNode(_form.tvParent, "Tower"))
+        ClickNode(FindNode(_form.tvParent.Nodes, "Tower"))
 
         For Each everyXWeeks In {2, 3}
             Dim weeks = everyXWeeks
             Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(),
                 Sub(dialog)
-                    Ctl(Of RadioButton)(dialog, "rbtWeekly").Checked = True
-                    Ctl(Of NumericUpDown)(dialog, "nudEveryX").Value = weeks
-                    Ctl(Of CheckBox)(dialog, "chkMon").Checked = True
-                    Ctl(Of CheckBox)(dialog, "chkThu").Checked = True
-                    Ctl(Of DateTimePicker)(dialog, "dtpStartTime").Value = New DateTime(2026, 1, 5, 6, 30, 0)
-                    Ctl(Of Button)(dialog, "btnApply").PerformClick()
+                    Member(Of RadioButton)(dialog, "rbtWeekly").Checked = True
+                    Member(Of NumericUpDown)(dialog, "nudEveryX").Value = weeks
+                    Member(Of CheckBox)(dialog, "chkMon").Checked = True
+                    Member(Of CheckBox)(dialog, "chkThu").Checked = True
+                    Member(Of DateTimePicker)(dialog, "dtpStartTime").Value = New DateTime(2026, 1, 5, 6, 30, 0)
+                    Member(Of Button)(dialog, "btnApply").PerformClick()
                 End Sub)
             Assert.Equal(New String() {"AutoPoll Setup"}, seen.ToArray())
         Next
@@ -208,7 +208,7 @@ Public Class ExplorerTests
         AddHandler _form.OnOpenSmtpServer, Sub() requests.Add("smtp")
         AddHandler _form.AutoPollChanged, Sub() requests.Add("autopoll changed")
         Show()
-        ClickNode(FindNode(_form.tvParent, "Well"))
+        ClickNode(FindNode(_form.tvParent.Nodes, "Well"))
 
         Ctl(Of Button)("ButtonConnectToController").PerformClick()
         Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
@@ -216,11 +216,11 @@ Public Class ExplorerTests
         menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Export Data To Track3...").PerformClick()
         Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
             Sub(dialog)
-                Ctl(Of Button)(dialog, "btnOpenSmtp").PerformClick()
+                Member(Of Button)(dialog, "btnOpenSmtp").PerformClick()
                 dialog.Close()
             End Sub)
         Ctl(Of Button)("btnApplyController").PerformClick()
-        Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(), Sub(dialog) Ctl(Of Button)(dialog, "btnApply").PerformClick())
+        Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(), Sub(dialog) Member(Of Button)(dialog, "btnApply").PerformClick())
         Ctl(Of Button)("btnApplyController").PerformClick()
 
         Assert.Equal("connect 9|export 9|smtp|autopoll changed", String.Join("|", requests))
@@ -259,22 +259,9 @@ Public Class ExplorerTests
         Return e.Effect
     End Function
 
-    Private Shared Function FindNode(ByVal parent As TreeNode, ByVal text As String) As TreeNode
-        For Each node As TreeNode In parent.Nodes
-            If node.Text = text Then Return node
-            Dim found = FindNode(node, text)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
+    ''' <summary>A control of the Explorer: the designer's Friend WithEvents members, read by name.</summary>
     Private Function Ctl(Of T)(ByVal name As String) As T
-        Return Ctl(Of T)(_form, name)
-    End Function
-
-    ''' <summary>A control of the form: the designer's Friend WithEvents members, read by name.</summary>
-    Private Shared Function Ctl(Of T)(ByVal form As Form, ByVal name As String) As T
-        Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(form, Nothing), T)
+        Return Member(Of T)(_form, name)
     End Function
 
     Private Shared Function Query(ByVal sql As String) As DataTable

@@ -309,20 +309,6 @@ Public Class ReportTests
         CType(GetType(FileDialog).GetField("openSaveButton", fields).GetValue(dialog), Button).PerformClick()
     End Sub
 
-    Private Shared Function FindNode(nodes As TreeNodeCollection, text As String) As TreeNode
-        For Each node As TreeNode In nodes
-            If node.Text = text Then Return node
-            Dim found = FindNode(node.Nodes, text)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
-    ''' <summary>A designer field of a form (Friend WithEvents), by name.</summary>
-    Private Shared Function Member(Of T)(owner As Object, name As String) As T
-        Return CType(owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner, Nothing), T)
-    End Function
-
     Private Shared Sub Click(owner As Object, button As String)
         Member(Of Button)(owner, button).PerformClick()
     End Sub
