@@ -39,10 +39,7 @@ namespace Seldatix.Tests
 		/// <summary>Connects, logs on as the administrator and downloads the configuration.</summary>
 		private MultiflexM10Controller Connect()
 		{
-			this.controller = new MultiflexM10Controller("127.0.0.1", this.simulator.TelnetPort);
-			this.controller.Password = Password;
-			Assert.True(this.controller.Connect());
-			Assert.True(this.controller.Logon(Password));
+			this.controller = Simulators.LoggedOnController(this.simulator, Password);
 			Assert.Empty(Modal.Run(delegate { this.controller.DownloadFullConfiguration(); }));
 			return this.controller;
 		}

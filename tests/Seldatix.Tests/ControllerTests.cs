@@ -33,11 +33,7 @@ namespace Seldatix.Tests
 
 		private MultiflexM10Controller ConnectByTelnet()
 		{
-			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", this.simulator.TelnetPort);
-			controller.Password = Password;
-			Assert.True(controller.Connect());
-			Assert.True(controller.Logon(controller.Password));
-			return controller;
+			return Simulators.LoggedOnController(this.simulator, Password);
 		}
 
 		private static void Download(Controller controller)

@@ -100,10 +100,7 @@ namespace Seldatix.Tests
 		{
 			Simulator simulator = new Simulator("secret");
 			simulator.Start(0, 0);
-			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", simulator.TelnetPort);
-			controller.Password = "secret";
-			Assert.True(controller.Connect());
-			Assert.True(controller.Logon(controller.Password));
+			MultiflexM10Controller controller = Simulators.LoggedOnController(simulator, "secret");
 
 			AquaDoc design = new AquaDoc(false);
 			SeldatixIONode sensor = PaletteNode(new SeldatixSensorNode(), Color.SteelBlue, 54f, GoObject.MiddleRight);
@@ -151,10 +148,7 @@ namespace Seldatix.Tests
 		{
 			Simulator simulator = new Simulator("secret");
 			simulator.Start(0, 0);
-			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", simulator.TelnetPort);
-			controller.Password = "secret";
-			Assert.True(controller.Connect());
-			Assert.True(controller.Logon(controller.Password));
+			MultiflexM10Controller controller = Simulators.LoggedOnController(simulator, "secret");
 			string path = Path.Combine(Path.GetTempPath(), "seldatix-liveview-close-test.txv");
 			Form main = new Form();
 			main.IsMdiContainer = true;
