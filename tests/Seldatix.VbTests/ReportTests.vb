@@ -90,18 +90,10 @@ Public Class ReportTests
     Public Sub SavedReportOpensAgainWithItsPages()
         Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
         Dim viewer = OpenViewer()
-        Dim seen = Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
-                             Sub(form)
-                                 FillSetup(form, "Bleed [A]", Day1, Day1.AddHours(11))
-                                 Click(form, "btnOK")
-                             End Sub)
+        Dim seen = InsertPage(viewer, "Bleed [A]", Day1, Day1.AddHours(11))
         ' Saved twice: the second Save updates what the first one stored.
         For i As Integer = 1 To 2
-            seen.AddRange(Modal.Run(Sub() Member(Of MenuItem)(viewer, "mnuSave").PerformClick(),
-                                    Sub(form)
-                                        Member(Of TextBox)(form, "txtReportName").Text = "Tower day"
-                                        Click(form, "btnSave")
-                                    End Sub))
+            seen.AddRange(Save(viewer, "Tower day"))
         Next
         viewer.Close()
 
@@ -164,20 +156,12 @@ Public Class ReportTests
         Dim viewer = OpenViewer()
         Dim tabs = Member(Of TabControl)(viewer, "tcReportPages")
         For i As Integer = 1 To 2
-            Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
-                      Sub(form)
-                          FillSetup(form, "Bleed [A]", Day1, Day1.AddHours(11))
-                          Click(form, "btnOK")
-                      End Sub)
+            InsertPage(viewer, "Bleed [A]", Day1, Day1.AddHours(11))
         Next
         Save(viewer, "Tower day")
 
         ' Page 3 is stored, then a new page 4 is not: both go.
-        Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
-                  Sub(form)
-                      FillSetup(form, "Bleed [A]", Day1, Day1.AddHours(11))
-                      Click(form, "btnOK")
-                  End Sub)
+        InsertPage(viewer, "Bleed [A]", Day1, Day1.AddHours(11))
         For Each page As Integer In {2, 2}
             tabs.SelectedIndex = page
             Assert.Equal({"Confirm Delete: Are you sure you want to delete this report page?"}, Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsDeletePage").PerformClick()).ToArray())
@@ -220,14 +204,23 @@ Public Class ReportTests
     End Sub
 
 #Region " Helpers "
-    ''' <summary>File > Save Report, named.</summary>
-    Private Shared Sub Save(viewer As ReportViewer, name As String)
-        Modal.Run(Sub() Member(Of MenuItem)(viewer, "mnuSave").PerformClick(),
-                  Sub(form)
-                      Member(Of TextBox)(form, "txtReportName").Text = name
-                      Click(form, "btnSave")
-                  End Sub)
-    End Sub
+    ''' <summary>Reports > Insert Page, set up for the test and span given; returns the windows seen.</summary>
+    Private Shared Function InsertPage(viewer As ReportViewer, test As String, start As Date, [end] As Date) As List(Of String)
+        Return Modal.Run(Sub() Member(Of MenuItem)(viewer, "menuItemReportsInsertPage").PerformClick(),
+                         Sub(form)
+                             FillSetup(form, test, start, [end])
+                             Click(form, "btnOK")
+                         End Sub)
+    End Function
+
+    ''' <summary>File > Save Report, named; returns the windows seen.</summary>
+    Private Shared Function Save(viewer As ReportViewer, name As String) As List(Of String)
+        Return Modal.Run(Sub() Member(Of MenuItem)(viewer, "mnuSave").PerformClick(),
+                         Sub(form)
+                             Member(Of TextBox)(form, "txtReportName").Text = name
+                             Click(form, "btnSave")
+                         End Sub)
+    End Function
 
     Private Shared Sub Execute(ParamArray sql() As String)
         Dim db As New DataAccessOleDbStyle
