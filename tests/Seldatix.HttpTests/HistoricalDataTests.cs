@@ -181,7 +181,7 @@ namespace Seldatix.Tests
 				string status = Find(form, "labelStatus").Text;
 				form.Close();
 
-				Assert.Equal(1, seen.Count);
+				Assert.True(seen.Count == 1, string.Join(" | ", seen.ToArray()));
 				Assert.StartsWith("Historical Data Import: Historical Data has been inserted", seen[0]);
 				Assert.Equal("The historical data of Plant\\Tower 1 has been downloaded.", status);
 				Assert.Equal("2=96 3=96 A=288 B=288 O=96", Describe(Query("SELECT t.sChannel, COUNT(*) FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID WHERE t.lControllerID = 1 GROUP BY t.sChannel ORDER BY t.sChannel")));
