@@ -98,6 +98,7 @@ namespace MultiflexSimulator
 			meter.Resolution = 0;
 			meter.Compensation = "ContactHead Meter";
 			meter.VolumeToday = 1250;
+			meter.LoggedVolume = meter.VolumeToday;
 			meter.VolumeThisYear = 385000;
 			meter.VolumeLastYear = 410500;
 			SimulatedInput contact = this.inputs['P' - 'A'];
@@ -138,6 +139,7 @@ namespace MultiflexSimulator
 
 			// the controller has been logging for a day before it is first reached
 			foreach (SimulatedInput input in this.inputs) input.LastLogged = now.AddDays(-1);
+			foreach (SimulatedRelay relay in this.relays) relay.LastLogged = now.AddDays(-1);
 			this.Evaluate(now);
 		}
 
@@ -575,19 +577,33 @@ namespace MultiflexSimulator
 				xml.Append("<ch><chi>" + input.Letter + "</chi><chn>" + Xml(input.Name) + "</chn><chu>" + Xml(input.Units) + "</chu><chua>" + N(input.HighAlarm) +
 					"</chua><chla>" + N(input.LowAlarm) + "</chla><t_p>" + N(input.LogPeriodMinutes) + "</t_p><chus>0</chus><chls>0</chls><cht>" + input.Kind +
 					"</cht><chc></chc>\r\n");
-				string prefix = input.Letter + ",";
-				foreach (string record in this.history)
-				{
-					if (!record.StartsWith(prefix)) continue;
-					string[] r = record.Split(',');
-					DateTime stamp = DateTime.Parse(r[1], Invariant);
-					if (stamp < start || stamp >= end) continue;
-					xml.Append("<hd><dt>" + r[1] + "</dt><av>" + r[2] + "</av><mv>" + r[3] + "</mv><lv>" + r[4] + "</lv><t>" + r[5] + "</t><s></s></hd>\r\n");
-				}
+				this.AppendHistory(xml, input.Letter + ",", start, end);
+				xml.Append("</ch>\r\n");
+			}
+			foreach (SimulatedRelay relay in this.relays)
+			{
+				if (!relay.Enabled) continue;
+				xml.Append("<ch><chi>" + (relay.Number - 1) + "</chi><chn>" + Xml(relay.Name) + "</chn><chu>min</chu><t_p>" + N(relay.LogPeriodMinutes) + "</t_p><chus>" +
+					Xml(relay.SetpointA) + "</chus><chls>" + Xml(relay.SetpointB) + "</chls><cht>R</cht><chc>" + Xml(relay.ControlEquation) + "</chc>\r\n");
+				this.AppendHistory(xml, (relay.Number - 1) + ",", start, end);
 				xml.Append("</ch>\r\n");
 			}
 			xml.Append("</controller_history_cnd>\r\n");
 			reply.Append(xml.ToString());
+		}
+
+		/// <summary>The logged records of one channel (prefix "A," or a relay's "0,") within the span: a sensor's average,
+		/// maximum and minimum, a meter's volume today (t) and since the last log (s), a contact's or relay's minutes on (s).</summary>
+		private void AppendHistory(StringBuilder xml, string prefix, DateTime start, DateTime end)
+		{
+			foreach (string record in this.history)
+			{
+				if (!record.StartsWith(prefix)) continue;
+				string[] r = record.Split(',');
+				DateTime stamp = DateTime.Parse(r[1], Invariant);
+				if (stamp < start || stamp >= end) continue;
+				xml.Append("<hd><dt>" + r[1] + "</dt><av>" + r[2] + "</av><mv>" + r[3] + "</mv><lv>" + r[4] + "</lv><t>" + r[5] + "</t><s>" + r[6] + "</s></hd>\r\n");
+			}
 		}
 
 		private static string Xml(string text)
@@ -1103,7 +1119,7 @@ namespace MultiflexSimulator
 
 		/// <summary>
 		/// Brings the process up to now: alarms, relays driven by their control equation and setpoints,
-		/// and the history log of each input at its log period.
+		/// and the history log of each input and relay at its log period.
 		/// </summary>
 		private void Evaluate(DateTime now)
 		{
@@ -1117,6 +1133,19 @@ namespace MultiflexSimulator
 				{
 					input.AlarmSince = DateTime.MinValue;
 					input.AlarmAcknowledged = false;
+				}
+			}
+			// relays log their minutes on before they switch: their state holds what they did up to now
+			foreach (SimulatedRelay relay in this.relays)
+			{
+				if (!relay.Enabled || relay.LogPeriodMinutes <= 0) continue;
+				TimeSpan period = TimeSpan.FromMinutes(relay.LogPeriodMinutes);
+				while (now - relay.LastLogged >= period)
+				{
+					relay.LastLogged += period;
+					double onMinutes = relay.OnMinutesTodayBefore + (relay.On ? Math.Max(0, (relay.LastLogged - relay.OnSince).TotalMinutes) : 0);
+					this.history.Add((relay.Number - 1) + "," + relay.LastLogged.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + ",,,,," + N(Math.Round(onMinutes - relay.LoggedOnMinutes, 2)));
+					relay.LoggedOnMinutes = onMinutes;
 				}
 			}
 			foreach (SimulatedRelay relay in this.relays)
@@ -1168,7 +1197,9 @@ namespace MultiflexSimulator
 					bool sampled = input.PeriodSamples > 0;
 					this.history.Add(input.Letter + "," + input.LastLogged.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + "," +
 						N(sampled ? Math.Round(input.PeriodSum / input.PeriodSamples, 4) : value) + "," + N(sampled ? input.PeriodMax : value) + "," +
-						N(sampled ? input.PeriodMin : value) + "," + (input.Kind == 'M' ? N(input.VolumeToday) : ""));
+						N(sampled ? input.PeriodMin : value) + "," + (input.Kind == 'M' ? N(input.VolumeToday) : "") + "," +
+						(input.Kind == 'M' ? N(input.VolumeToday - input.LoggedVolume) : input.Kind == 'C' ? N(input.Closed ? input.LogPeriodMinutes : 0) : ""));
+					input.LoggedVolume = input.VolumeToday;
 					input.PeriodMax = double.MinValue;
 					input.PeriodMin = double.MaxValue;
 					input.PeriodSum = 0;

@@ -44,6 +44,8 @@ namespace MultiflexSimulator
 		public double VolumeToday;
 		public double VolumeThisYear;
 		public double VolumeLastYear;
+		/// <summary>The volume today at the last log: the next log holds the volume since.</summary>
+		public double LoggedVolume;
 		// contacts
 		public bool Closed;
 		public double OnTimeTodayMinutes;
@@ -109,6 +111,9 @@ namespace MultiflexSimulator
 		public bool Enabled;
 		public string Name = "";
 		public double LogPeriodMinutes = 60;
+		public DateTime LastLogged;
+		/// <summary>The minutes on up to the last log: the next log holds the minutes on since.</summary>
+		public double LoggedOnMinutes;
 		public int EventCycle = 7;
 		public int CurrentDayInCycle = 1;
 
