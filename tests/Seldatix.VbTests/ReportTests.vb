@@ -84,6 +84,17 @@ Public Class ReportTests
         Assert.Equal(14, sampleRows)
         Dim chart = PageChart(OpenViewer(), 0)
         Assert.Equal(Day1Readings(2), Points(chart, 0))
+        ' Saved, then Edit Page swaps the formula for the pH test and Save again: the formula's link goes.
+        Save(OpenViewer(), "Formula day")
+        Modal.Run(Sub() Member(Of MenuItem)(OpenViewer(), "menuItemReportsEditPage").PerformClick(),
+                  Sub(form)
+                      Member(Of ListBox)(form, "lsbSelectedParams").SelectedIndex = 0
+                      Click(form, "btnRemoveItem")
+                      FillSetup(form, "pH [1]", Day1, Day1.AddHours(23))
+                      Click(form, "btnOK")
+                  End Sub)
+        Save(OpenViewer(), "Formula day")
+        Assert.Empty(Query("SELECT lReportFormulaID FROM tblReportFormula").Rows)
     End Sub
 
     <Fact>

@@ -115,8 +115,7 @@ Public Class ReportMaintenance
       Dim data2 As New DataAccessOleDbStyle
       data2.NewConnection()
 
-      ' An empty list inserts nothing. DeleteSomeTests also deletes nothing then, so all existing
-      ' links stay.
+      ' An empty list inserts nothing, and DeleteSomeTests then deletes every link of the page.
       For iCount = 0 To TestIDList.Count - 1
 
         Sql = "INSERT INTO tblReportTest"
@@ -237,8 +236,8 @@ Public Class ReportMaintenance
       End If
     Next
 
-    ' An empty list skips the delete. With NOT IN () the statement would not be valid, and
-    ' clearing every formula this way is not possible.
+    ' With NOT IN () the statement would not be valid, so an empty list deletes every formula
+    ' link of the page instead.
     If FormulaList.Length > 0 Then
       SQL = "DELETE FROM tblReportFormula WHERE lFormulaID NOT IN (" & FormulaList & ") AND lReportID = " & ReportID
 
@@ -248,6 +247,19 @@ Public Class ReportMaintenance
         data2.ExecuteNonQuery(SQL)
         data2.CloseConnection()
         data2 = Nothing
+      Catch x As Exception
+        MsgBox(x.ToString)
+      End Try
+    Else
+      Try
+        Dim DbPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Torlelio\Seldatix\Data\seldatix.mdb")
+        Using Con As New JetOleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & DbPath)
+          Using Cmd As New JetOleDb.OleDbCommand("DELETE FROM tblReportFormula WHERE lReportID = ?", Con)
+            Cmd.Parameters.AddWithValue("?", ReportID)
+            Con.Open()
+            Cmd.ExecuteNonQuery()
+          End Using
+        End Using
       Catch x As Exception
         MsgBox(x.ToString)
       End Try
@@ -280,6 +292,9 @@ Public Class ReportMaintenance
       Catch x As Exception
         MsgBox(x.ToString)
       End Try
+    Else
+      ' No test is left on the page: every test link of the page goes.
+      DeleteAllTests(ReportID)
     End If
   End Sub
 
