@@ -484,11 +484,9 @@ namespace Gigasoft.ProEssentials
 					using (SolidBrush brush = new SolidBrush(color))
 					{
 						List<double> ticks = this.YTicks(axis);
-						double step = ticks.Count > 1 ? ticks[1] - ticks[0] : 1;
-						string format = step >= 1 ? "0" : "0." + new string('#', Math.Min(6, (int)Math.Ceiling(-Math.Log10(step))));
 						foreach (double v in ticks)
 						{
-							string text = this.GridNumber(0, v, v.ToString(format, CultureInfo.CurrentCulture));
+							string text = this.GridNumber(0, v, v.ToString("0.######", CultureInfo.CurrentCulture));
 							g.DrawString(text, font, brush, new RectangleF(columnRight - axisWidth + 14, this.YPixel(axis, v) - font.Height, axisWidth - 14, font.Height * 2), rightAlign);
 						}
 						this.state.Set("Grid.WorkingAxis", axis);

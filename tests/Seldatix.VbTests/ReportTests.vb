@@ -57,6 +57,11 @@ Public Class ReportTests
         Assert.Equal(1, chart.PeData.Subsets)
         Assert.Equal("Tower pH", chart.PeString.MainTitle)
         Assert.Equal(Day1Readings(1), Points(chart, 0))
+        ' Each Y grid line is labelled with its own value.
+        Dim labels As New List(Of EventArg.CustomGridNumberEventArgs)
+        AddHandler chart.PeCustomGridNumber, Sub(sender, e) If e.AxisType = 0 Then labels.Add(e)
+        chart.DrawToBitmap(New System.Drawing.Bitmap(chart.Width, chart.Height), chart.ClientRectangle)
+        Assert.Equal(labels.Select(Function(label) label.NumberValue.ToString("0.######")).ToArray(), labels.Select(Function(label) label.NumberString).ToArray())
         ' The page's Update rebuilds it from its own date pickers, which hold its span.
         Click(Pages(OpenViewer())(0), "btnUpdateDatespan")
         Assert.Equal(Day1Readings(1), Points(chart, 0))
