@@ -90,7 +90,9 @@ namespace Seldatix.Tests
 
 			Assert.Equal("River Site", this.simulator.State.SiteName);
 			Assert.Contains(",6,ATS0=6,", this.Device("CC"));
-			Close(form);
+			Get<TextBox>(form, "textBoxSiteName").Text = "Lake Site";
+			Click(form, "buttonOK");
+			Assert.Equal(new object[] { "Lake Site", true }, new object[] { this.simulator.State.SiteName, form.IsDisposed });
 		}
 
 		[Fact]

@@ -76,9 +76,10 @@ namespace Torlelio.Seldatix.Forms {
         {
             TextBox txt = ((TextBox)(sender));
             string value = txt.Text.Trim();
-            // Text is trimmed first, so a whitespace-only entry is rejected. Cancelling keeps
-            // focus on the box until it is valid.
-            if (((value.Length < 1) 
+            // Text is trimmed first, so a whitespace-only entry is rejected. An empty box is left
+            // alone (Save stays disabled for it), as closing the form validates every box.
+            // Cancelling keeps focus on the box until it is valid.
+            if ((((value.Length < 1) && (txt.TextLength > 0)) 
                         || this.ContainsHTMLChars(value)))
             {
                 this.errorProviderSystemProperties.SetError(txt, "Invalid text");
