@@ -110,6 +110,9 @@ namespace Seldatix.Tests
 			design.Add(label);
 			label.IOBinding = "A";
 			label.Position = new PointF(0f, 100f);
+			IODataLabel contact = new IODataLabel();
+			design.Add(contact);
+			contact.IOBinding = "P";
 			string path = Path.Combine(Path.GetTempPath(), "seldatix-liveview-live-test.txv");
 
 			LiveViewForm form = new LiveViewForm("");
@@ -126,7 +129,7 @@ namespace Seldatix.Tests
 				simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 6.1; });
 				controller.AutomaticUpdateInterval = 0.2f;
 				controller.StartAutomaticUpdate();
-				Assert.True(Wait.Until(delegate { return Assert.Single(All<IODataLabel>(live)).Text.Contains("6.10 pH"); }, 10000));
+				Assert.True(Wait.Until(delegate { return All<IODataLabel>(live)[0].Text.Contains("6.10 pH"); }, 10000));
 				controller.StopAutomaticUpdate();
 			});
 			controller.Disconnect();
@@ -135,7 +138,8 @@ namespace Seldatix.Tests
 			File.Delete(path);
 			Assert.Empty(boxes);
 
-			Assert.StartsWith("pH Tower (", Assert.Single(All<IODataLabel>(live)).Text);
+			Assert.StartsWith("pH Tower (", All<IODataLabel>(live)[0].Text);
+			Assert.Contains("\n480.0min\r", All<IODataLabel>(live)[1].Text);	// as the contact dialog: 480 min
 			SeldatixSensorNode node = Assert.Single(All<SeldatixSensorNode>(live));
 			Assert.Equal(IO.IOState.Active, node.IOState);
 			Assert.False(node.Label.Visible);

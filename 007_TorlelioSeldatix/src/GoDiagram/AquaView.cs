@@ -159,8 +159,7 @@ namespace Torlelio.Seldatix.GoDiagram
                                             contactI = (MultiflexContactInput)controller.Inputs[(int)ioBinding[0] - 65];
                                             labelText = contactI.Name;
                                             labelText = labelText + " (" + contactI.Location.ToString() + ")";
-                                            // The hours total is shown with a "min" suffix.
-                                            labelText = labelText + "\r\n" + (contactI.ActuationOnTime.TotalHours).ToString("N1") + "min";
+                                            labelText = labelText + "\r\n" + (contactI.ActuationOnTime.TotalMinutes).ToString("N1") + "min";
                                             labelText = labelText + "\r\n" + contactI.CurrentState;
                                         }
                                     } else {
