@@ -79,6 +79,8 @@ namespace Seldatix.Tests
 			});
 			File.Delete(path);
 			Assert.Empty(boxes);
+			// a folder that cannot be written, even by root: the save stops after the message
+			Modal.Run(delegate { Assert.False(new SeldatixGoDiagramManager().SaveDocument(doc, "/sys/seldatix-liveview-test.txv")); });
 
 			SeldatixSensorNode sensor2 = Assert.Single(All<SeldatixSensorNode>(loaded));
 			SeldatixRelayNode relay2 = Assert.Single(All<SeldatixRelayNode>(loaded));

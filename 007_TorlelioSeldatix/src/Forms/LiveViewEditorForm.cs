@@ -756,8 +756,8 @@ namespace Torlelio.Seldatix.Forms
 
 		/// <summary>
 		/// Returns true when the caller should abandon its action. That happens when the user picks
-		/// Cancel or dismisses the Save dialog. An unmodified document returns false without
-		/// prompting.
+		/// Cancel, dismisses the Save dialog or the save fails. An unmodified document returns false
+		/// without prompting.
 		/// </summary>
 		private bool SaveDocument()
 		{
@@ -773,7 +773,7 @@ namespace Torlelio.Seldatix.Forms
 						// we have to do save as the first time
 						if( lastSavedPath.Length > 0 )
 						{
-							gdm.SaveDocument((AquaDoc)goView.Document, lastSavedPath);
+							cancel = !gdm.SaveDocument((AquaDoc)goView.Document, lastSavedPath);
 						}
 						else
 						{
@@ -781,7 +781,7 @@ namespace Torlelio.Seldatix.Forms
 							dr = saveFileDialog.ShowDialog();
 							if( dr == DialogResult.OK )
 							{
-								gdm.SaveDocument((AquaDoc)goView.Document, saveFileDialog.FileName);
+								cancel = !gdm.SaveDocument((AquaDoc)goView.Document, saveFileDialog.FileName);
 							}
 							else
 							{
@@ -834,8 +834,8 @@ namespace Torlelio.Seldatix.Forms
 			// A document never saved or opened has no path, so Save falls through to Save As.
 			if( lastSavedPath.Length > 0 )
 			{
-				gdm.SaveDocument((AquaDoc)goView.Document, lastSavedPath);
-				goView.Document.IsModified = false;
+				if( gdm.SaveDocument((AquaDoc)goView.Document, lastSavedPath) )
+					goView.Document.IsModified = false;
 			}
 			else
 			{
@@ -849,9 +849,8 @@ namespace Torlelio.Seldatix.Forms
 			saveFileDialog.InitialDirectory = customViewsPath;
 
 			DialogResult dr = saveFileDialog.ShowDialog();
-			if( dr == DialogResult.OK )
+			if( dr == DialogResult.OK && gdm.SaveDocument((AquaDoc)goView.Document, saveFileDialog.FileName) )
 			{
-				gdm.SaveDocument((AquaDoc)goView.Document, saveFileDialog.FileName);
 				// Save, Save As and Open all set lastSavedPath, so later saves go to the same file
 				// without asking.
 				lastSavedPath = saveFileDialog.FileName;

@@ -551,7 +551,7 @@ namespace Torlelio.Seldatix.GoDiagram
 		/// <summary>
 		/// Writes the diagram as linked rows: Node, a per-type table, ports, images, and links with
 		/// their points. The permission check only shows help; the write is attempted anyway, and
-		/// true is returned only if WriteXml does not throw.
+		/// true is returned only if WriteXml does not throw (a denied write returns false).
 		/// </summary>
 		public bool SaveDocument(AquaDoc doc, string savePath)
 		{
@@ -861,9 +861,15 @@ namespace Torlelio.Seldatix.GoDiagram
 			}
 
 
-			ds.WriteXml(savePath);
+			try
+			{
+				ds.WriteXml(savePath);
 
-			success = true;
+				success = true;
+			}
+			catch(UnauthorizedAccessException)
+			{
+			}
             
 			return success;
 		}
@@ -1046,12 +1052,19 @@ namespace Torlelio.Seldatix.GoDiagram
 
 			savePath = Path.Combine(savePath, ((Control)palette).Text + ".txp");
 
+			CheckDirectoryPermissions(Path.GetDirectoryName(savePath));
 			// The existing file is deleted first, so a failed WriteXml leaves no palette file
-			// behind.
-			if(File.Exists(savePath))
-				File.Delete(savePath);
+			// behind. A denied write stops the save after the permission message.
+			try
+			{
+				if(File.Exists(savePath))
+					File.Delete(savePath);
 
-			ds.WriteXml(savePath);
+				ds.WriteXml(savePath);
+			}
+			catch(UnauthorizedAccessException)
+			{
+			}
 		}
 	}
 }
