@@ -126,9 +126,9 @@ namespace Seldatix.Tests
 			string backup = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Seldatix Database Backup"), "seldatix.mdb");
 			File.Delete(backup);
 
-			// DBUpdater.exe is started from the current folder, as beside the installed program.
+			// DBUpdater.exe is started from the current folder: Seldatix.exe's, as start-seldatix.sh starts it.
 			string directory = Environment.CurrentDirectory;
-			Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+			Environment.CurrentDirectory = Path.GetDirectoryName(TestDatabase.RepositoryFile("007_TorlelioSeldatix/src/bin/Debug/net48/Seldatix.exe"));
 			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
 			List<string> seen;
 			try

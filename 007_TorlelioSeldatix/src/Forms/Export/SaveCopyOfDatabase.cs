@@ -396,9 +396,9 @@ namespace Torlelio.Seldatix.Forms.Export
 				{
 					try
 					{
-						// A relative name resolves against the process's current directory. The
-						// updater is offered only when found there, and this step is skipped
-						// without a message otherwise.
+						// A relative name resolves against the process's current directory,
+						// Seldatix.exe's, beside which the build places DBUpdater.exe; the updater
+						// is offered only when found there.
 						if (System.IO.File.Exists("DBUpdater.exe")) 
 						{
 							DialogResult answer = MessageBox.Show("Seldatix needs to update the new database.\r\n\r\nClick OK to update the database", "Run DBUpdater.exe", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation);
