@@ -207,6 +207,8 @@ Partial Public Class frmComponentSetup
         Dim connectMethod As Integer = CommInterface.DefConnect.Direct
         If rbtDefaultIP.Checked Then
             connectMethod = CommInterface.DefConnect.TCP
+        ElseIf rbtDefaultPhone.Checked AndAlso (cboControllerType.Text = "Aegis" OrElse cboControllerType.Text = "DCM" OrElse cboControllerType.Text = "ProMix") Then
+            connectMethod = CommInterface.DefConnect.GPRS
         ElseIf rbtDefaultPhone.Checked Then
             connectMethod = CommInterface.DefConnect.Modem
         End If

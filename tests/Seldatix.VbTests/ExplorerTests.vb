@@ -67,13 +67,14 @@ Public Class ExplorerTests
     Public Sub ApplyingGprsControllerByPhoneKeepsGprs()
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lDefaultConnectMethodID, sPhoneNumber) VALUES (4, 1, 'Remote', 12, '5550100')")
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lDefaultConnectMethodID, sPhoneNumber) VALUES (5, 2, 'Dialled', 2, '5550101')")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lControllerTypeID, lDefaultConnectMethodID, sPhoneNumber) VALUES (6, 3, 'Aegis', 5, 2, '5550102')")
         Show()
-        For Each name In {"Remote", "Dialled"}
+        For Each name In {"Remote", "Dialled", "Aegis"}
             ClickNode(FindNode(_form.tvParent.Nodes, name))
             Ctl(Of RadioButton)("rbtDefaultPhone").Checked = True
             Ctl(Of Button)("btnApplyController").PerformClick()
         Next
-        Assert.Equal("12,1", Ids("SELECT lDefaultConnectMethodID FROM tblController ORDER BY lControllerID"))
+        Assert.Equal("12,1,12", Ids("SELECT lDefaultConnectMethodID FROM tblController ORDER BY lControllerID"))
     End Sub
 
     <Fact>
