@@ -3,8 +3,8 @@ Option Explicit On
 ''' <summary>
 ''' The auto-poll (historical data) schedule of one controller: start date and time, recurrence
 ''' (every X hours, days or weeks on chosen days, or a day of the month), the history range to
-''' download, e-mail out and the logon password. Apply hands the schedule to the caller's
-''' GetAutoPollStructure, which saves it.
+''' download, e-mail out and the addresses mailed, and the logon password. Apply hands the
+''' schedule to the caller's GetAutoPollStructure, which saves it.
 ''' </summary>
 Public Class frmAutoPollSetup
     Inherits System.Windows.Forms.Form
@@ -55,6 +55,11 @@ Public Class frmAutoPollSetup
     Friend WithEvents btnOpenSmtp As System.Windows.Forms.Button
     Friend WithEvents lblPassword As System.Windows.Forms.Label
     Friend WithEvents txtPassword As System.Windows.Forms.TextBox
+    Friend WithEvents lblNotify As System.Windows.Forms.Label
+    Friend WithEvents txtNotifyEmail As System.Windows.Forms.TextBox
+    Friend WithEvents btnAddEmail As System.Windows.Forms.Button
+    Friend WithEvents lstNotify As System.Windows.Forms.ListBox
+    Friend WithEvents btnRemoveEmail As System.Windows.Forms.Button
     Friend WithEvents btnApply As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
 
@@ -85,6 +90,11 @@ Public Class frmAutoPollSetup
         Me.btnOpenSmtp = New System.Windows.Forms.Button
         Me.lblPassword = New System.Windows.Forms.Label
         Me.txtPassword = New System.Windows.Forms.TextBox
+        Me.lblNotify = New System.Windows.Forms.Label
+        Me.txtNotifyEmail = New System.Windows.Forms.TextBox
+        Me.btnAddEmail = New System.Windows.Forms.Button
+        Me.lstNotify = New System.Windows.Forms.ListBox
+        Me.btnRemoveEmail = New System.Windows.Forms.Button
         Me.btnApply = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
         Me.grpRecurrence.SuspendLayout()
@@ -180,23 +190,40 @@ Public Class frmAutoPollSetup
         Me.txtPassword.PasswordChar = "*"c
         Me.txtPassword.MaxLength = 20
         '
+        'lstNotify: the addresses the results are mailed to
+        '
+        Me.lblNotify.Text = "E-mail to:"
+        Me.lblNotify.Location = New System.Drawing.Point(16, 282)
+        Me.lblNotify.Size = New System.Drawing.Size(128, 16)
+        Me.txtNotifyEmail.Location = New System.Drawing.Point(152, 280)
+        Me.txtNotifyEmail.Size = New System.Drawing.Size(200, 20)
+        Me.btnAddEmail.Text = "Add"
+        Me.btnAddEmail.Location = New System.Drawing.Point(360, 279)
+        Me.btnAddEmail.Size = New System.Drawing.Size(75, 23)
+        Me.lstNotify.Location = New System.Drawing.Point(152, 306)
+        Me.lstNotify.Size = New System.Drawing.Size(200, 56)
+        Me.btnRemoveEmail.Text = "Remove"
+        Me.btnRemoveEmail.Location = New System.Drawing.Point(360, 306)
+        Me.btnRemoveEmail.Size = New System.Drawing.Size(75, 23)
+        '
         'btnApply, btnCancel
         '
         Me.btnApply.Text = "Apply"
-        Me.btnApply.Location = New System.Drawing.Point(296, 284)
+        Me.btnApply.Location = New System.Drawing.Point(296, 372)
         Me.btnApply.Size = New System.Drawing.Size(75, 23)
         Me.btnCancel.Text = "Cancel"
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(380, 284)
+        Me.btnCancel.Location = New System.Drawing.Point(380, 372)
         Me.btnCancel.Size = New System.Drawing.Size(75, 23)
         '
         'frmAutoPollSetup
         '
         Me.AcceptButton = Me.btnApply
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(464, 316)
+        Me.ClientSize = New System.Drawing.Size(464, 404)
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.dtpStartDate, Me.dtpStartTime, Me.grpRecurrence, Me.lblHistoryRange, _
-            Me.cboHistoryRange, Me.cbEMailOut, Me.btnOpenSmtp, Me.lblPassword, Me.txtPassword, Me.btnApply, Me.btnCancel})
+            Me.cboHistoryRange, Me.cbEMailOut, Me.btnOpenSmtp, Me.lblPassword, Me.txtPassword, _
+            Me.lblNotify, Me.txtNotifyEmail, Me.btnAddEmail, Me.lstNotify, Me.btnRemoveEmail, Me.btnApply, Me.btnCancel})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -247,6 +274,48 @@ Public Class frmAutoPollSetup
         End If
         cbEMailOut.Checked = _autoPoll.EMailEnabled
         txtPassword.Text = _autoPoll.password
+
+        Dim notify As New DataSet
+        Dim cmd As JetOleDb.OleDbCommand = NotifyCommand("SELECT sEmailAddress FROM tblAutoPollNotify WHERE lAutoPollID = ?", _autoPoll.autoPollID)
+        Call New JetOleDb.OleDbDataAdapter(cmd).Fill(notify, "Notify")
+        cmd.Connection.Close()
+        For Each row As DataRow In notify.Tables(0).Rows
+            lstNotify.Items.Add(row("sEmailAddress"))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A statement on the Seldatix database, its connection open, with the values bound in order to
+    ''' its ? placeholders. The caller closes the connection.
+    ''' </summary>
+    Private Function NotifyCommand(ByVal sql As String, ByVal ParamArray values() As Object) As JetOleDb.OleDbCommand
+        Dim dbPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Torlelio\Seldatix\Data\seldatix.mdb")
+        Dim cmd As New JetOleDb.OleDbCommand(sql, New JetOleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & dbPath))
+        For Each value As Object In values
+            cmd.Parameters.AddWithValue("?", value)
+        Next
+        cmd.Connection.Open()
+        Return cmd
+    End Function
+
+    ''' <summary>
+    ''' Replaces the notify rows of the saved schedule with the list box contents, as
+    ''' AutoPollAlarmsSetup does for the alarm schedule. Call it only after the schedule has its id.
+    ''' </summary>
+    Private Sub UpdateEmailNotificationList(ByVal controllerID As Int32, ByVal autoPollID As Int32)
+        Dim cmd As JetOleDb.OleDbCommand
+        Try
+            cmd = NotifyCommand("DELETE FROM tblAutoPollNotify WHERE lAutoPollID = ?", autoPollID)
+            cmd.ExecuteNonQuery()
+            cmd.Connection.Close()
+            For Each email As String In lstNotify.Items
+                cmd = NotifyCommand("INSERT INTO tblAutoPollNotify (lControllerID,sEmailAddress,lAutoPollID) VALUES(?,?,?)", controllerID, email, autoPollID)
+                cmd.ExecuteNonQuery()
+                cmd.Connection.Close()
+            Next
+        Catch ex As Exception
+            MsgBox("An error occurred while trying to add the notification list to the database. " & ex.ToString, MsgBoxStyle.Exclamation, "Email Notification")
+        End Try
     End Sub
 
     ''' <summary>
@@ -301,6 +370,7 @@ Public Class frmAutoPollSetup
         Else
             _autoPoll.recurTypeID = udtAutoPollRecurType.Monthly
         End If
+        nudEveryX_ValueChanged(nudEveryX, EventArgs.Empty)
         _autoPoll.runOnSun = chkSun.Checked
         _autoPoll.runOnMon = chkMon.Checked
         _autoPoll.runOnTue = chkTue.Checked
@@ -324,6 +394,7 @@ Public Class frmAutoPollSetup
         ' Bound at run time, like AutoPollAlarmsSetup's call of GetAutoPollAlarmSchedule; the
         ' caller saves the schedule and hands back its ID.
         _caller.GetAutoPollStructure(_autoPoll)
+        UpdateEmailNotificationList(_autoPoll.controllerID, _autoPoll.autoPollID)
 
         RaiseEvent AutoPollUpdated()
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -336,6 +407,17 @@ Public Class frmAutoPollSetup
 
     Private Sub btnOpenSmtp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenSmtp.Click
         RaiseEvent OpenSmtpConfigForm()
+    End Sub
+
+    Private Sub btnAddEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddEmail.Click
+        If txtNotifyEmail.Text.Trim.Length > 0 AndAlso Not lstNotify.Items.Contains(txtNotifyEmail.Text.Trim) Then
+            lstNotify.Items.Add(txtNotifyEmail.Text.Trim)
+        End If
+        txtNotifyEmail.Clear()
+    End Sub
+
+    Private Sub btnRemoveEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveEmail.Click
+        lstNotify.Items.Remove(lstNotify.SelectedItem)
     End Sub
 #End Region
 

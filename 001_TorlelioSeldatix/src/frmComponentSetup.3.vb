@@ -281,6 +281,11 @@ Partial Public Class frmComponentSetup
 
         selectedSeldatixNode = e.Node
 
+        ' Mono raises AfterSelect with no node once the tree has been rebuilt.
+        If selectedSeldatixNode Is Nothing Then
+            Exit Sub
+        End If
+
         If selectedSeldatixNode.nodeIndex = 0 Then
             selectedSeldatixNode.NodeFont = New Font(Me.tvSeldatixExplorer.Font, FontStyle.Italic)
             tvSeldatixExplorer.HideSelection = False

@@ -286,6 +286,7 @@ Partial Public Class frmComponentSetup
                         parentNode = selectedSeldatixNode.Parent
                         selectedSeldatixNode.Remove()
                         tvSeldatixExplorer.SelectedNode = parentNode
+                        ImtheRealNewValue()
 
                     Catch ex As Exception
                         MsgBox(ex.Message)

@@ -2433,7 +2433,8 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
         private void autoPoll_ScheduleExecuted(Result result, EventArgs e)
         {
             // Invoke throws without a window handle, which is the case before the window is first
-            // created and after it is destroyed, so events from those periods are dropped.
+            // created and after it is destroyed, so events from those periods are dropped here;
+            // Manager_Load lists what AutoPoll did before the window was first created.
             if (this.IsHandleCreated)
             {
                 try
@@ -2709,11 +2710,13 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
         }
 
         /// <summary>
-        /// Only the clock timer needs starting here; timerDueIn is enabled in the designer.
+        /// Starts the clock timer (timerDueIn is enabled in the designer) and brings the lists up to
+        /// what AutoPoll did before the window had a handle.
         /// </summary>
         private void Manager_Load(object sender, EventArgs e)
         {
             this.timerClockDisplay.Start();
+            this.SyncWithMasterLists();
         }
 
         /// <summary>
