@@ -116,15 +116,27 @@ namespace Seldatix.Tests
 		[Fact]
 		public void AutoPollChangedInTheExplorerStartsAutoPollAndExitWarns()
 		{
+			// A daily schedule, due, of a controller at a loopback port where nothing listens.
+			DataAccessOleDbStyle db = new DataAccessOleDbStyle(TestDatabase.DefaultPath);
+			db.NewConnection();
+			db.ExecuteNonQuery("INSERT INTO tblSystem (sSystemName, bActive, bDeleted) VALUES ('Plant', yes, no)");
+			db.ExecuteNonQuery("INSERT INTO tblController (lObjectID, lSystemID, lControllerTypeID, sControllerName, bActive, bDeleted, lDefaultConnectMethodID, sIPAddress, sIPPort, lModemComPort, sPhoneNumber) VALUES (1, 1, 4, 'Tower 1', yes, no, 2, '127.0.0.1', '1', 1, '')");
+			db.ExecuteNonQuery("INSERT INTO tblAutoPoll (lControllerID, sPassword, dtStartDate, lRecurTypeID, bActive, bGetDataHistory, lDataHistoryRangeID) VALUES (1, 'secret', #" + DateTime.Now.Date.AddDays(-1).ToString("MM/dd/yyyy HH:mm:ss") + "#, 2, yes, yes, 3)");
+			db.ExecuteNonQuery("INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES (1, 1)");
+			db.CloseConnection();
 			SeldatixForm form = null;
 			Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
 			Call(form, "componentSetupForm_AutoPollChanged");
 			Assert.True(Manager.Instance.IsStarted);
+			// Its run ends before the Manager's window is opened (below, by No).
+			Torlelio.Seldatix.AutoPolling.AutoPoll autoPoll = Field<Torlelio.Seldatix.AutoPolling.AutoPoll>(Manager.Instance, "autoPoll");
+			Assert.True(Wait.Until(() => autoPoll.Results.Count > 0 && !((Torlelio.Seldatix.AutoPolling.Result)autoPoll.Results[0]).Schedule.IsBusy, 30000));
 
 			Modal.YesNoAnswer = DialogResult.No;
 			List<string> boxes = Modal.Run(delegate { form.Close(); Application.DoEvents(); });
 			Assert.Single(boxes);
 			Assert.StartsWith("Closing Seldatix Confirmation", boxes[0]);
+			Assert.Equal("Tower 1", Field<ListView>(Manager.Instance, "listViewResults").Items[0].SubItems[1].Text);
 			form.Dispose();
 		}
 

@@ -96,15 +96,31 @@ Public Class ExplorerTests
         Assert.Equal("11,12", Ids("SELECT lControllerID FROM tblController WHERE bDeleted = TRUE ORDER BY lControllerID"))
         Assert.Equal(1, _form.tvParent.Nodes.Count)
         Assert.Equal("Other", _form.tvParent.Nodes(0).Text)
+
+        ' Refresh Tree on the root, twice in a row, rebuilds the tree and keeps the Explorer. The
+        ' right button is pressed on the root, the menu item chosen, and the button let go on the tree.
+        Dim tree = Ctl(Of TreeView)("tvSeldatixExplorer")
+        For i = 1 To 2
+            Dim press As New MouseEventArgs(MouseButtons.Right, 1, _form.tvParent.Bounds.Left + _form.tvParent.Bounds.Width \ 2, _form.tvParent.Bounds.Top + _form.tvParent.Bounds.Height \ 2, 0)
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, New Object() {press})
+            Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
+            GetType(frmComponentSetup).GetMethod("tvContextMenu_Popup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {menu, EventArgs.Empty})
+            menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Refresh Tree").PerformClick()
+            GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, New Object() {press})
+        Next
+        Assert.Equal("Other", _form.tvParent.Nodes(0).Text)
     End Sub
 
     <Fact>
     Public Sub DeletingControllerMarksItAndItsTestsDeleted()
-        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (5, 1, 'Old Unit')")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (2, 'Other', TRUE)")
+        Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (5, 1, 'Old Unit', 2)")
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (6, 2, 'Kept Unit')")
         Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (51, 5, 'Conductivity')")
         Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (61, 6, 'pH')")
         Show()
+        ClickNode(FindNode(_form.tvParent.Nodes, "Plant"))
         ClickNode(FindNode(_form.tvParent.Nodes, "Old Unit"))
 
         Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnDeleteController").PerformClick())
@@ -115,6 +131,7 @@ Public Class ExplorerTests
         Assert.Equal("51", Ids("SELECT lTestID FROM tblTest WHERE bDeleted = TRUE"))
         Assert.Null(FindNode(_form.tvParent.Nodes, "Old Unit"))
         Assert.Equal("", Ctl(Of TextBox)("txtControllerName").Text)
+        Assert.Equal("Other", Ctl(Of TextBox)("txtSystemName").Text) ' the parent's own values, not Plant's
     End Sub
 
     <Fact>
@@ -176,7 +193,7 @@ Public Class ExplorerTests
         Show()
         ClickNode(FindNode(_form.tvParent.Nodes, "Tower"))
 
-        For Each everyXWeeks In {2, 3}
+        For Each everyXWeeks In {1, 3}
             Dim weeks = everyXWeeks
             Dim seen = Modal.Run(Sub() Ctl(Of Button)("btnAutoPollSetup").PerformClick(),
                 Sub(dialog)
@@ -185,10 +202,17 @@ Public Class ExplorerTests
                     Member(Of CheckBox)(dialog, "chkMon").Checked = True
                     Member(Of CheckBox)(dialog, "chkThu").Checked = True
                     Member(Of DateTimePicker)(dialog, "dtpStartTime").Value = New DateTime(2026, 1, 5, 6, 30, 0)
+                    If weeks = 1 Then
+                        Member(Of TextBox)(dialog, "txtNotifyEmail").Text = "ops@example.com"
+                        Member(Of Button)(dialog, "btnAddEmail").PerformClick()
+                    End If
                     Member(Of Button)(dialog, "btnApply").PerformClick()
                 End Sub)
             Assert.Equal(New String() {"AutoPoll Setup"}, seen.ToArray())
+            Assert.Equal(CStr(weeks), Ids("SELECT lEveryXWeeks FROM tblAutoPoll_Weekly"))
         Next
+        ' The address added for the new schedule is stored under its ID, shown again and kept.
+        Assert.Equal("ops@example.com", Ids("SELECT N.sEmailAddress FROM tblAutoPollNotify N INNER JOIN tblAutoPoll AP ON N.lAutoPollID = AP.lAutoPollID AND N.lControllerID = AP.lControllerID WHERE AP.lControllerID = 8"))
 
         Dim schedule = Query("SELECT AP.lRecurTypeID, W.* FROM tblAutoPoll AP INNER JOIN tblAutoPoll_Weekly W ON AP.lAutoPollID = W.lAutoPollID WHERE AP.lControllerID = 8")
         Assert.Equal(1, schedule.Rows.Count)
