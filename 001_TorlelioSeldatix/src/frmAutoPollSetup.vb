@@ -275,47 +275,26 @@ Public Class frmAutoPollSetup
         cbEMailOut.Checked = _autoPoll.EMailEnabled
         txtPassword.Text = _autoPoll.password
 
-        Dim notify As New DataSet
-        Dim cmd As JetOleDb.OleDbCommand = NotifyCommand("SELECT sEmailAddress FROM tblAutoPollNotify WHERE lAutoPollID = ?", _autoPoll.autoPollID)
-        Call New JetOleDb.OleDbDataAdapter(cmd).Fill(notify, "Notify")
-        cmd.Connection.Close()
-        For Each row As DataRow In notify.Tables(0).Rows
+        Dim db As New dbWrapper.DataAccessOleDbStyle
+        db.NewConnection()
+        For Each row As DataRow In db.QueryWithDataset("SELECT sEmailAddress FROM tblAutoPollNotify WHERE lAutoPollID = ?", "Notify", _autoPoll.autoPollID).Tables(0).Rows
             lstNotify.Items.Add(row("sEmailAddress"))
         Next
+        db.CloseConnection()
     End Sub
-
-    ''' <summary>
-    ''' A statement on the Seldatix database, its connection open, with the values bound in order to
-    ''' its ? placeholders. The caller closes the connection.
-    ''' </summary>
-    Private Function NotifyCommand(ByVal sql As String, ByVal ParamArray values() As Object) As JetOleDb.OleDbCommand
-        Dim dbPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Torlelio\Seldatix\Data\seldatix.mdb")
-        Dim cmd As New JetOleDb.OleDbCommand(sql, New JetOleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & dbPath))
-        For Each value As Object In values
-            cmd.Parameters.AddWithValue("?", value)
-        Next
-        cmd.Connection.Open()
-        Return cmd
-    End Function
 
     ''' <summary>
     ''' Replaces the notify rows of the saved schedule with the list box contents, as
     ''' AutoPollAlarmsSetup does for the alarm schedule. Call it only after the schedule has its id.
     ''' </summary>
     Private Sub UpdateEmailNotificationList(ByVal controllerID As Int32, ByVal autoPollID As Int32)
-        Dim cmd As JetOleDb.OleDbCommand
-        Try
-            cmd = NotifyCommand("DELETE FROM tblAutoPollNotify WHERE lAutoPollID = ?", autoPollID)
-            cmd.ExecuteNonQuery()
-            cmd.Connection.Close()
-            For Each email As String In lstNotify.Items
-                cmd = NotifyCommand("INSERT INTO tblAutoPollNotify (lControllerID,sEmailAddress,lAutoPollID) VALUES(?,?,?)", controllerID, email, autoPollID)
-                cmd.ExecuteNonQuery()
-                cmd.Connection.Close()
-            Next
-        Catch ex As Exception
-            MsgBox("An error occurred while trying to add the notification list to the database. " & ex.ToString, MsgBoxStyle.Exclamation, "Email Notification")
-        End Try
+        Dim db As New dbWrapper.DataAccessOleDbStyle
+        db.NewConnection()
+        db.ExecuteNonQuery("DELETE FROM tblAutoPollNotify WHERE lAutoPollID = ?", autoPollID)
+        For Each email As String In lstNotify.Items
+            db.ExecuteNonQuery("INSERT INTO tblAutoPollNotify (lControllerID,sEmailAddress,lAutoPollID) VALUES(?,?,?)", controllerID, email, autoPollID)
+        Next
+        db.CloseConnection()
     End Sub
 
     ''' <summary>

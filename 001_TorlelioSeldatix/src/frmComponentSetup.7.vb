@@ -1,4 +1,3 @@
-Imports JetOleDb
 Imports GarlaTro
 
 Partial Public Class frmComponentSetup
@@ -13,36 +12,11 @@ Partial Public Class frmComponentSetup
     End Function
 
     ''' <summary>
-    ''' Without values the statement runs on dwPublic. With values it runs on a connection of its
-    ''' own to the same database, the values bound in order to the statement's ? placeholders
-    ''' (Nothing is written as Null).
+    ''' The values are bound in order to the statement's ? placeholders (Nothing is written as Null).
     ''' </summary>
     Private Function ExecuteNonQuery(ByVal strSql As String, ByVal ParamArray values() As Object) As Boolean
 
-        If values.Length = 0 Then
-            Return dwPublic.ExecuteNonQuery(strSql)
-        End If
-
-        Dim strDbPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Torlelio\Seldatix\Data\seldatix.mdb")
-
-        Try
-            Using con As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & strDbPath)
-                Using cmd As New OleDbCommand(strSql, con)
-                    For Each value As Object In values
-                        If value Is Nothing Then
-                            value = DBNull.Value
-                        End If
-                        cmd.Parameters.AddWithValue("?", value)
-                    Next
-                    con.Open()
-                    cmd.ExecuteNonQuery()
-                End Using
-            End Using
-            Return True
-        Catch ex As Exception
-            MsgBox("query = " & strSql & vbCrLf & ex.ToString, MsgBoxStyle.OkOnly, "ExecuteNonQuery")
-            Return False
-        End Try
+        Return dwPublic.ExecuteNonQuery(strSql, values)
 
     End Function
 

@@ -80,9 +80,9 @@ namespace dbWrapper
 
 		/// <summary>
 		/// Fills a new DataSet under strTableName. On any error it returns null, never throws, and
-		/// leaves the connection open.
+		/// leaves the connection open. Values are bound in order to the query's ? placeholders.
 		/// </summary>
-		public System.Data.DataSet QueryWithDataset(string strSqlQuery, string strTableName)
+		public System.Data.DataSet QueryWithDataset(string strSqlQuery, string strTableName, params object[] values)
 		{
 
 			JetOleDb.OleDbDataAdapter adapter = new JetOleDb.OleDbDataAdapter();
@@ -92,6 +92,7 @@ namespace dbWrapper
 			comSQL.CommandType = System.Data.CommandType.Text;
 			comSQL.Connection = con;
 			comSQL.CommandText = strSqlQuery;
+			foreach (object value in values) comSQL.Parameters.AddWithValue("?", value ?? DBNull.Value);
 
 			try
 			{
@@ -130,15 +131,16 @@ namespace dbWrapper
 		}
 		/// <summary>
 		/// Returns true only when the command ran without an exception. The count of affected rows
-		/// is discarded.
+		/// is discarded. Values are bound in order to the command's ? placeholders (null as Null).
 		/// </summary>
-		public bool ExecuteNonQuery(string strSql)
+		public bool ExecuteNonQuery(string strSql, params object[] values)
 		{
 
 			JetOleDb.OleDbCommand comSQL = new JetOleDb.OleDbCommand();
 			comSQL.CommandType = System.Data.CommandType.Text;
 			comSQL.Connection = con;
 			comSQL.CommandText = strSql;
+			foreach (object value in values) comSQL.Parameters.AddWithValue("?", value ?? DBNull.Value);
 
 			try
 			{

@@ -251,18 +251,10 @@ Public Class ReportMaintenance
         MsgBox(x.ToString)
       End Try
     Else
-      Try
-        Dim DbPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Torlelio\Seldatix\Data\seldatix.mdb")
-        Using Con As New JetOleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & DbPath)
-          Using Cmd As New JetOleDb.OleDbCommand("DELETE FROM tblReportFormula WHERE lReportID = ?", Con)
-            Cmd.Parameters.AddWithValue("?", ReportID)
-            Con.Open()
-            Cmd.ExecuteNonQuery()
-          End Using
-        End Using
-      Catch x As Exception
-        MsgBox(x.ToString)
-      End Try
+      Dim data2 As New DataAccessOleDbStyle
+      data2.NewConnection()
+      data2.ExecuteNonQuery("DELETE FROM tblReportFormula WHERE lReportID = ?", ReportID)
+      data2.CloseConnection()
     End If
 
   End Sub
