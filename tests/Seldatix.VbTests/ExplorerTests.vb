@@ -104,9 +104,7 @@ Public Class ExplorerTests
         For i = 1 To 2
             Dim press As New MouseEventArgs(MouseButtons.Right, 1, _form.tvParent.Bounds.Left + _form.tvParent.Bounds.Width \ 2, _form.tvParent.Bounds.Top + _form.tvParent.Bounds.Height \ 2, 0)
             GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, New Object() {press})
-            Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
-            GetType(frmComponentSetup).GetMethod("tvContextMenu_Popup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {menu, EventArgs.Empty})
-            menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Refresh Tree").PerformClick()
+            ContextMenuItem("Refresh Tree").PerformClick()
             GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, New Object() {press})
         Next
         Assert.Equal("Other", _form.tvParent.Nodes(0).Text)
@@ -236,9 +234,7 @@ Public Class ExplorerTests
         ClickNode(FindNode(_form.tvParent.Nodes, "Well"))
 
         Ctl(Of Button)("ButtonConnectToController").PerformClick()
-        Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
-        GetType(frmComponentSetup).GetMethod("tvContextMenu_Popup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {menu, EventArgs.Empty})
-        menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Export Data To Track3...").PerformClick()
+        ContextMenuItem("Export Data To Track3...").PerformClick()
         Modal.Run(Sub() Ctl(Of Button)("ButtonAlarmScheduleSetup").PerformClick(),
             Sub(dialog)
                 Member(Of Button)(dialog, "btnOpenSmtp").PerformClick()
@@ -282,6 +278,13 @@ Public Class ExplorerTests
             GetType(frmComponentSetup).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {tree, e})
         Next
         Return e.Effect
+    End Function
+
+    ''' <summary>The item of the tree's context menu with this text, after the menu's Popup handler has built it.</summary>
+    Private Function ContextMenuItem(ByVal text As String) As MenuItem
+        Dim menu = Ctl(Of ContextMenu)("tvContextMenu")
+        GetType(frmComponentSetup).GetMethod("tvContextMenu_Popup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_form, New Object() {menu, EventArgs.Empty})
+        Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = text)
     End Function
 
     ''' <summary>A control of the Explorer: the designer's Friend WithEvents members, read by name.</summary>
