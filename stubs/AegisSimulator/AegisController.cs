@@ -59,8 +59,8 @@ namespace AegisSimulator
 				conductivity.History.Add(Sensor(time, 2000 + 400 * wave, 50));
 				ph.History.Add(Sensor(time, Math.Round(7.5 + 0.3 * wave, 2), 0.1));
 				meter.History.Add(Value(time, 100 + i % 7));
-				bleed.History.Add(Value(time, wave > 0.5 ? 5 : 0));
-				feed.History.Add(Value(time, 2));
+				bleed.History.Add(Value(time, wave > 0.5 ? 300 : 0));
+				feed.History.Add(Value(time, 120));
 			}
 			controller.SystemAlarms.Add(new SystemAlarm(start.AddHours(2), "Power restored"));
 			return controller;

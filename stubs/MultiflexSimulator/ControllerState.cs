@@ -593,7 +593,7 @@ namespace MultiflexSimulator
 		}
 
 		/// <summary>The logged records of one channel (prefix "A," or a relay's "0,") within the span: a sensor's average,
-		/// maximum and minimum, a meter's volume today (t) and since the last log (s), a contact's or relay's minutes on (s).</summary>
+		/// maximum and minimum, a meter's volume today (t) and since the last log (s), a contact's or relay's seconds on (s).</summary>
 		private void AppendHistory(StringBuilder xml, string prefix, DateTime start, DateTime end)
 		{
 			foreach (string record in this.history)
@@ -1135,7 +1135,7 @@ namespace MultiflexSimulator
 					input.AlarmAcknowledged = false;
 				}
 			}
-			// relays log their minutes on before they switch: their state holds what they did up to now
+			// relays log their seconds on before they switch: their state holds what they did up to now
 			foreach (SimulatedRelay relay in this.relays)
 			{
 				if (!relay.Enabled || relay.LogPeriodMinutes <= 0) continue;
@@ -1144,7 +1144,7 @@ namespace MultiflexSimulator
 				{
 					relay.LastLogged += period;
 					double onMinutes = relay.OnMinutesTodayBefore + (relay.On ? Math.Max(0, (relay.LastLogged - relay.OnSince).TotalMinutes) : 0);
-					this.history.Add((relay.Number - 1) + "," + relay.LastLogged.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + ",,,,," + N(Math.Round(onMinutes - relay.LoggedOnMinutes, 2)));
+					this.history.Add((relay.Number - 1) + "," + relay.LastLogged.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + ",,,,," + N(Math.Round((onMinutes - relay.LoggedOnMinutes) * 60)));
 					relay.LoggedOnMinutes = onMinutes;
 				}
 			}
@@ -1198,7 +1198,7 @@ namespace MultiflexSimulator
 					this.history.Add(input.Letter + "," + input.LastLogged.ToString("yyyy-MM-dd HH:mm:ss", Invariant) + "," +
 						N(sampled ? Math.Round(input.PeriodSum / input.PeriodSamples, 4) : value) + "," + N(sampled ? input.PeriodMax : value) + "," +
 						N(sampled ? input.PeriodMin : value) + "," + (input.Kind == 'M' ? N(input.VolumeToday) : "") + "," +
-						(input.Kind == 'M' ? N(input.VolumeToday - input.LoggedVolume) : input.Kind == 'C' ? N(input.Closed ? input.LogPeriodMinutes : 0) : ""));
+						(input.Kind == 'M' ? N(input.VolumeToday - input.LoggedVolume) : input.Kind == 'C' ? N(input.Closed ? input.LogPeriodMinutes * 60 : 0) : ""));
 					input.LoggedVolume = input.VolumeToday;
 					input.PeriodMax = double.MinValue;
 					input.PeriodMin = double.MaxValue;

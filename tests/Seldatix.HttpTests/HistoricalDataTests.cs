@@ -185,6 +185,16 @@ namespace Seldatix.Tests
 				Assert.StartsWith("Historical Data Import: Historical Data has been inserted", seen[0]);
 				Assert.Equal("The historical data of Plant\\Tower 1 has been downloaded.", status);
 				Assert.Equal("2=96 3=96 A=288 B=288 O=96", Describe(Query("SELECT t.sChannel, COUNT(*) FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID WHERE t.lControllerID = 1 GROUP BY t.sChannel ORDER BY t.sChannel")));
+				// the bleed and feed on-times are logged in seconds
+				Assert.Equal("2=300 3=120", Describe(Query("SELECT t.sChannel, MAX(d.lTestData) FROM tblTestData d INNER JOIN tblTest t ON d.lTestID = t.lTestID WHERE t.sChannel IN ('2', '3') GROUP BY t.sChannel ORDER BY t.sChannel")));
+
+				// a controller with no connection method gets the form's message, and the form stays
+				Execute("UPDATE tblController SET lDefaultConnectMethodID = NULL");
+				form = new Torlelio.Seldatix.Data.QuickDownload();
+				form.Show();
+				seen = Modal.Run(delegate { ((Button)Find(form, "buttonDownload")).PerformClick(); });
+				Assert.True(form.Visible && seen.Count == 1 && seen[0].StartsWith("Direct Download Error: "), string.Join(" | ", seen.ToArray()));
+				form.Close();
 			}
 		}
 

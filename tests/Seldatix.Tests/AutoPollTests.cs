@@ -274,6 +274,8 @@ namespace Seldatix.Tests
 				Assert.True(TestDataCount(controllerID) > 0);
 				// the relays, the meter and the contact are stored with readings that hold values
 				Assert.Equal("1 2 O P", string.Join(" ", Query("SELECT DISTINCT tblTest.sChannel FROM tblTestData INNER JOIN tblTest ON tblTestData.lTestID = tblTest.lTestID WHERE tblTest.lControllerID = " + controllerID + " AND tblTest.sChannel IN ('1', '2', 'O', 'P') AND tblTestData.lTestData IS NOT NULL ORDER BY tblTest.sChannel").Rows.Cast<DataRow>().Select(row => row[0])));
+				// the contact, closed all day, logs its 15-minute periods in seconds
+				Assert.Equal(900, Convert.ToInt32(Query("SELECT MAX(tblTestData.lTestData) FROM tblTestData INNER JOIN tblTest ON tblTestData.lTestID = tblTest.lTestID WHERE tblTest.lControllerID = " + controllerID + " AND tblTest.sChannel = 'P'").Rows[0][0]));
 				Assert.Equal("MF10-100245", Query("SELECT sSerialNumber FROM tblController WHERE lControllerID = " + controllerID).Rows[0]["sSerialNumber"]);
 				Assert.Equal(true, Query("SELECT bDownloadDataSuccess FROM tblAutoPollResult WHERE lAutoPollID = " + autoPollID).Rows[0]["bDownloadDataSuccess"]);
 			}

@@ -171,11 +171,11 @@ namespace Torlelio.Seldatix.Data
 				MessageBox.Show(this, "Please select a controller.", "Direct Download", MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				return;
 			}
-			Schedule schedule = this.CreateSchedule(row);
 			this.labelStatus.Text = "Downloading the historical data of " + row["sName"] + "...";
 			this.labelStatus.Refresh();
 			this.Cursor = Cursors.WaitCursor;
 			try {
+				Schedule schedule = this.CreateSchedule(row);
 				DataSet historicalData = this.Download(schedule);
 				if (historicalData == null) {
 					this.labelStatus.Text = "";
