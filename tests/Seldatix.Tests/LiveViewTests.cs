@@ -131,7 +131,7 @@ namespace Seldatix.Tests
 				simulator.State.Change(delegate(ControllerState s) { s.Input('A').Level = 6.1; });
 				controller.AutomaticUpdateInterval = 0.2f;
 				controller.StartAutomaticUpdate();
-				Assert.True(Wait.Until(delegate { return All<IODataLabel>(live)[0].Text.Contains("6.10 pH"); }, 10000));
+				Assert.True(Wait.Until(delegate { return All<IODataLabel>(live)[0].Text.Contains("6.10 pH") && All<IODataLabel>(live)[1].Text.Contains("min"); }, 10000));
 				controller.StopAutomaticUpdate();
 			});
 			controller.Disconnect();
