@@ -27,10 +27,16 @@ namespace Torlelio.Seldatix.AutoPolling
 		/// </summary>
 		private static System.Timers.Timer timer = new System.Timers.Timer();
 		/// <summary>
-		/// One shared database wrapper; each method opens and closes its own connection, so calls
-		/// must not overlap on the same connection.
+		/// One database wrapper for each thread; each method opens and closes its own connection.
+		/// The timer's pass and the window's Refresh or Stop can run at once, and one connection
+		/// used by two threads at once corrupts memory.
 		/// </summary>
-		private static dbWrapper.DataAccessOleDbStyle database = new dbWrapper.DataAccessOleDbStyle();
+		[ThreadStatic]
+		private static dbWrapper.DataAccessOleDbStyle threadDatabase;
+		private static dbWrapper.DataAccessOleDbStyle database
+		{
+			get { return threadDatabase ?? (threadDatabase = new dbWrapper.DataAccessOleDbStyle()); }
+		}
 
 		private bool stopRunning;
 		private ArrayList minutelySchedules = new ArrayList();
