@@ -201,6 +201,31 @@ namespace Seldatix.Tests
 		}
 
 		[Fact]
+		public void SchedulesReloadOnTwoThreadsAtOnceWithoutErrors()
+		{
+			// The timer's pass reads and writes the schedules while the Manager's Refresh reloads them.
+			AddSchedule(AddController(4, 2, 23), 2, DateTime.Now.Date, "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)");
+			AutoPoll autoPoll = new AutoPoll();
+			bool stop = false;
+			System.Threading.Thread pass = new System.Threading.Thread(delegate() { while (!stop) autoPoll.Refresh(); });
+			bool ended = false;
+			List<string> seen = Modal.Run(delegate
+			{
+				pass.Start();
+				DateTime end = DateTime.Now.AddSeconds(3);
+				while (DateTime.Now < end)
+				{
+					autoPoll.Refresh();
+					Application.DoEvents();
+				}
+				stop = true;
+				ended = Wait.Until(() => !pass.IsAlive, 10000);
+			});
+			Assert.Empty(seen);
+			Assert.True(ended);
+		}
+
+		[Fact]
 		public void DailySchedulePollsTheSmartSeriesSimulatorOverTelnetImportsAndMailsItsHistory()
 		{
 			SmartSeriesSimulator.Simulator simulator = new SmartSeriesSimulator.Simulator();
