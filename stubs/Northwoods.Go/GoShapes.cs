@@ -484,10 +484,13 @@ namespace Northwoods.Go
 	{
 		private static readonly Bitmap measureBitmap = new Bitmap(1, 1);
 		private static readonly Graphics measureGraphics = Graphics.FromImage(measureBitmap);
+		// One default font for every text: libgdiplus can free a generic font family twice when the
+		// finalizer deletes one copy while another thread makes the next, and the program then aborts.
+		private static readonly Font defaultFont = new Font(FontFamily.GenericSansSerif, 10f);
 
 		private string text = "";
 		[NonSerialized]
-		private Font font = new Font(FontFamily.GenericSansSerif, 10f);
+		private Font font = defaultFont;
 		private Color textColor = Color.Black;
 		private bool centered;
 
