@@ -203,7 +203,7 @@ namespace Seldatix.Tests
 		[Fact]
 		public void SchedulesReloadOnTwoThreadsAtOnceWithoutErrors()
 		{
-			// The timer's pass reads and writes the schedules while the Manager's Refresh reloads them.
+			// The timer's pass reloads the schedules on a new day (as it writes its results) while the Manager's Refresh reloads them.
 			AddSchedule(AddController(4, 2, 23), 2, DateTime.Now.Date, "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)");
 			AutoPoll autoPoll = new AutoPoll();
 			bool stop = false;

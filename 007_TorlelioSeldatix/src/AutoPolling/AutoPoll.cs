@@ -28,8 +28,8 @@ namespace Torlelio.Seldatix.AutoPolling
 		private static System.Timers.Timer timer = new System.Timers.Timer();
 		/// <summary>
 		/// One database wrapper for each thread; each method opens and closes its own connection.
-		/// The timer's pass and the window's Refresh or Stop can run at once, and one connection
-		/// used by two threads at once corrupts memory.
+		/// The timer's pass (its results, run times and a new day's reload) and the window's Refresh
+		/// can run at once, and one connection used by two threads at once corrupts memory.
 		/// </summary>
 		[ThreadStatic]
 		private static dbWrapper.DataAccessOleDbStyle threadDatabase;
