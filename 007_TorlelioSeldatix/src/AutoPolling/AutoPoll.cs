@@ -628,7 +628,7 @@ namespace Torlelio.Seldatix.AutoPolling
 			result.Schedule.IPAddress = aegisAddress;
 
 			pppInstance = new Torlelio.Seldatix.AutoPolling.Communication.Aegis.PPP(result.Schedule.PhoneNumber, 80,
-				aegisAddress, "Aegis Direct Download");
+				aegisAddress, "Aegis AutoPoll");
 
 			// make a PPP connection to the controller; the password is used
 			// in the task (ExecuteViaTelnet()) that is called after the connection is established

@@ -57,7 +57,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Aegis {
         private void CreatePPPConnection() {
             // Both values must be non-empty, even though the entry below never reads ipAddress.
             if (phoneNumber != string.Empty && ipAddress != string.Empty) {
-                netDial.PhonebookEntry = "Aegis Controller";
+                netDial.PhonebookEntry = this.connectionName;
                 netDial.EntryPhoneNumber = this.phoneNumber;
                 netDial.User = "user";
                 netDial.EntryIPAddress = System.Configuration.ConfigurationManager.AppSettings["AegisLocalAddress"];
@@ -76,6 +76,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Aegis {
         private bool IsConnected() {
             // Listing connections raises OnConnectedEntry for each live entry; that is what
             // refreshes isConnected before it is read.
+            isConnected = false;
             netDial.ListConnections();
             return isConnected;
         }
@@ -113,12 +114,9 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Aegis {
         }
 
         private void netDial_OnConnectedEntry(object sender, NetdialConnectedEntryEventArgs e) {
-            // Substring match, so any listed entry whose name contains the phonebook entry name
-            // counts as connected; the last entry reported decides the flag.
-            if (e.Entry.Contains(netDial.PhonebookEntry)) {
+            // Only this object's own entry counts as connected.
+            if (e.Entry == netDial.PhonebookEntry) {
                 isConnected = true;
-            } else {
-                isConnected = false;
             }
         }
 
