@@ -103,8 +103,11 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Multiflex {
 
             // Loop through all the tables
             string controllerName = "Controller Name";
-            // ds is null when the reply holds no XML declaration, so this loop would throw in that
-            // case.
+            // ds is null when the reply holds no XML declaration, so an empty string is returned in
+            // that case.
+            if (ds == null) {
+                return returnValue.ToString();
+            }
             foreach (DataTable dt in ds.Tables) {
                 // Get the controller name if at the correct table
                 if (dt.TableName == "controller_history_cnd"){
