@@ -445,7 +445,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 		public virtual string SendCommandAndWaitForResponse(string commandString, string waitForResponse)
 		{
             // Clear inbound data buffer on modem
-            FlushModemBuffer();
+            if (modem.IsOpen) FlushModemBuffer();
 			
             // Declare return variable
 			string responseString = string.Empty;
@@ -463,6 +463,8 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 
                     // Wait for only thread to create the command and get a response
                     threadSendData.WaitOne();
+                    threadWaitForData.Reset();
+                    buffer.Remove(0, buffer.Length);
 
                     // Start the response timer to keep track of whether we've waited too long for communication to complete
                     responseTimer.Start();
@@ -476,8 +478,9 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
                     // Handle response timeout
                     if (responseTimedOut)
                     {
-                        // On timeout the shared buffer is not cleared, so any partial data stays
-                        // and is prepended to the next command's response.
+                        // On timeout any partial data stays in the shared buffer until it is
+                        // cleared before the next command is sent.
+                        responseTimer.Stop();
                         responseString = Enums.ErrorCode.WaitingForCommandResponseTimedOut.ToString();
                     }
 
@@ -616,7 +619,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 			ArrayList alarms = new ArrayList();
 
             // Get the response back from the controller
-			string alarmActivityResponse = SendCommandAndWaitForResponse("AL\r", ">");
+			string alarmActivityResponse = SendCommandAndWaitForResponse("AL", ">");
 
 			// Extract the "alarm int" (commands needed use alarm names (e.g. al2) to get each active alarm)
 			ArrayList alarmActivityResponses = Communication.SmartSeries.Parser.ParseALResponseForActiveIOAlarms(alarmActivityResponse);
@@ -626,7 +629,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 			{
 				// Send a command to get some info from controller
                 // For instance AL2
-                string individualIOAlarm = SendCommandAndWaitForResponse("AL" + s.ToString() + "\r", ">");
+                string individualIOAlarm = SendCommandAndWaitForResponse("AL" + s.ToString(), ">");
 
                 // Parse the response into our helper class so we can extract IO name, timestamp, and alarm activty
                 Parser.IOAlarm ioAlarm = Communication.SmartSeries.Parser.ParseALAlarmInfoString(individualIOAlarm);
@@ -707,7 +710,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
                                                           "8" };
 		
 			// Make the initial call to get the DI (Diagnostic Info)
-			string diagnosticInfoResponse = SendCommandAndWaitForResponse("DI\r", ">");
+			string diagnosticInfoResponse = SendCommandAndWaitForResponse("DI", ">");
 
 			// This takes care of the first response from DI command and adds it into string
 			strBuffer.Append("\r\n**********\r\n" + diagnosticInfoResponse);
@@ -719,7 +722,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
 			foreach (string c in largeCUCommandSet)
 			{
 				// Send the CU command to the controller and wait for the response
-				cUCommandResponse = SendCommandAndWaitForResponse("CU" + c + "\r", ">");
+				cUCommandResponse = SendCommandAndWaitForResponse("CU" + c, ">");
 
 				// Remove any unknown commands that return 'blanks'
 				if (cUCommandResponse != "" && !cUCommandResponse.Contains("Unknown parameter"))
