@@ -69,6 +69,9 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
         /// </summary>
         private void SetTelnetCommunication(string controllerType, string connectionType)
         {
+            telnet = null;
+            modem = null;
+            serial = null;
             switch (controllerType)
             {
                 case "Multiflex":
@@ -140,7 +143,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
             // fires for modem or serial.
             int status = -1;
             // These strings must match the case labels in SetTelnetCommunication exactly. With no
-            // default case, a mismatch leaves every field unchanged.
+            // default case, a mismatch leaves every field null.
             controllerType = rbtMultiflex.Checked ? "Multiflex" : "SmartSeries";
             // Serial is the fallback when neither Telnet nor Modem is checked.
             connectionType = rbtConTelnet.Checked ? "Telnet" : rbtConModem.Checked ? "Modem" : "Serial";
@@ -169,6 +172,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
                     {
                         // The modem raises no events to this form, so the UI is reset by calling
                         // the handler here.
+                        modem.Disconnect();
                         telnet_OnDisconnect(modem, new EventArgs());
                         MessageBox.Show("Error Logging on to controller via Modem!");
                     }
@@ -189,6 +193,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
                 {
                     if (!serial.Logon(txtPassword.Text))
                     {
+                        serial.Disconnect();
                         telnet_OnDisconnect(serial, new EventArgs());
                         MessageBox.Show("Error Logging on to controller via Serial!");
                     }
