@@ -266,6 +266,7 @@ namespace Torlelio.Seldatix.Controller.AegisSeries.Communications
             catch (Exception ex)
             {
                 Console.WriteLine(ex.ToString());
+                throw;
             }
 
             return alarms;
