@@ -38,7 +38,8 @@ namespace Torlelio.Seldatix.Controller.Communication
 		
 		private DateTime timeOfLastResponse = new DateTime();
 		/// <summary>
-		/// The watcher ticks every 30 seconds and only runs while a command waits for its reply.
+		/// The watcher ticks every 30 seconds and only runs while a command or the logon waits for
+		/// its reply.
 		/// </summary>
 		private System.Timers.Timer responseWatcher = new System.Timers.Timer(30000);
 
@@ -279,6 +280,8 @@ namespace Torlelio.Seldatix.Controller.Communication
 					// Only one command runs at a time: the send gate is set again only after the
 					// reply has been read and the buffer cleared.
 					threadSendData.WaitOne();
+					threadWaitForData.Reset();
+					buffer.Remove(0,buffer.Length);
 
 					string telnetResponse = "";
             
@@ -298,6 +301,7 @@ namespace Torlelio.Seldatix.Controller.Communication
 				}
 				catch(Exception ex)
 				{
+					threadSendData.Set();
 					MessageBox.Show("An error occurred.\r\n\r\nCommand: " + commandString + "Wait For Response: " + waitForResponse + "\r\n\r\nBuffer: " + buffer.ToString() + "\r\n\r\n" + ex, "Send Telnet Command Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             
 					returnValue = "Exception occurred";
@@ -328,11 +332,17 @@ namespace Torlelio.Seldatix.Controller.Communication
         
 					string logonResponse = "";
             
-					// The wait has no timeout; it returns only when the data handler sees a logon
-					// reply.
+					// The wait returns when the data handler sees a logon reply, any other complete
+					// reply, or when the response watcher detects silence.
+					threadWaitForData.Reset();
+					threadWaitForLogonResponse.Reset();
+					buffer.Remove(0,buffer.Length);
+					this.timeOfLastResponse = System.DateTime.Now;
+					this.responseWatcher.Start();
 					this.modem.Write(password + "\r\n");
 
-					threadWaitForLogonResponse.WaitOne();
+					WaitHandle.WaitAny(new WaitHandle[] { threadWaitForLogonResponse, threadWaitForData });
+					responseWatcher.Stop();
 
 					logonResponse = buffer.ToString();
 					buffer.Remove(0,buffer.Length);
