@@ -21,6 +21,7 @@ namespace Torlelio.Seldatix.Controller.Communication
 
 		private TimerCallback connectAttemptCallback;
 		private System.Threading.Timer connectAttemptTimer;
+		private object connectLock = new object();
 
 		/// <summary>
 		/// Unlike the modem class, these events belong to each instance.
@@ -63,9 +64,10 @@ namespace Torlelio.Seldatix.Controller.Communication
 					string logonResponse = "";
             
 					// Assigning DataToSend is what sends the text.
+					threadWaitForLogonResponse.Reset();
 					ipWorksTelnet.DataToSend = password + "\r\n";
 
-					threadWaitForLogonResponse.WaitOne();
+					threadWaitForLogonResponse.WaitOne(ipWorksTelnet.Timeout * 1000, false);
 
 					logonResponse = buffer.ToString();
 					buffer.Remove(0,buffer.Length);
@@ -111,7 +113,10 @@ namespace Torlelio.Seldatix.Controller.Communication
 				if (regexConnected.IsMatch(buffer.ToString()))
 				{
 					buffer.Remove(0,buffer.Length);
-					connected = true;
+					lock (connectLock)
+					{
+						connected = true;
+					}
 					
 					if (connectAttemptTimer != null)
 					{
@@ -159,6 +164,7 @@ namespace Torlelio.Seldatix.Controller.Communication
 			{
 				if(!connected)
 				{
+					threadWaitForConnectResponse.Reset();
 					ipWorksTelnet.Connected = true;
 					connectAttemptCallback = new TimerCallback(ConnectionTimer);
 					// If no banner arrives within 4 seconds, ConnectionTimer marks the attempt
@@ -167,6 +173,11 @@ namespace Torlelio.Seldatix.Controller.Communication
 
 					// This waits with no timeout; either the banner or the timer releases it.
 					threadWaitForConnectResponse.WaitOne();
+
+					lock (connectLock)
+					{
+						connectAttemptTimer.Dispose();
+					}
 
 					if (!connected)
 					{
@@ -202,14 +213,20 @@ namespace Torlelio.Seldatix.Controller.Communication
 		}
 
 		/// <summary>
-		/// This runs on a thread-pool thread and disposes the timer, so only its first tick takes
-		/// effect.
+		/// This runs on a thread-pool thread. Once the banner has been seen it does nothing;
+		/// otherwise it ends the attempt and disposes the timer, so only its first tick takes effect.
 		/// </summary>
 		private  void ConnectionTimer(Object state)
 		{
-			connected = false;
-			connectAttemptTimer.Dispose();
-			threadWaitForConnectResponse.Set();
+			lock (connectLock)
+			{
+				if (connected)
+				{
+					return;
+				}
+				connectAttemptTimer.Dispose();
+				threadWaitForConnectResponse.Set();
+			}
 		}
 					  
 		public override string SendCommandAndWaitForResponse(string commandString, string waitForResponse)
@@ -217,6 +234,8 @@ namespace Torlelio.Seldatix.Controller.Communication
 			try
 			{
 				threadSendData.WaitOne();
+				threadWaitForData.Reset();
+				buffer.Remove(0,buffer.Length);
 
 				string telnetResponse = "";
             
@@ -233,6 +252,7 @@ namespace Torlelio.Seldatix.Controller.Communication
 			}
 			catch(Exception ex)
 			{
+				threadSendData.Set();
 				MessageBox.Show("An error occurred.\r\n\r\nCommand: " + commandString + "Wait For Response: " + waitForResponse + "\r\n\r\nBuffer: " + buffer.ToString() + "\r\n\r\n" + ex, "Send Telnet Command Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             
 				return "Exception occurred";
