@@ -325,10 +325,10 @@ namespace Torlelio.Seldatix.Controller
 				// Equation is the default result; only a colon in the equation selects sequence
 				// control.
 				MeterControlModeTypes meterControlMode = MeterControlModeTypes.Equation;
-				// Throws NullReferenceException while controlEquation is still null, since the
-				// constructor never assigns it; any equation containing a colon counts as a
+				// A null controlEquation, which the constructor never assigns, counts as an
+				// equation; any equation containing a colon counts as a
 				// sequence.
-				if (this.controlEquation.IndexOf(":") == -1)		// Can't find the delimiter for sequence control
+				if (this.controlEquation == null || this.controlEquation.IndexOf(":") == -1)		// Can't find the delimiter for sequence control
 				{
 					meterControlMode = MeterControlModeTypes.Equation;
 				}
