@@ -191,7 +191,7 @@ namespace Torlelio.Seldatix.Controller
         public bool ControlByValueChanged
         {
             get { return controlByValueChanged; }
-            set { controlByValueChanged = true; }
+            set { controlByValueChanged = value; }
         }
 
         public enum MultiflexCurrentLoopLocation
