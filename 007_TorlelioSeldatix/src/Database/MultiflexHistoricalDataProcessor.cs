@@ -1026,8 +1026,8 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
         private void UpdateTblController(DataSet workingDataSet)
         {
             int controllerID;
-            // Metric units parse only from "true" or "false". A numeric "1" fails and is stored as
-            // false here, whereas CreateController writes the number as given.
+            // Metric units parse from "true" or "false", or from a number, where any nonzero value
+            // means metric, matching the number CreateController writes as given.
             if (Int32.TryParse(workingDataSet.Tables[0].Rows[0]["ControllerID"].ToString(), out controllerID))
             {
                 try
@@ -1035,7 +1035,7 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                     bool metricUnits;
                     if (!Boolean.TryParse(workingDataSet.Tables[0].Rows[0]["MetricUnits"].ToString(), out metricUnits))
                     {
-                        metricUnits = false;
+                        metricUnits = ToSqlFlag(workingDataSet.Tables[0].Rows[0]["MetricUnits"].ToString()) != "0";
                     }
 
                     string SQLString = "UPDATE tblController";
@@ -1196,18 +1196,18 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
             SQLString = SQLString + "," + testDR["ControllerID"];
             SQLString = SQLString + "," + testDR["TypeID"];
             decimal upperAlarm;
-            if (testDR["UpperAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["UpperAlarm"].ToString(), out upperAlarm) == true)
+            if (testDR["UpperAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["UpperAlarm"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out upperAlarm) == true)
             {
-                SQLString = SQLString + "," + upperAlarm;
+                SQLString = SQLString + "," + upperAlarm.ToString(CultureInfo.InvariantCulture);
             }
             else
             {
                 SQLString = SQLString + ",Null";
             }
             decimal lowerAlarm;
-            if (testDR["LowerAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["LowerAlarm"].ToString(), out lowerAlarm))
+            if (testDR["LowerAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["LowerAlarm"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out lowerAlarm))
             {
-                SQLString = SQLString + "," + lowerAlarm;
+                SQLString = SQLString + "," + lowerAlarm.ToString(CultureInfo.InvariantCulture);
             }
             else
             {
@@ -1250,14 +1250,14 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                     string ControlEquation = testDataRow["ControlEquation"].ToString().Trim();
                     
                     float upperSetpoint;
-                    if (!float.TryParse(testDataRow["UpperSetpoint"].ToString(), out upperSetpoint))
+                    if (!float.TryParse(testDataRow["UpperSetpoint"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out upperSetpoint))
                     {
                         // When the file has no setpoints, the defaults are upper 1 and lower 0.
                         upperSetpoint = 1;
                     }
 
                     float lowerSetpoint;
-                    if (!float.TryParse(testDataRow["LowerSetpoint"].ToString(), out lowerSetpoint))
+                    if (!float.TryParse(testDataRow["LowerSetpoint"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out lowerSetpoint))
                     {
                         lowerSetpoint = 0;
                     }
@@ -1298,18 +1298,18 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
             SQLString = SQLString + ",lTimePeriod = " + ToSqlNumber(testDR["TimePeriod"].ToString());
             SQLString = SQLString + ",lTypeID = " + testDR["TypeID"];
             decimal upperAlarm;
-            if (testDR["UpperAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["UpperAlarm"].ToString(), out upperAlarm))
+            if (testDR["UpperAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["UpperAlarm"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out upperAlarm))
             {
-                SQLString = SQLString + ",lHighAlarm = " + upperAlarm;
+                SQLString = SQLString + ",lHighAlarm = " + upperAlarm.ToString(CultureInfo.InvariantCulture);
             }
             else
             {
                 SQLString = SQLString + ",lHighAlarm = Null";
             }
             decimal lowerAlarm;
-            if (testDR["LowerAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["LowerAlarm"].ToString(), out lowerAlarm))
+            if (testDR["LowerAlarm"].ToString().Length > 0 && Decimal.TryParse(testDR["LowerAlarm"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out lowerAlarm))
             {
-                SQLString = SQLString + ",lLowAlarm = " + lowerAlarm;
+                SQLString = SQLString + ",lLowAlarm = " + lowerAlarm.ToString(CultureInfo.InvariantCulture);
             }
             else
             {
@@ -1511,9 +1511,8 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                     SQLString = SQLString + "," + testDataMax;
                     SQLString = SQLString + "," + ToSqlDate(dr["DateAdded"]) + ");";
 
-                    // The timestamp goes into this query as a DateTime in the current culture,
-                    // while ToSqlDate writes the inserted value in a fixed invariant format.
-                    DateTime dateAdded = Convert.ToDateTime(dr["DateAdded"].ToString());
+                    // The timestamp goes into this query through ToSqlDate, the same fixed
+                    // invariant format used for the inserted value.
                     duplicateTestID = Convert.ToInt32(dr["TestID_Max"]);
                     isDuplicate = false;
                     string SQLStmt = "SELECT lTestDataID";
@@ -1522,7 +1521,7 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                     // The duplicate check is keyed only by the Maximum test and timestamp. If that
                     // reading exists, the Minimum and Average inserts are skipped too, so a
                     // reading is imported as all three or none.
-                    SQLStmt = SQLStmt + " AND dtAdded = #" + dateAdded + "#;";
+                    SQLStmt = SQLStmt + " AND dtAdded = " + ToSqlDate(dr["DateAdded"]) + ";";
 
                     using (DataSet testIDSet = db.QueryWithDataset(SQLStmt, "duplicateTestID"))
                     {
@@ -1578,14 +1577,14 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                 {
                     string testDataSum;
                     // Non-sensor channels store their Sum, not Total, as the reading. Sum is
-                    // parsed as a float in the current culture, and its text form is written into
-                    // the SQL unchanged.
+                    // parsed as a float in the invariant culture, and its invariant text form is
+                    // written into the SQL.
                     if (dr["TestData_Sum"].ToString().Trim().Length > 0 && dr["TestData_Sum"].ToString().Trim().Length < 15)
                     {
                         float tempNum;
-                        if (float.TryParse(dr["TestData_Sum"].ToString(), out tempNum))
+                        if (float.TryParse(dr["TestData_Sum"].ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, out tempNum))
                         {
-                            testDataSum = tempNum.ToString();
+                            testDataSum = tempNum.ToString(CultureInfo.InvariantCulture);
                         }
                         else
                         {
@@ -1604,13 +1603,12 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                     SQLString = SQLString + "," + testDataSum;
                     SQLString = SQLString + "," + ToSqlDate(dr["DateAdded"]) + ");";
 
-                    DateTime dateAdded = Convert.ToDateTime(dr["DateAdded"].ToString());
                     duplicateTestID = Convert.ToInt32(dr["TestID"]);
                     isDuplicate = false;
                     string SQLStmt = "SELECT lTestDataID";
                     SQLStmt = SQLStmt + " FROM tblTestData";
                     SQLStmt = SQLStmt + " WHERE lTestID = " + duplicateTestID;
-                    SQLStmt = SQLStmt + " AND dtAdded = #" + dateAdded + "#;";
+                    SQLStmt = SQLStmt + " AND dtAdded = " + ToSqlDate(dr["DateAdded"]) + ";";
 
                     using (DataSet testIDSet = db.QueryWithDataset(SQLStmt, "duplicateTestID"))
                     {
@@ -1728,13 +1726,12 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
             if (ControlSetpointExists(controlTestID, sensorTestID))
             {
                 SQLString = "UPDATE tblTestLimit";
-                SQLString = SQLString + " SET lUpperLimit = " + upperSetpoint + ",";
-                SQLString = SQLString + " lLowerLimit = " + lowerSetpoint + ",";
+                SQLString = SQLString + " SET lUpperLimit = " + upperSetpoint.ToString(CultureInfo.InvariantCulture) + ",";
+                SQLString = SQLString + " lLowerLimit = " + lowerSetpoint.ToString(CultureInfo.InvariantCulture) + ",";
                 SQLString = SQLString + " lTestID = " + sensorTestID + ",";
                 SQLString = SQLString + " lControlTestID = " + controlTestID + ",";
-                // The timestamp uses the current culture's calendar and separators through the
-                // format string, and it is local time.
-                SQLString = SQLString + " dtChanged = #" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + "#,";
+                // The timestamp is local time, written in the invariant culture.
+                SQLString = SQLString + " dtChanged = #" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "#,";
                 SQLString = SQLString + " bActive = TRUE";
                 SQLString = SQLString + " WHERE lControlTestID = " + controlTestID + " AND lTestID = " + sensorTestID + ";";
             }
@@ -1743,9 +1740,9 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                 SQLString = "INSERT INTO tblTestLimit";
                 SQLString = SQLString + "(lUpperLimit,lLowerLimit,lTestID,dtAdded,bActive,lControlTestID)";
                 SQLString = SQLString + " VALUES(";
-                SQLString = SQLString + upperSetpoint + ",";
-                SQLString = SQLString + lowerSetpoint + ",";
-                SQLString = SQLString + sensorTestID + ",#" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + "#,TRUE,";
+                SQLString = SQLString + upperSetpoint.ToString(CultureInfo.InvariantCulture) + ",";
+                SQLString = SQLString + lowerSetpoint.ToString(CultureInfo.InvariantCulture) + ",";
+                SQLString = SQLString + sensorTestID + ",#" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "#,TRUE,";
                 SQLString = SQLString + controlTestID;
                 SQLString = SQLString + ");";
             }
