@@ -131,6 +131,16 @@ namespace Torlelio.Seldatix.Email.Accounts
 				return String.Empty;
 			return value.Replace("'", "''");
 		}
+		private static void DeleteTempFile(string file)
+		{
+			try
+			{
+				if (file != null)
+					File.Delete(file);
+			}
+			catch (IOException) { }
+			catch (UnauthorizedAccessException) { }
+		}
 		private SmtpServer GetServerConfiguration()
 		{
 			bool error;
@@ -319,6 +329,9 @@ namespace Torlelio.Seldatix.Email.Accounts
 		public bool SendEmail(ArrayList sendTo, string subject, string message, Torlelio.Seldatix.AutoPolling.Result autoPollResult,string fileName)
 		{
 			bool success = true;
+			string fileToAttach = null;
+			string path = null;
+			string zippedFilename = null;
 			try
 			{
 				// If any element is not a string, the cast throws and the method returns false.
@@ -343,7 +356,7 @@ namespace Torlelio.Seldatix.Email.Accounts
 				smtp1.Subject = subject;
 				// GetTempFileName creates an empty file with a unique name. Only its base name is
 				// reused, as a suffix that keeps each send's files apart.
-				string fileToAttach = Path.GetTempFileName();
+				fileToAttach = Path.GetTempFileName();
 				string directory = Path.GetTempPath();
                 string attachedFile = String.Empty;
                 // A null fileName throws and is reported as a failed send.
@@ -361,8 +374,8 @@ namespace Torlelio.Seldatix.Email.Accounts
 				string zippedFileToAttach = Path.GetFileNameWithoutExtension(fileToAttach) + zipextension;
 				// For example, "Sys.Ctrl Data " with temp name tmp1A2B.tmp gives "Sys.Ctrl Data
 				// tmp1A2B.txd", and the zip becomes "Sys.Ctrl Data tmp1A2B.txz".
-				string path = Path.Combine(directory,attachedFile + xmlFileToAttach);
-				string zippedFilename = Path.Combine(directory,attachedFile + zippedFileToAttach);
+				path = Path.Combine(directory,attachedFile + xmlFileToAttach);
+				zippedFilename = Path.Combine(directory,attachedFile + zippedFileToAttach);
 				// The XML must be written before compression, since the zip reads this file from
 				// disk.
 				autoPollResult.HistoricalData.WriteXml(path);
@@ -409,12 +422,15 @@ namespace Torlelio.Seldatix.Email.Accounts
 			finally
 			{
 				smtp1.Disconnect();
+				DeleteTempFile(fileToAttach);
+				DeleteTempFile(path);
+				DeleteTempFile(zippedFilename);
 			}
 			return success;
 		}
 		/// <summary>
-		/// Unlike the attachment overload, this sets credentials even when blank and does not reset
-		/// headers first.
+		/// Unlike the attachment overload, this sets credentials even when blank. It also resets
+		/// headers and clears any attached file first.
 		/// </summary>
 		public bool SendEmail(System.Collections.ArrayList sendTo, string subject, string message)
 		{
@@ -426,6 +442,8 @@ namespace Torlelio.Seldatix.Email.Accounts
 				string email = String.Join(",", address);
 			
 			
+				smtp1.ResetHeaders();
+				smtp1.AttachedFile = "";
 				smtp1.Password = this.password;
 				smtp1.User = this.userName;
 				smtp1.MailPort = this.smtpServerPort;
@@ -473,6 +491,7 @@ namespace Torlelio.Seldatix.Email.Accounts
  
             //Read the file 
             fs.Read(buffer, 0, buffer.Length);
+            fs.Close();
  
             // Create a new zip entry for the file. 
             ZipEntry entry = new ZipEntry(fileToCompress);
