@@ -767,6 +767,10 @@ namespace Torlelio.Seldatix.Forms {
 		private void AddPort(int fromToFlow)
 		{
 			// Add a port to the image with the given flow direction.
+			if (activeImageNode == null)
+			{
+				return;
+			}
             activeImageNode.CreateMultiNodePort();
 			// The port starts at offset (0,0). fromToFlow is the value each direction button
 			// passes, and it is forwarded unchanged.
@@ -886,10 +890,15 @@ namespace Torlelio.Seldatix.Forms {
 		{
 			// Ask if they are sure
 			System.Windows.Forms.DialogResult result = System.Windows.Forms.MessageBox.Show("This will delete all the ports from your image. Do you want to continue?", "Delete All Ports", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Warning);
-			if (result == DialogResult.Yes)
+			if (result == DialogResult.Yes && activeImageNode != null)
 			{
 				// Remove all the ports
+				List<GoPort> ports = new List<GoPort>();
 				foreach(GoPort port in activeImageNode.Ports)
+				{
+					ports.Add(port);
+				}
+				foreach(GoPort port in ports)
 				{
 					activeImageNode.Remove(port);
 				}
