@@ -510,6 +510,11 @@ namespace Northwoods.Go
 			this.document.IsModified = true;
 		}
 
+		public virtual bool CanEditPaste()
+		{
+			return this.allowEdit && clipboard.Count > 0 && this.document != null;
+		}
+
 		public void EditDelete()
 		{
 			if (!this.allowEdit || this.selection.Count == 0 || this.document == null) return;

@@ -161,7 +161,7 @@ namespace Torlelio.Seldatix.Forms
 				foreach(string paletteFile in palettes)
 				{
 					// The palette file name, without .txp, selects the tab. A file named like a
-					// standard tab adds its nodes to that tab.
+					// standard tab adds its nodes to that tab; any other file gets a tab of its own.
 					tabPageName = Path.GetFileNameWithoutExtension(paletteFile);
 					tabPage = null;
 
@@ -180,7 +180,6 @@ namespace Torlelio.Seldatix.Forms
 						tabPage = new SeldatixPaletteTabPage(tabPageName);
 						tabControlPalettes.TabPages.Add(tabPage);
 					}
-					else
 					{
 						ds = new SeldatixLiveViewDocumentDataSet();
 						ds.ReadXml(paletteFile);
@@ -996,21 +995,21 @@ namespace Torlelio.Seldatix.Forms
 
 		private void EnableOrDisableEditMenuSubItems()
 		{
-			// Cut, Copy, Delete and Paste are enabled only while something is selected; the same
-			// rule covers Paste.
+			// Cut, Copy and Delete are enabled only while something is selected; Paste is enabled
+			// while the clipboard holds diagram data.
 			if( goView.Selection.Count > 0 )
 			{
 				this.menuItemEditCopy.Enabled = true;
 				this.menuItemEditCut.Enabled = true;
 				this.menuItemEditDelete.Enabled = true;
-				this.menuItemEditPaste.Enabled = true;
+				this.menuItemEditPaste.Enabled = goView.CanEditPaste();
 			}
 			else
 			{
 				this.menuItemEditCopy.Enabled = false;
 				this.menuItemEditCut.Enabled = false;
 				this.menuItemEditDelete.Enabled = false;
-				this.menuItemEditPaste.Enabled = false;
+				this.menuItemEditPaste.Enabled = goView.CanEditPaste();
 			}
 		}
 
