@@ -29,6 +29,7 @@ namespace Torlelio.Seldatix.Forms
 		private Torlelio.Seldatix.GoDiagram.AquaDoc doc;
 		private ImageList imageList;
 		private bool fullScreenMode;
+		private Form fullScreenParent;
 		private MenuItem menuItemData;
 		private MenuItem menuItemDownloadControllerData;
 		private string seldatixAppDataPath;
@@ -585,6 +586,7 @@ namespace Torlelio.Seldatix.Forms
 					mainForm.FullScreen = value;
 
 					//remove the parent and hide the menu
+					this.fullScreenParent = this.MdiParent;
 					this.MdiParent = null;
 					this.Menu = null;
 
@@ -598,7 +600,7 @@ namespace Torlelio.Seldatix.Forms
 				{
 
 					//set the MDI parent form
-					this.MdiParent = this.ParentForm;
+					this.MdiParent = (this.fullScreenParent != null) ? this.fullScreenParent : this.ParentForm;
 
 					//set the full screen mode to false
 					SeldatixForm mainForm = (SeldatixForm)this.MdiParent;
