@@ -861,10 +861,12 @@ namespace Torlelio.Seldatix.Forms
 		private void buttonOK_Click(object sender, System.EventArgs e)
 		{
 			// DialogResult is set to OK only when changes were applied. Otherwise the dialog just
-			// closes.
+			// closes, or stays open when Apply refused the alarm values.
 			if (changed)
 			{
 				buttonApply_Click(sender, e);	// apply changes
+				if (changed)
+					return;
 				this.DialogResult = DialogResult.OK;
 				this.Close();
 			}
@@ -881,14 +883,20 @@ namespace Torlelio.Seldatix.Forms
 		{
 			if (changed)
 			{
+				float lowAlarm, highAlarm;
+				if (!float.TryParse(textBoxLowAlarmValue.Text, out lowAlarm) || !float.TryParse(textBoxHighAlarmValue.Text, out highAlarm))
+				{
+					MessageBox.Show("Please enter numeric low and high alarm values.", "Meter Properties",
+						MessageBoxButtons.OK, MessageBoxIcon.Warning);
+					return;
+				}
 				meter.Name = textBoxName.Text;
 				meter.UnitsOfMeasure = textBoxUnitsOfMeasure.Text;
 				meter.Resolution = Convert.ToInt32(numericUpDownResolution.Value);
 				meter.LogPeriod = TimeSpan.FromMinutes(Convert.ToInt32(numericUpDownLogPeriod.Value));
-				// Convert.ToSingle throws FormatException on empty or non-numeric text. By then
-				// Name, units, resolution and log period have already been written to meter.
-				meter.LowAlarmValue = Convert.ToSingle(textBoxLowAlarmValue.Text);
-				meter.HighAlarmValue = Convert.ToSingle(textBoxHighAlarmValue.Text);
+				// The alarm values were parsed before anything was written to meter.
+				meter.LowAlarmValue = lowAlarm;
+				meter.HighAlarmValue = highAlarm;
 				meter.SetAlarmRelay = checkBoxAlarmRelay.Checked;
 				meter.DialOutOnAlarm = checkBoxDialOutOnAlarm.Checked;
 				// The cast treats the list position as the enum value, so the items added in

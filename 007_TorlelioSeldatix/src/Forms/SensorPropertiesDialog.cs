@@ -1615,13 +1615,16 @@ namespace Torlelio.Seldatix.Forms
 
 		/// <summary>
 		/// With no pending change, the form closes without setting DialogResult. ShowDialog then
-		/// returns Cancel even if Apply already wrote changes.
+		/// returns Cancel even if Apply already wrote changes. The form stays open when Apply
+		/// refused the alarm values.
 		/// </summary>
 		private void buttonOK_Click(object sender, System.EventArgs e)
 		{
 			if (changed)
 			{
 				buttonApply_Click(sender, e);
+				if (changed)
+					return;
 				this.DialogResult = DialogResult.OK;
 				this.Close();
 			}
@@ -1642,17 +1645,22 @@ namespace Torlelio.Seldatix.Forms
 		{
 			if (changed)
 			{
+				float lowAlarm, highAlarm;
+				if (!float.TryParse(textBoxLowAlarmValue.Text, out lowAlarm) || !float.TryParse(textBoxHighAlarmValue.Text, out highAlarm))
+				{
+					MessageBox.Show("Please enter numeric low and high alarm values.", "Sensor Properties",
+						MessageBoxButtons.OK, MessageBoxIcon.Warning);
+					return;
+				}
 				sensor.Name = textBoxName.Text;
                 sensor.Gain = Convert.ToSingle(numericUpDownGain.Value);
                 sensor.OffsetAdjust = Convert.ToSingle(numericUpDownOffset.Value);
 				sensor.UnitsOfMeasure = textBoxUnitsOfMeasure.Text;
 				sensor.Resolution = Convert.ToInt32(numericUpDownResolution.Value);
 				sensor.LogPeriod = TimeSpan.FromMinutes(Convert.ToInt32(numericUpDownLogPeriod.Value));
-				// Convert.ToSingle uses the current culture and throws FormatException for empty
-				// or non-numeric text. When it throws, the fields assigned above are already on
-				// the sensor, OnChanged is not raised and changed stays true.
-				sensor.LowAlarmValue = Convert.ToSingle(textBoxLowAlarmValue.Text);
-				sensor.HighAlarmValue = Convert.ToSingle(textBoxHighAlarmValue.Text);
+				// The alarm values were parsed before anything was written to the sensor.
+				sensor.LowAlarmValue = lowAlarm;
+				sensor.HighAlarmValue = highAlarm;
 				sensor.AlarmDelay = TimeSpan.FromMinutes(Convert.ToDouble(numericUpDownAlarmDelay.Value));
 				sensor.SetAlarmRelay = checkBoxAlarmRelay.Checked;
 				sensor.DialOutOnAlarm = checkBoxDialOutOnAlarm.Checked;
