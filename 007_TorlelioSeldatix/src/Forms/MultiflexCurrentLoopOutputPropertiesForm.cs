@@ -696,6 +696,7 @@ namespace Torlelio.Seldatix.Forms
             // selection and the manual check box. Without this reset the dialog would open with
             // Apply enabled and toggleControlMode already flipped.
             toggleControlMode = false;
+            controlByValueChanged = false;
             changed = false;
 			buttonApply.Enabled = false;
         }
@@ -777,20 +778,27 @@ namespace Torlelio.Seldatix.Forms
             if (changed == true)
             {
                 // update multiflex
+                float level4mA, level20mA;
+                int manualLevel;
+                if (!float.TryParse(textBox4mALevel.Text, out level4mA) || !float.TryParse(textBox20mALevel.Text, out level20mA)
+                    || !int.TryParse(textBoxManualLevelPercent.Text, out manualLevel))
+                {
+                    MessageBox.Show(this, "Please enter numeric 4mA, 20mA and manual levels.", "Current Loop Output Properties",
+                        MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                    return;
+                }
                 currentLoop.Name = textBoxName.Text;
                 if (comboBoxControlledByIO.SelectedIndex > 0)
                     currentLoop.ControlledByIO = (Torlelio.Seldatix.Controller.IO)comboBoxControlledByIO.SelectedItem;
                 else
                     currentLoop.ControlledByIO = null;
   
-                // A non-numeric or empty level throws FormatException here. By then Name and
-                // ControlledByIO have already been written to the loop.
-                currentLoop.Level4mABearing = Convert.ToSingle(textBox4mALevel.Text);
-                currentLoop.Level20mABearing = Convert.ToSingle(textBox20mALevel.Text);
+                // The levels were parsed before anything was written to the loop.
+                currentLoop.Level4mABearing = level4mA;
+                currentLoop.Level20mABearing = level20mA;
                 currentLoop.InterlockEquation = textBoxInterlockEquation.Text;
-                // The stored value comes from the text box as typed. The 0 to 100 clamp on Return
-                // applies only to the track bar.
-                currentLoop.ManualLevelPercent = Convert.ToInt32(textBoxManualLevelPercent.Text);
+                // The stored value comes from the text box, clamped to 0 to 100 as on Return.
+                currentLoop.ManualLevelPercent = Math.Min(100, Math.Max(0, manualLevel));
                 // True when the manual check box changed state an odd number of times since the
                 // last Apply. Manual to auto and back to manual counts as two toggles and gives
                 // false.
@@ -831,6 +839,7 @@ namespace Torlelio.Seldatix.Forms
                 changed = false;
                 buttonApply.Enabled = false;
                 toggleControlMode = false;
+                controlByValueChanged = false;
               
             }
         }
@@ -964,8 +973,8 @@ namespace Torlelio.Seldatix.Forms
         }
 
         /// <summary>
-        /// Pending edits are applied before closing. Cancel has no handler, so it discards only
-        /// what has not been applied.
+        /// Pending edits are applied before closing; the form stays open when Apply refuses a
+        /// level. Cancel has no handler, so it discards only what has not been applied.
         /// </summary>
         private void buttonOK_Click(object sender, System.EventArgs e)
         {
@@ -974,7 +983,8 @@ namespace Torlelio.Seldatix.Forms
                 buttonApply_Click(null, null);
             }
 
-            Close();
+            if (changed == false)
+                Close();
         }
         private bool toggleControlMode;
 
