@@ -263,8 +263,16 @@ namespace Torlelio.Seldatix.Forms {
                 progressForm.Title = "Controller Restore in Progress";
                 progressForm.Show();
                 progressForm.Status = "Loading .txc file...";
-                this.LoadTxcFileIntoDataSet();
-                progressForm.Increment();
+                try
+                {
+                    this.LoadTxcFileIntoDataSet();
+                    progressForm.Increment();
+                }
+                catch
+                {
+                    progressForm.Close();
+                    return;
+                }
                 progressForm.Status = "Enabling all I/O on physical controller...";
                 try
                 {
@@ -492,8 +500,8 @@ namespace Torlelio.Seldatix.Forms {
             try
             {
                 // The dataset is cleared first so rows from the file are not merged with the
-                // current configuration. Errors are shown here and not rethrown, so
-                // DoRestoreProcess goes on to the next step either way.
+                // current configuration. Errors are shown here and then rethrown, so
+                // DoRestoreProcess stops the restore.
                 this.multiflexConfigurationSchema1.Clear();
                 // SubItems[4] holds the full path added by GetConfigurationFiles, so the column
                 // order there must not change.
@@ -503,6 +511,7 @@ namespace Torlelio.Seldatix.Forms {
             catch (System.Exception ex)
             {
                 MessageBox.Show(this, ("An error occurred loading the .txc file\r\n\r\n" + ex), "Controller Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                throw;
             }
         }
         
