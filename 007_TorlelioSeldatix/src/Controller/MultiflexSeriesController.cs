@@ -3201,9 +3201,11 @@ CommandType commandType)
 					fields.Add(0);
 				response = SendCommandAndWaitForResponse(CommandType.OutputAlarms, fields);
 				
-				for (int i = 0; i < relay.TimedEvents.Count; i++)
+				// SetTimedEvent refills relay.TimedEvents from the reply, so a copy is walked.
+				ArrayList timedEvents = new ArrayList(relay.TimedEvents);
+				for (int i = 0; i < timedEvents.Count; i++)
 				{
-					this.SetTimedEvent((TimedEvent)relay.TimedEvents[i]);
+					this.SetTimedEvent((TimedEvent)timedEvents[i]);
 				}
 
 				// output details

@@ -462,10 +462,8 @@ namespace Torlelio.Seldatix.Forms
 						{
 							// The event keeps the ID it was saved with.
 							TimedEvent timedEvent = new TimedEvent(timedEventRow.TimedEventID);
-							// This looks up controller.Outputs at this location before line 406
-							// stores the new relayOutput there. So ParentRelay refers to the
-							// output that was already in that slot, not to relayOutput.
-							timedEvent.ParentRelay = (MultiflexRelayOutput)controller.Outputs[(int)relayOutput.Location];
+							// ParentRelay refers to the relay being restored here.
+							timedEvent.ParentRelay = relayOutput;
 							timedEvent.OnTime=TimeSpan.Parse(timedEventRow.OnTime);
 							// StartDay must fit in a 16-bit integer.
 							timedEvent.StartDay=Convert.ToInt16(timedEventRow.StartDay);
