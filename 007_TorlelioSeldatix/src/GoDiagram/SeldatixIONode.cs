@@ -102,7 +102,7 @@ namespace Torlelio.Seldatix.GoDiagram
 				tmpHeight = (int)(image.Height/ratio);
 				iconImageList.ImageSize = new System.Drawing.Size(desiredWidth, tmpHeight);
 			}
-			else if(image.Width <=100 && image.Height > desiredHeight)
+			else if(image.Width <= desiredWidth && image.Height > desiredHeight)
 			{
 				// Resize the height to desired.  Shink the width by the same proportion
 				ratio = (float)image.Height/(float)desiredHeight;
@@ -422,7 +422,7 @@ namespace Torlelio.Seldatix.GoDiagram
 						}
 						// For a binding outside the cases above, io stays null here, including a
 						// node that still has the default empty binding.
-						if (io.Enabled)
+						if (io != null && io.Enabled)
 						{
 							mItem = new MenuItem("Disable");
 							cMenu.MenuItems.Add(mItem);
