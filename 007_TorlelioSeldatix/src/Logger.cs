@@ -105,11 +105,11 @@ namespace Torlelio.Seldatix
         }
 
         /// <summary>
-        /// The writer is closed but not set to null, so calling Start again does not reopen it.
+        /// The writer is closed and set to null, so calling Start again reopens it.
         /// </summary>
         public virtual void Stop() {
             // Export log
-            if (logWriter != null) logWriter.Close();
+            if (logWriter != null) { logWriter.Close(); logWriter = null; }
         }
 
         #endregion

@@ -36,12 +36,10 @@ namespace Torlelio.Seldatix
             // Export log    
             if (logWriter == null && logFilePath.Length > 0) {
 
-                // This overwrites the stored path, so each Start that finds no writer nests one
-                // more "Logs" folder under the last.
-                logFilePath = Path.Combine(logFilePath , "Logs");
-                if (!Directory.Exists(logFilePath)) Directory.CreateDirectory(logFilePath);
+                string logFolder = Path.Combine(logFilePath , "Logs");
+                if (!Directory.Exists(logFolder)) Directory.CreateDirectory(logFolder);
 
-                string filename = logFilePath + "\\" + DateTime.Now.ToString("yyyyMMdd") + ".log";
+                string filename = logFolder + "\\" + DateTime.Now.ToString("yyyyMMdd") + ".log";
                 logWriter = new StreamWriter(filename, true);
                 logWriter.AutoFlush = true;
             }
