@@ -172,13 +172,21 @@ namespace daldaTor.Data
                 MessageBox.Show(ex.Message + "\n\n" + ex.StackTrace, "Error");
             }
             // get the last insert id
-            if (reader != null && reader.HasRows)
+            try
             {
-                this.reader.Read();
-                lastInsert = reader.GetInt32(reader.GetOrdinal("ID"));
-                this.reader.Close();
-                // The reader and connection are only closed when rows were returned. On an empty
-                // result both stay open, and the next Open throws.
+                if (reader != null && reader.HasRows)
+                {
+                    this.reader.Read();
+                    lastInsert = reader.GetInt32(reader.GetOrdinal("ID"));
+                }
+            }
+            finally
+            {
+                // The reader and connection are closed in every case, so the next Open succeeds.
+                if (reader != null)
+                {
+                    this.reader.Close();
+                }
                 oleDbConnection.Close();
             }
             // return the id
