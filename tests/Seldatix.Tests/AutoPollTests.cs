@@ -243,6 +243,7 @@ namespace Seldatix.Tests
 				int autoPollID = AddSchedule(controllerID, 2, DateTime.Now.Date.AddDays(-3), "NULL", "INSERT INTO tblAutoPoll_Daily (lAutoPollID, lEveryXDays) VALUES ({0}, 1)");
 				Execute("INSERT INTO tblAutoPollNotify (sEmailAddress, lControllerID, lAutoPollID) VALUES ('operator@example.test', " + controllerID + ", " + autoPollID + ")");
 				ConfigureMail(sink);
+				int attachmentFiles = Directory.GetFiles(Path.GetTempPath(), "Plant.Tower Data *").Length;
 
 				Result result = PollOnce();
 
@@ -261,6 +262,8 @@ namespace Seldatix.Tests
 
 				// the history mail and the service copy, each with the history as a .txz
 				Assert.True(result.EmailNotificationSuccess);
+				// the attachment's .txd and .txz are removed from the temp folder once sent
+				Assert.Equal(attachmentFiles, Directory.GetFiles(Path.GetTempPath(), "Plant.Tower Data *").Length);
 				List<string> messages = sink.Messages();
 				Assert.Equal(2, messages.Count);
 				string history = messages.Single(m => m.Contains("Subject: Plant.Tower Historical Data"));

@@ -152,6 +152,16 @@ namespace Seldatix.Tests
 				Assert.Equal("2000", this.simulator.State.Relay(1).SetpointA);
 				Assert.True(this.simulator.State.Relay(2).Enabled);
 				Assert.Equal("Biocide", this.simulator.State.Relay(2).Name);
+
+				// a file that no longer reads stops the restore before anything is sent
+				Assert.Empty(Modal.Run(delegate { this.controller.DisableIO((IO)this.controller.Outputs[1]); }));
+				File.SetAttributes(path, FileAttributes.Normal);
+				File.Delete(path);
+				File.WriteAllText(path, "not a configuration");
+				restored = Click(form, "buttonRestoreConfiguration");
+				Assert.Contains(restored, m => m.Contains("An error occurred loading the .txc file"));
+				Assert.DoesNotContain(restored, m => m.StartsWith("Controller Restore Completed"));
+				Assert.False(this.simulator.State.Relay(2).Enabled);
 			}
 			finally
 			{
@@ -234,6 +244,13 @@ namespace Seldatix.Tests
 
 			Assert.Equal("Tower Makeup", this.simulator.State.Input('O').Name);
 			Assert.Equal(25, this.simulator.State.Input('O').Gain);
+
+			// a blank alarm value is refused before anything is written, and OK keeps the dialog open
+			Get<TextBox>(form, "textBoxName").Text = "Renamed";
+			Get<TextBox>(form, "textBoxLowAlarmValue").Text = "";
+			Assert.Equal(new List<string> { "Meter Properties: Please enter numeric low and high alarm values." }, Click(form, "buttonOK"));
+			Assert.Equal("Tower Makeup", form.Meter.Name);
+			Assert.False(form.IsDisposed);
 			Close(form);
 		}
 
@@ -337,6 +354,11 @@ namespace Seldatix.Tests
 
 			Assert.False(this.simulator.State.Loop(11).Auto);
 			Assert.Equal(40, this.simulator.State.Loop(11).ManualPercent);
+
+			// a level above 100 is sent as 100, as the track bar shows it
+			Get<TextBox>(form, "textBoxManualLevelPercent").Text = "150";
+			Assert.Empty(Click(form, "buttonApply"));
+			Assert.Equal(100, this.simulator.State.Loop(11).ManualPercent);
 			Close(form);
 		}
 
