@@ -235,7 +235,7 @@ namespace Seldatix.Tests
 				Assert.Equal(1, explorer.ControllerID);
 
 				// Connect > Live View: the password, then the controller's last view, live.
-				List<string> boxes = Modal.Run(delegate { Call(form, "menuItem3_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
+				List<string> boxes = Modal.Run(delegate { Call(form, "menuItemConnectLiveView_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
 				{
 					((UserPassword)dialog).txtPassword.Text = "secret";
 					dialog.DialogResult = DialogResult.OK;
@@ -249,7 +249,7 @@ namespace Seldatix.Tests
 				Assert.Same(connected, liveView.Controller);
 
 				// Connect again while connected: the view is chosen again, the controller stays.
-				boxes = Modal.Run(delegate { Call(form, "menuItem3_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
+				boxes = Modal.Run(delegate { Call(form, "menuItemConnectLiveView_Click", null, EventArgs.Empty); Application.DoEvents(); }, dialog =>
 				{
 					if (dialog is UserPassword)
 					{

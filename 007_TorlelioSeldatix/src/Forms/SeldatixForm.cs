@@ -514,7 +514,7 @@ namespace Torlelio.Seldatix.Forms {
 			// 
 			this.menuItemConnectLiveView.Index = 1;
 			this.menuItemConnectLiveView.Text = "Live View";
-			this.menuItemConnectLiveView.Click += new System.EventHandler(this.menuItem3_Click);
+			this.menuItemConnectLiveView.Click += new System.EventHandler(this.menuItemConnectLiveView_Click);
 			// 
 			// menuItemReports
 			// 
@@ -755,7 +755,7 @@ namespace Torlelio.Seldatix.Forms {
 			this.menuItem3.Index = 10;
 			this.menuItem3.Text = "SmartSeries Tester";
 			this.menuItem3.Visible = false;
-			this.menuItem3.Click += new System.EventHandler(this.menuItem3_Click_1);
+			this.menuItem3.Click += new System.EventHandler(this.menuItemSmartSeriesTester_Click);
 			// 
 			// SeldatixForm
 			// 
@@ -834,7 +834,7 @@ namespace Torlelio.Seldatix.Forms {
 			newReport.Show();
 		}
 
-		private void menuItem3_Click(object sender, System.EventArgs e)
+		private void menuItemConnectLiveView_Click(object sender, System.EventArgs e)
 		{
 			// controllerType starts as Multiflex, so a type ID outside 1 to 7, or no matching row,
 			// takes the Multiflex live view path.
@@ -1281,7 +1281,7 @@ namespace Torlelio.Seldatix.Forms {
 
 		private void componentSetupForm_OnControllerConnect()
 		{
-			this.menuItem3_Click(null, EventArgs.Empty);
+			this.menuItemConnectLiveView_Click(null, EventArgs.Empty);
 		}
 		#endregion //Class Event Handlers
 
@@ -1475,7 +1475,7 @@ namespace Torlelio.Seldatix.Forms {
 		#endregion
 
 
-		private void menuItem3_Click_1(object sender, EventArgs e)
+		private void menuItemSmartSeriesTester_Click(object sender, EventArgs e)
 		{
 			Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Tester tester = new Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Tester();
 			tester.Show();
