@@ -297,7 +297,7 @@ Partial Public Class frmComponentSetup
     ''' Chooses the panel and which add buttons are enabled from nodeType: 0 root, 1 system, 2
     ''' controller, 3 test group, 4 test. Stored details are loaded only when nodeIndex is nonzero.
     ''' </summary>
-    Private Sub ImtheRealNewValue()
+    Private Sub ShowSelectedNodePanel()
 
         ' If there is no node, the reshow
         If selectedSeldatixNode Is "" Or selectedSeldatixNode Is Nothing Then

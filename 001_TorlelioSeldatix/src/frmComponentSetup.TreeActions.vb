@@ -286,7 +286,7 @@ Partial Public Class frmComponentSetup
                         parentNode = selectedSeldatixNode.Parent
                         selectedSeldatixNode.Remove()
                         tvSeldatixExplorer.SelectedNode = parentNode
-                        ImtheRealNewValue()
+                        ShowSelectedNodePanel()
 
                     Catch ex As Exception
                         MsgBox(ex.Message)
@@ -666,7 +666,7 @@ Partial Public Class frmComponentSetup
 
         tvSeldatixExplorer.SelectedNode = selectedSeldatixNode
 
-        ImtheRealNewValue()
+        ShowSelectedNodePanel()
 
         If selectedSeldatixNode Is "" Or selectedSeldatixNode Is Nothing Then
             Exit Sub

@@ -231,7 +231,7 @@ namespace Seldatix.Tests
 					foreach (TreeNode controller in system.Nodes)
 						if (controller.Text == "Tower 1") node = controller;
 				tree.SelectedNode = node;
-				Call(explorer, "ImtheRealNewValue");
+				Call(explorer, "ShowSelectedNodePanel");
 				Assert.Equal(1, explorer.ControllerID);
 
 				// Connect > Live View: the password, then the controller's last view, live.
