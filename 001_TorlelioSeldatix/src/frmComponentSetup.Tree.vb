@@ -360,7 +360,7 @@ Partial Public Class frmComponentSetup
 
     End Sub
 
-#Region "TO BE DELETED"
+#Region "Tree filling"
 
     Public Function AddControllersOLEDB(ByVal topNode As seldatixNode, ByVal strSystemID As String) As Boolean
         Dim drSeldatix As System.Data.DataRow
