@@ -511,7 +511,7 @@ namespace Torlelio.Seldatix.Forms
 			this.tabControlProperties.SelectedIndex = 0;
 			this.tabControlProperties.Size = new System.Drawing.Size(402, 200);
 			this.tabControlProperties.TabIndex = 0;
-			this.tabControlProperties.SelectedIndexChanged += new System.EventHandler(this.tabControl1_SelectedIndexChanged);
+			this.tabControlProperties.SelectedIndexChanged += new System.EventHandler(this.tabControlProperties_SelectedIndexChanged);
 			// 
 			// tabPageCalibrate
 			// 
@@ -767,7 +767,7 @@ namespace Torlelio.Seldatix.Forms
 		}
 		#endregion
 
-		private void tabControl1_SelectedIndexChanged(object sender, System.EventArgs e)
+		private void tabControlProperties_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 		}
 

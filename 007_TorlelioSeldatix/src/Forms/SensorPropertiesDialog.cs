@@ -682,7 +682,7 @@ namespace Torlelio.Seldatix.Forms
             this.tabControlProperties.SelectedIndex = 0;
             this.tabControlProperties.Size = new System.Drawing.Size(418, 410);
             this.tabControlProperties.TabIndex = 0;
-            this.tabControlProperties.SelectedIndexChanged += new System.EventHandler(this.tabControl1_SelectedIndexChanged);
+            this.tabControlProperties.SelectedIndexChanged += new System.EventHandler(this.tabControlProperties_SelectedIndexChanged);
             // 
             // tabPageCompensation
             // 
@@ -1311,7 +1311,7 @@ namespace Torlelio.Seldatix.Forms
 		}
 		#endregion
 
-		private void tabControl1_SelectedIndexChanged(object sender, System.EventArgs e)
+		private void tabControlProperties_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 		}
 
