@@ -773,7 +773,7 @@ namespace Torlelio.Seldatix.Forms
             this.comboBoxCompensationThermalSensor.Name = "comboBoxCompensationThermalSensor";
             this.comboBoxCompensationThermalSensor.Size = new System.Drawing.Size(144, 21);
             this.comboBoxCompensationThermalSensor.TabIndex = 94;
-            this.comboBoxCompensationThermalSensor.SelectedIndexChanged += new System.EventHandler(this.comboBox1_SelectedIndexChanged);
+            this.comboBoxCompensationThermalSensor.SelectedIndexChanged += new System.EventHandler(this.comboBoxCompensationThermalSensor_SelectedIndexChanged);
             // 
             // groupBoxCompensationManualEntry
             // 
@@ -1927,7 +1927,7 @@ namespace Torlelio.Seldatix.Forms
 			buttonApply.Enabled = true;
 		}
 
-		private void comboBox1_SelectedIndexChanged(object sender, System.EventArgs e)
+		private void comboBoxCompensationThermalSensor_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 			changed = true;
 			buttonApply.Enabled = true;
