@@ -188,9 +188,9 @@ namespace Torlelio.Seldatix.Forms
 						#endregion
 						#region meter input
 					case InputType.Meter:
-						foreach (MultiflexConfigurationSchema.MultiflexSensorMeterInputRow multiflexMeterInputRow in row.GetChildRows("InputMultiflexSensorMeterInput"))
+						foreach (MultiflexConfigurationSchema.MultiflexSensorMeterInputRow sensorMeterInputRow in row.GetChildRows("InputMultiflexSensorMeterInput"))
 						{
-							MultiflexConfigurationSchema.MultiflexSensorMeterInputRow row2 = multiflexMeterInputRow;
+							MultiflexConfigurationSchema.MultiflexSensorMeterInputRow row2 = sensorMeterInputRow;
 							MultiflexMeterInput meterInput = new MultiflexMeterInput(inputLocation);
 							meterInput.DialOutOnAlarm=row.DialOutOnAlarm;
 							meterInput.Enabled=true;
@@ -214,9 +214,9 @@ namespace Torlelio.Seldatix.Forms
 							meterInput.HighAlarmValue = row2.HighAlarmValue.Length>0?Convert.ToSingle(row2.HighAlarmValue):Convert.ToSingle(0);
 							meterInput.LowAlarmValue = row2.LowAlarmValue.Length>0?Convert.ToSingle(row2.LowAlarmValue):Convert.ToSingle(0);
 							meterInput.Resolution = row2.Resolution.Length>0?Convert.ToInt32(row2.Resolution):0;
-							foreach (MultiflexConfigurationSchema.MultiflexMeterInputRow multiflexSensorMeterInputRow in row2.GetChildRows("MultiflexSensorMeterInputMultiflexMeterInput"))
+							foreach (MultiflexConfigurationSchema.MultiflexMeterInputRow meterInputRow in row2.GetChildRows("MultiflexSensorMeterInputMultiflexMeterInput"))
 							{
-								MultiflexConfigurationSchema.MultiflexMeterInputRow row3 = multiflexSensorMeterInputRow;
+								MultiflexConfigurationSchema.MultiflexMeterInputRow row3 = meterInputRow;
 								// If the compensation type is undefined, the input keeps its
 								// default compensation type.
 								if(Enum.IsDefined(typeof(MultiflexMeterInput.MeterCompensationTypes),row3.CompensationType))
