@@ -190,7 +190,6 @@ namespace Torlelio.Seldatix.Forms
 					case InputType.Meter:
 						foreach (MultiflexConfigurationSchema.MultiflexSensorMeterInputRow sensorMeterInputRow in row.GetChildRows("InputMultiflexSensorMeterInput"))
 						{
-							MultiflexConfigurationSchema.MultiflexSensorMeterInputRow row2 = sensorMeterInputRow;
 							MultiflexMeterInput meterInput = new MultiflexMeterInput(inputLocation);
 							meterInput.DialOutOnAlarm=row.DialOutOnAlarm;
 							meterInput.Enabled=true;
@@ -210,18 +209,17 @@ namespace Torlelio.Seldatix.Forms
 							// Empty numeric fields become 0. Non-empty ones are converted using
 							// the current culture, so the decimal separator must match the machine
 							// running the restore.
-							meterInput.Gain = row2.Gain.Length>0?Convert.ToSingle(row2.Gain):Convert.ToSingle(0);
-							meterInput.HighAlarmValue = row2.HighAlarmValue.Length>0?Convert.ToSingle(row2.HighAlarmValue):Convert.ToSingle(0);
-							meterInput.LowAlarmValue = row2.LowAlarmValue.Length>0?Convert.ToSingle(row2.LowAlarmValue):Convert.ToSingle(0);
-							meterInput.Resolution = row2.Resolution.Length>0?Convert.ToInt32(row2.Resolution):0;
-							foreach (MultiflexConfigurationSchema.MultiflexMeterInputRow meterInputRow in row2.GetChildRows("MultiflexSensorMeterInputMultiflexMeterInput"))
+							meterInput.Gain = sensorMeterInputRow.Gain.Length>0?Convert.ToSingle(sensorMeterInputRow.Gain):Convert.ToSingle(0);
+							meterInput.HighAlarmValue = sensorMeterInputRow.HighAlarmValue.Length>0?Convert.ToSingle(sensorMeterInputRow.HighAlarmValue):Convert.ToSingle(0);
+							meterInput.LowAlarmValue = sensorMeterInputRow.LowAlarmValue.Length>0?Convert.ToSingle(sensorMeterInputRow.LowAlarmValue):Convert.ToSingle(0);
+							meterInput.Resolution = sensorMeterInputRow.Resolution.Length>0?Convert.ToInt32(sensorMeterInputRow.Resolution):0;
+							foreach (MultiflexConfigurationSchema.MultiflexMeterInputRow meterInputRow in sensorMeterInputRow.GetChildRows("MultiflexSensorMeterInputMultiflexMeterInput"))
 							{
-								MultiflexConfigurationSchema.MultiflexMeterInputRow row3 = meterInputRow;
 								// If the compensation type is undefined, the input keeps its
 								// default compensation type.
-								if(Enum.IsDefined(typeof(MultiflexMeterInput.MeterCompensationTypes),row3.CompensationType))
+								if(Enum.IsDefined(typeof(MultiflexMeterInput.MeterCompensationTypes),meterInputRow.CompensationType))
 								{
-									meterInput.CompensationType = (MultiflexMeterInput.MeterCompensationTypes)Enum.Parse(typeof(MultiflexMeterInput.MeterCompensationTypes),row3.CompensationType,true);
+									meterInput.CompensationType = (MultiflexMeterInput.MeterCompensationTypes)Enum.Parse(typeof(MultiflexMeterInput.MeterCompensationTypes),meterInputRow.CompensationType,true);
 								}
 								// The meter is stored only from inside this loop. A meter row with
 								// no compensation child rows is therefore never written into
