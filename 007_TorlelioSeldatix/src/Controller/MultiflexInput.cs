@@ -112,13 +112,13 @@ namespace Torlelio.Seldatix.Controller
             {
                 // The check is on a local copy, so the stored field keeps "---" and only the value
                 // handed out changes.
-                string stupid = unitsOfMeasure;
-                if (stupid == "---")
+                string units = unitsOfMeasure;
+                if (units == "---")
                 {
-                    stupid = "";
+                    units = "";
                 }
 
-                return stupid;
+                return units;
             }
 
             set

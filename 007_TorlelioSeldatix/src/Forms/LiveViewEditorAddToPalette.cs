@@ -695,48 +695,48 @@ namespace Torlelio.Seldatix.Forms {
 			string paletteText = palette.Text;
 
 			// Updatge the Active Image to the proper type
-			SeldatixIONode tipn = null;
+			SeldatixIONode paletteNode = null;
 			// The node placed on the palette is chosen from palette.Text, not from comboBoxType.
 			// activeImageNode is only a preview whose images and ports are copied across.
 			// palette.Text is expected to be one of the seven names below.
 			switch(paletteText)
 			{
 				case ("General"):
-					tipn = new SeldatixGeneralNode();
+					paletteNode = new SeldatixGeneralNode();
 					break;
 				case ("Sensors"):
-					tipn = new SeldatixSensorNode();
+					paletteNode = new SeldatixSensorNode();
 					break;
 				case ("Meters"):
-					tipn = new SeldatixMeterNode();
+					paletteNode = new SeldatixMeterNode();
 					break;
 				case ("Contacts"):
-					tipn = new SeldatixContactNode();
+					paletteNode = new SeldatixContactNode();
 					break;
 				case ("4-20 Inputs"):
-					tipn = new Seldatix420InputNode();
+					paletteNode = new Seldatix420InputNode();
 					break;
 				case ("Relays"):
-					tipn = new SeldatixRelayNode();
+					paletteNode = new SeldatixRelayNode();
 					break;
 				case ("4-20 Outputs"):
-					tipn = new Seldatix420OutputNode();
+					paletteNode = new Seldatix420OutputNode();
 					break;
 			}
 
 			// Set the images
-			tipn.ActiveImage = activeImageNode.ActiveImage;
-			// InactiveImage is copied only when an OFF image was loaded; otherwise tipn keeps
+			paletteNode.ActiveImage = activeImageNode.ActiveImage;
+			// InactiveImage is copied only when an OFF image was loaded; otherwise paletteNode keeps
 			// whatever it had on construction.
 			if (activeImageNode.InactiveImage != null)
 			{
-				tipn.InactiveImage = activeImageNode.InactiveImage;
+				paletteNode.InactiveImage = activeImageNode.InactiveImage;
 			}
 
 			// Copy the ports
 			foreach (GoPort p in  activeImageNode.Ports)
 			{
-				GoPort newPort = tipn.CreateMultiNodePort();
+				GoPort newPort = paletteNode.CreateMultiNodePort();
 				// The port's offset is taken relative to the preview node's top-left corner, plus
 				// half the port size. For example, Left 100, Location.X 130 and Width 8 give X =
 				// 130 - 100 + 4 = 34.
@@ -744,7 +744,7 @@ namespace Torlelio.Seldatix.Forms {
 				float Y = p.Location.Y - activeImageNode.Top + p.Height/2;
 				// The original port's FromSpot is passed back as the flow argument, so each copied
 				// port keeps the direction value it was created with.
-				newPort = tipn.AddPort(-1,
+				newPort = paletteNode.AddPort(-1,
 					new SizeF(X,Y),
 					p.FromSpot);
 				// Style None means the copied ports draw nothing in the palette item.
@@ -752,7 +752,7 @@ namespace Torlelio.Seldatix.Forms {
 			}
 
 			// Add the node to the palette and close the form.
-			palette.Document.Add(tipn);
+			palette.Document.Add(paletteNode);
 			// Setting OK tells the caller an item was placed. Closing through Cancel leaves a
 			// modal dialog's result as Cancel.
 			DialogResult = DialogResult.OK;

@@ -62,8 +62,8 @@ namespace Torlelio.Seldatix.GoDiagram
             // brush makes this throw.
             GoRectangle back = this.Background as GoRectangle;
             ColorDialog colorDialog = new ColorDialog();
-            SolidBrush stuff = (SolidBrush)back.Brush;
-            colorDialog.Color = stuff.Color;
+            SolidBrush backBrush = (SolidBrush)back.Brush;
+            colorDialog.Color = backBrush.Color;
             DialogResult result = colorDialog.ShowDialog();
             if (result == DialogResult.OK) back.Brush = new SolidBrush( colorDialog.Color);
         }

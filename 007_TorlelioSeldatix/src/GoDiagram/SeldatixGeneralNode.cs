@@ -148,21 +148,21 @@ namespace Torlelio.Seldatix.GoDiagram
         {
             AquaDoc document = (AquaDoc)base.Document;
             Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)document.Controllers[0];
-            Torlelio.Seldatix.Controller.IO obj2 = null;
+            Torlelio.Seldatix.Controller.IO io = null;
             if (char.IsNumber(ioBinding, 0))
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Outputs[Convert.ToInt32(ioBinding) - 1];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Outputs[Convert.ToInt32(ioBinding) - 1];
             }
             else if (ioBinding.Length == 2)
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Outputs[(ioBinding[1] - '1') + 10];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Outputs[(ioBinding[1] - '1') + 10];
             }
             else
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Inputs[ioBinding[0] - 'A'];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Inputs[ioBinding[0] - 'A'];
             }
             // The result of the controller call is reported to the user and not retried.
-            if (controller.EnableIO(obj2))
+            if (controller.EnableIO(io))
             {
                 MessageBox.Show("I/O was successfully enabled.", "Enable I/O", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }
@@ -179,20 +179,20 @@ namespace Torlelio.Seldatix.GoDiagram
         {
             AquaDoc document = (AquaDoc)base.Document;
             Torlelio.Seldatix.Controller.Controller controller = (Torlelio.Seldatix.Controller.Controller)document.Controllers[0];
-            Torlelio.Seldatix.Controller.IO obj2 = null;
+            Torlelio.Seldatix.Controller.IO io = null;
             if (char.IsNumber(ioBinding, 0))
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Outputs[Convert.ToInt32(ioBinding) - 1];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Outputs[Convert.ToInt32(ioBinding) - 1];
             }
             else if (ioBinding.Length == 2)
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Outputs[(ioBinding[1] - '1') + 10];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Outputs[(ioBinding[1] - '1') + 10];
             }
             else
             {
-                obj2 = (Torlelio.Seldatix.Controller.IO)controller.Inputs[ioBinding[0] - 'A'];
+                io = (Torlelio.Seldatix.Controller.IO)controller.Inputs[ioBinding[0] - 'A'];
             }
-            if (controller.DisableIO(obj2))
+            if (controller.DisableIO(io))
             {
                 MessageBox.Show("I/O was successfully disabled.", "Disable I/O", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }

@@ -1020,22 +1020,22 @@ namespace Torlelio.Seldatix.GoDiagram
 						// A port whose centre X, Y and NodeID match a row already in the table is
 						// skipped, so duplicate ports on one template are stored once. The values
 						// are compared as strings.
-						bool my_exists = false;
+						bool portExists = false;
 
 						for(int i=0; i<portTable.Rows.Count; i++)
 						{
-							DataRow do_check = portTable.Rows[i];
+							DataRow existingPort = portTable.Rows[i];
 
-							if(do_check["X"].ToString() == toSavePort["X"].ToString() &&
-								do_check["Y"].ToString() == toSavePort["Y"].ToString() &&
-								do_check["NodeID"].ToString() == toSavePort["NodeID"].ToString())
+							if(existingPort["X"].ToString() == toSavePort["X"].ToString() &&
+								existingPort["Y"].ToString() == toSavePort["Y"].ToString() &&
+								existingPort["NodeID"].ToString() == toSavePort["NodeID"].ToString())
 							{
-								my_exists = true;
+								portExists = true;
 								break;
 							}
 						}
 
-						if(!my_exists)
+						if(!portExists)
 						{
 							portTable.Rows.Add(toSavePort);
 						}
