@@ -80,7 +80,7 @@ Partial Public Class frmComponentSetup
         Dim NewNode As New seldatixNode
 
         NewNode.Text = "New System"
-        NewNode.nodeType = 1
+        NewNode.nodeType = NODE_SYSTEM
         ' With the root selected the parent ID is -1, the nodeIndex the root gets in
         ' FillSeldatixTreeNew.
         NewNode.nodeParentID = selectedSeldatixNode.nodeIndex
@@ -103,7 +103,7 @@ Partial Public Class frmComponentSetup
         Dim NewNode As New seldatixNode
 
         NewNode.Text = "New Controller"
-        NewNode.nodeType = 2
+        NewNode.nodeType = NODE_CONTROLLER
         NewNode.nodeParentID = selectedSeldatixNode.nodeIndex
 
         ' Set node to display proper images
@@ -252,7 +252,7 @@ Partial Public Class frmComponentSetup
 
         tvParent = New seldatixNode
         tvParent.Text = "Seldatix Components"
-        tvParent.nodeType = 0
+        tvParent.nodeType = NODE_ROOT
         tvParent.nodeIndex = -1
         tvParent.ImageIndex = 0
         tvParent.SelectedImageIndex = 0
@@ -308,7 +308,7 @@ Partial Public Class frmComponentSetup
 
         Select Case selectedSeldatixNode.nodeType
             ' Reset to default panel
-            Case 0
+            Case NODE_ROOT
                 ShowComponentPanel("DEFAULT")
                 btnNewSystem.Enabled = True
                 btnNewController.Enabled = False
@@ -316,7 +316,7 @@ Partial Public Class frmComponentSetup
                 btnNewManTest.Enabled = False
 
             ' Show the controller panel, disable all buttons
-            Case 2
+            Case NODE_CONTROLLER
                 ShowComponentPanel("CONTROLLER")
                 btnNewSystem.Enabled = False
                 btnNewController.Enabled = False
@@ -327,7 +327,7 @@ Partial Public Class frmComponentSetup
                 End If
 
             ' Show the system panel, enable the 3 add buttons
-            Case 1
+            Case NODE_SYSTEM
                 ' This case leaves btnNewManTest in whatever state it was already in.
                 ShowComponentPanel("SYSTEM")
                 btnNewSystem.Enabled = True
@@ -338,7 +338,7 @@ Partial Public Class frmComponentSetup
                 End If
 
             ' Show the test group panel, disable all but the new test button
-            Case 3
+            Case NODE_MANUALTESTGROUP
                 ShowComponentPanel("MANUALTESTGROUP")
                 btnNewSystem.Enabled = False
                 btnNewController.Enabled = False
@@ -346,7 +346,7 @@ Partial Public Class frmComponentSetup
                 btnNewManTest.Enabled = True
 
             ' Show the manual test panel
-            Case 4
+            Case NODE_TEST
                 ShowComponentPanel("MANUALTEST")
                 btnNewSystem.Enabled = False
                 btnNewController.Enabled = False
@@ -389,7 +389,7 @@ Partial Public Class frmComponentSetup
             ' sControllerName.
             ptrNode.Text = drSeldatix(2)
             newID = CStr(drSeldatix(0))
-            ptrNode.nodeType = 2
+            ptrNode.nodeType = NODE_CONTROLLER
             ptrNode.nodeIndex = newID
             ' Top-level controllers get the empty string passed by FillSeldatixTreeNew as their
             ' parent ID.
@@ -432,7 +432,7 @@ Partial Public Class frmComponentSetup
 
             ptrNode.Text = drSeldatix(1)
             newID = CStr(drSeldatix(0))
-            ptrNode.nodeType = 1
+            ptrNode.nodeType = NODE_SYSTEM
             ptrNode.nodeIndex = newID
             ptrNode.ImageIndex = 4
             ptrNode.SelectedImageIndex = 5
@@ -469,7 +469,7 @@ Partial Public Class frmComponentSetup
 
             ptrNode.Text = drSeldatix(1)
             newID = CStr(drSeldatix(0))
-            ptrNode.nodeType = 3
+            ptrNode.nodeType = NODE_MANUALTESTGROUP
             ptrNode.nodeIndex = newID
             ptrNode.ImageIndex = 6
             ptrNode.SelectedImageIndex = 7
@@ -497,7 +497,7 @@ Partial Public Class frmComponentSetup
             Dim ptrNode As New seldatixNode
             ptrNode.Text = drSeldatix(1)
             newID = CStr(drSeldatix(0))
-            ptrNode.nodeType = 4
+            ptrNode.nodeType = NODE_TEST
             ptrNode.nodeIndex = newID
             ptrNode.ImageIndex = 8
             ptrNode.SelectedImageIndex = 9

@@ -369,26 +369,26 @@ Partial Public Class frmComponentSetup
             Select Case draggedNode.nodeType
 
                 ' Type 0 is never given a Move effect in DragOver, so no SQL is built for it.
-                Case 0
+                Case NODE_ROOT
 
-                Case 1
+                Case NODE_SYSTEM
 
                     strSQL = "UPDATE tblSystem SET lParentSystemID = " & strParentNodeIndex & _
                                     " WHERE lSystemID = " & draggedNode.nodeIndex
 
-                Case 2
+                Case NODE_CONTROLLER
 
                     strSQL = "UPDATE tblController SET lSystemID = " & _
                             strParentNodeIndex & " WHERE lControllerID = " & _
                             draggedNode.nodeIndex
 
-                Case 3
+                Case NODE_MANUALTESTGROUP
 
                     strSQL = "UPDATE tblManualTestGroup SET lSystemID = " & _
                                 strParentNodeIndex & " WHERE lManualTestGroupID = " & _
                                 draggedNode.nodeIndex
 
-                Case 4
+                Case NODE_TEST
 
                     strSQL = "UPDATE tblTest SET lManualTestGroupID = " & _
                                 strParentNodeIndex & " WHERE lTestID = " & _
@@ -483,46 +483,46 @@ Partial Public Class frmComponentSetup
         ' node, type 4 only on a type 3 node, and type 0 never moves.
         Select Case selectedSeldatixNode.nodeType
 
-            Case 0
+            Case NODE_ROOT
 
                 ' A move (drag and drop) is not possible for the Network parent node.
                 e.Effect = DragDropEffects.None
 
-            Case 1
+            Case NODE_SYSTEM
 
                 ' System will not drag in any other level (in testing phase)
-                If targetNode.nodeType = 1 Then
+                If targetNode.nodeType = NODE_SYSTEM Then
                     e.Effect = DragDropEffects.Move
-                ElseIf targetNode.nodeType = 0 Then
+                ElseIf targetNode.nodeType = NODE_ROOT Then
                     e.Effect = DragDropEffects.Move
                 Else
                     e.Effect = DragDropEffects.None
                 End If
 
-            Case 2
+            Case NODE_CONTROLLER
 
                 ' Controller will not drag in any other
-                If targetNode.nodeType = 1 Then
+                If targetNode.nodeType = NODE_SYSTEM Then
                     e.Effect = DragDropEffects.Move
-                ElseIf targetNode.nodeType = 0 Then
-                    e.Effect = DragDropEffects.Move
-                Else
-                    e.Effect = DragDropEffects.None
-                End If
-
-            Case 3
-
-                If targetNode.nodeType = 1 Then
-                    e.Effect = DragDropEffects.Move
-                ElseIf targetNode.nodeType = 0 Then
+                ElseIf targetNode.nodeType = NODE_ROOT Then
                     e.Effect = DragDropEffects.Move
                 Else
                     e.Effect = DragDropEffects.None
                 End If
 
-            Case 4
+            Case NODE_MANUALTESTGROUP
 
-                If targetNode.nodeType = 3 Then
+                If targetNode.nodeType = NODE_SYSTEM Then
+                    e.Effect = DragDropEffects.Move
+                ElseIf targetNode.nodeType = NODE_ROOT Then
+                    e.Effect = DragDropEffects.Move
+                Else
+                    e.Effect = DragDropEffects.None
+                End If
+
+            Case NODE_TEST
+
+                If targetNode.nodeType = NODE_MANUALTESTGROUP Then
                     e.Effect = DragDropEffects.Move
                 Else
                     e.Effect = DragDropEffects.None
@@ -587,7 +587,7 @@ Partial Public Class frmComponentSetup
 
         Select Case selectedSeldatixNode.nodeType
 
-            Case 0
+            Case NODE_ROOT
 
                 tvContextMenu.MenuItems.Add(miAddSystem)
                 tvContextMenu.MenuItems.Add(miAddController)
@@ -595,19 +595,19 @@ Partial Public Class frmComponentSetup
                 tvContextMenu.MenuItems.Add("-")
                 tvContextMenu.MenuItems.Add(miRefreshSeldatixTree)
 
-            Case 1
+            Case NODE_SYSTEM
 
                 tvContextMenu.MenuItems.Add(miAddSystem)
                 tvContextMenu.MenuItems.Add(miAddController)
 
-            Case 2
+            Case NODE_CONTROLLER
 
                 tvContextMenu.MenuItems.Add(miConnect)
                 tvContextMenu.MenuItems.Add(miExportToTrack3)
 
-            Case 3
+            Case NODE_MANUALTESTGROUP
 
-            Case 4
+            Case NODE_TEST
 
         End Select
 
