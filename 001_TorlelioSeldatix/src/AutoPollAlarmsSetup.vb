@@ -172,7 +172,7 @@ Public Class AutoPollAlarmsSetup
         _alarmSchedule.ControllerID = _controllerID
         _alarmSchedule.EmailOut = True
         _alarmSchedule.EveryXMinutes = 30
-        _alarmSchedule.RecurTypeID = 6
+        _alarmSchedule.RecurTypeID = AUTOPOLLRECURTYPE_MINUTELY
     End Sub
 
     Private Sub ButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCancel.Click

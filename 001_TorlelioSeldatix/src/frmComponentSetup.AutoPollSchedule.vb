@@ -154,7 +154,7 @@ Partial Public Class frmComponentSetup
                 PollStructure.getDataHistory = CBool(temprow.Item("bGetDataHistory"))
             End If
             If temprow.IsNull("lDataHistoryRangeID") Then
-                PollStructure.historyRangeID = 1
+                PollStructure.historyRangeID = AUTOPOLLRANGE_ALL
             Else
                 PollStructure.historyRangeID = CInt(temprow.Item("lDataHistoryRangeID"))
             End If
@@ -407,7 +407,7 @@ Partial Public Class frmComponentSetup
             If ds.Tables("tAutoPollType").Rows.Count > 0 Then
                 'The following initial value is only used when no recurtypeid is 
                 ' returned.
-                intRecurTypeID = 4 'updtAutoPollRecurType.Monthly
+                intRecurTypeID = udtAutoPollRecurType.Monthly
 
                 'Go thru each row returned in dataset and assign recur types to preview.
                 For Each drRecurType In ds.Tables("tAutoPollType").Rows

@@ -227,10 +227,10 @@ Partial Public Class frmComponentSetup
         AutoPollStruct.everyXWeek = 1
         AutoPollStruct.getActiveAlarms = True
         AutoPollStruct.getDataHistory = True
-        AutoPollStruct.historyRangeID = 1
+        AutoPollStruct.historyRangeID = AUTOPOLLRANGE_ALL
         AutoPollStruct.isActive = False
         AutoPollStruct.lastDayOfMonth = False
-        AutoPollStruct.recurTypeID = 4
+        AutoPollStruct.recurTypeID = AUTOPOLLRECURTYPE_MONTHLY
         AutoPollStruct.runOnSun = False
         AutoPollStruct.runOnMon = False
         AutoPollStruct.runOnTue = False
@@ -561,7 +561,7 @@ Partial Public Class frmComponentSetup
             ' Concatenating the Checked value writes the text True or False into the SQL. Only
             ' rows with lRecurTypeID 6 for this controller are changed.
             strSQL = "UPDATE tblAutoPoll SET bActive = " & Me.CheckBoxEnableAlarmSchedule.Checked
-            strSQL &= " WHERE lControllerID = " & CStr(selectedSeldatixNode.nodeIndex) & " AND lRecurTypeID = " & CStr(Convert.ToInt32(6))
+            strSQL &= " WHERE lControllerID = " & CStr(selectedSeldatixNode.nodeIndex) & " AND lRecurTypeID = " & CStr(AUTOPOLLRECURTYPE_MINUTELY)
 
             ' The connection is opened only for this update. Finally closes it even when
             ' NewConnection or the query throws.
