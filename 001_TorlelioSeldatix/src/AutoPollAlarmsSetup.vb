@@ -119,19 +119,19 @@ Public Class AutoPollAlarmsSetup
         ' This mapping must stay in step with the one in SyncAlarmScheduleWithFormFields. Any
         ' value not listed, including the default 30, selects index 3.
         Select Case _alarmSchedule.EveryXMinutes
-            Case 1
+            Case EveryMinute
                 ComboBoxRecurrence.SelectedIndex = 0
-            Case 5
+            Case Every5Minutes
                 ComboBoxRecurrence.SelectedIndex = 1
-            Case 15
+            Case Every15Minutes
                 ComboBoxRecurrence.SelectedIndex = 2
-            Case 60
+            Case EveryHour
                 ComboBoxRecurrence.SelectedIndex = 4
-            Case 180
+            Case Every3Hours
                 ComboBoxRecurrence.SelectedIndex = 5
-            Case 360
+            Case Every6Hours
                 ComboBoxRecurrence.SelectedIndex = 6
-            Case 1440
+            Case OnceADay
                 ComboBoxRecurrence.SelectedIndex = 7
             Case Else
                 ComboBoxRecurrence.SelectedIndex = 3
@@ -171,7 +171,7 @@ Public Class AutoPollAlarmsSetup
         _alarmSchedule.AutoPollMinutelyID = -9999
         _alarmSchedule.ControllerID = _controllerID
         _alarmSchedule.EmailOut = True
-        _alarmSchedule.EveryXMinutes = 30
+        _alarmSchedule.EveryXMinutes = Every30Minutes
         _alarmSchedule.RecurTypeID = AUTOPOLLRECURTYPE_MINUTELY
     End Sub
 
@@ -190,21 +190,21 @@ Public Class AutoPollAlarmsSetup
         ' Case Else covers index 3 and also -1 (nothing selected), and both store 30.
         Select Case ComboBoxRecurrence.SelectedIndex
             Case 0
-                _alarmSchedule.EveryXMinutes = 1
+                _alarmSchedule.EveryXMinutes = EveryMinute
             Case 1
-                _alarmSchedule.EveryXMinutes = 5
+                _alarmSchedule.EveryXMinutes = Every5Minutes
             Case 2
-                _alarmSchedule.EveryXMinutes = 15
+                _alarmSchedule.EveryXMinutes = Every15Minutes
             Case 4
-                _alarmSchedule.EveryXMinutes = 60
+                _alarmSchedule.EveryXMinutes = EveryHour
             Case 5
-                _alarmSchedule.EveryXMinutes = 180
+                _alarmSchedule.EveryXMinutes = Every3Hours
             Case 6
-                _alarmSchedule.EveryXMinutes = 360
+                _alarmSchedule.EveryXMinutes = Every6Hours
             Case 7
-                _alarmSchedule.EveryXMinutes = 1440
+                _alarmSchedule.EveryXMinutes = OnceADay
             Case Else
-                _alarmSchedule.EveryXMinutes = 30
+                _alarmSchedule.EveryXMinutes = Every30Minutes
         End Select
 
 
