@@ -400,17 +400,17 @@ Public Class ReportPage_Timeline
                     ' When the controller type is null, the ControllerType column is left empty.
                     If Not row.IsNull("lControllerTypeID") Then
                         Select Case Integer.Parse(row.Item("lControllerTypeID").ToString)
-                            Case 5 'Aegis
+                            Case ControllerType.Aegis
                                 newRow.Item("ControllerType") = ControllerType.Aegis
-                            Case 6 'DCM500 
+                            Case ControllerType.DCM500
                                 newRow.Item("ControllerType") = ControllerType.DCM500
-                            Case 4 'MFX10
+                            Case ControllerType.Multiflex10
                                 newRow.Item("ControllerType") = ControllerType.Multiflex10
-                            Case 3 'MFX5
+                            Case ControllerType.Multiflex5
                                 newRow.Item("ControllerType") = ControllerType.Multiflex5
-                            Case 1 'SmartAS
+                            Case ControllerType.SmartAS
                                 newRow.Item("ControllerType") = ControllerType.SmartAS
-                            Case 2 'SmartFlex
+                            Case ControllerType.SmartFlex
                                 newRow.Item("ControllerType") = ControllerType.SmartFlex
                             Case Else
                                 newRow.Item("ControllerType") = ControllerType.UNDEFINED
