@@ -918,14 +918,14 @@ namespace Torlelio.Seldatix.AutoPolling
 		{			
 			try
 			{
-				DateTime startDate = (DateTime) minutely.StartDate;
-				DateTime lastRunTime = (DateTime) minutely.LastRunTime;
+				DateTime startDate = minutely.StartDate;
+				DateTime lastRunTime = minutely.LastRunTime;
 				DateTime now = DateTime.Now;
 				DateTime start;
 				int addOne;
 				// An EveryXMinutes of zero gives a division by zero below; the catch then returns
 				// null.
-				int everyXMinutes = (int) minutely.EveryXMinutes;
+				int everyXMinutes = minutely.EveryXMinutes;
 
 				// if our starting date is in the future, use that date as a starting point
 				// otherwise we are reliant on today's date because this schedule is currently
@@ -961,7 +961,7 @@ namespace Torlelio.Seldatix.AutoPolling
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
 				double addHowMany = Convert.ToDouble(modifier * everyXMinutes);
 
-				DateTime nextRunTimeAfterToday = ((DateTime) minutely.StartDate).AddMinutes(addHowMany);
+				DateTime nextRunTimeAfterToday = minutely.StartDate.AddMinutes(addHowMany);
 
 				minutely.NextRunTime = nextRunTimeAfterToday;
 
@@ -981,12 +981,12 @@ namespace Torlelio.Seldatix.AutoPolling
 		{
 			try
 			{
-				DateTime startDate = (DateTime) hourly.StartDate;
-				DateTime lastRunTime = (DateTime) hourly.LastRunTime;
+				DateTime startDate = hourly.StartDate;
+				DateTime lastRunTime = hourly.LastRunTime;
 				DateTime now = DateTime.Now;
 				DateTime start;
 				int addOne;
-				int everyXMinutes = (int) hourly.EveryXHours * 60;
+				int everyXMinutes = hourly.EveryXHours * 60;
 
 				// if our starting date is in the future, use that date as a starting point
 				// otherwise we are reliant on today's date because this schedule is currently
@@ -1018,7 +1018,7 @@ namespace Torlelio.Seldatix.AutoPolling
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
 				double addHowMany = Convert.ToDouble(modifier * everyXMinutes);
 
-				DateTime nextRunTimeAfterToday = ((DateTime) hourly.StartDate).AddMinutes(addHowMany);
+				DateTime nextRunTimeAfterToday = hourly.StartDate.AddMinutes(addHowMany);
 
 				hourly.NextRunTime = nextRunTimeAfterToday;
 
@@ -1039,12 +1039,12 @@ namespace Torlelio.Seldatix.AutoPolling
 		{			
 			try
 			{
-				DateTime startDate = (DateTime) daily.StartDate;
-				DateTime lastRunTime = (DateTime) daily.LastRunTime;
+				DateTime startDate = daily.StartDate;
+				DateTime lastRunTime = daily.LastRunTime;
 				DateTime now = DateTime.Now;
 				DateTime start;
 				int addOne;
-				int everyXMinutes = (int) daily.EveryXDays * 1440;
+				int everyXMinutes = daily.EveryXDays * 1440;
 
 				// if our starting date is in the future, use that date as a starting point
 				// otherwise we are reliant on today's date because this schedule is currently
@@ -1076,7 +1076,7 @@ namespace Torlelio.Seldatix.AutoPolling
 				decimal modifier = Math.Ceiling(Convert.ToDecimal(value / everyXMinutes)) + addOne;
 				double addHowMany = Convert.ToDouble(modifier * everyXMinutes);
 
-				DateTime nextRunTimeAfterToday = ((DateTime) daily.StartDate).AddMinutes(addHowMany);
+				DateTime nextRunTimeAfterToday = daily.StartDate.AddMinutes(addHowMany);
 
 				daily.NextRunTime = nextRunTimeAfterToday;
 
@@ -1099,15 +1099,15 @@ namespace Torlelio.Seldatix.AutoPolling
 
 			try
 			{
-				DateTime startDate = (DateTime) weekly.StartDate;
+				DateTime startDate = weekly.StartDate;
 				DateTime now = DateTime.Now;
 				DateTime baseDate = now;
 
-				DateTime lastRunTime = (DateTime) weekly.LastRunTime;
+				DateTime lastRunTime = weekly.LastRunTime;
 
 				DayOfWeek dayOfWeek = DayOfWeek.Sunday;
 
-				int everyXWeeks = (int) weekly.EveryXWeeks;
+				int everyXWeeks = weekly.EveryXWeeks;
 				DateTime firstDayOfWeek = now;
 				DateTime weekBasedStartDate = startDate;
 				DateTime lastDayOfWeek = startDate;
