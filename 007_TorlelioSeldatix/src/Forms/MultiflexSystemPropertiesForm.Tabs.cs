@@ -529,33 +529,33 @@ namespace Torlelio.Seldatix.Forms
 				mdp.NumberToDial = textBoxDialOut1Number.Text;
 				// Convert.ToInt32 on a decimal rounds to the nearest integer, with halves going to
 				// the even number. For example, 2.5 becomes 2 and 3.5 becomes 4.
-				mdp.PagerDelayInSeconds = (int)System.Convert.ToInt32(numericUpDownPagerDelay1.Value);
-				mdp.PagerNumericalMessage = (int)System.Convert.ToInt32(numericUpDownPagerMessage1.Value);
+				mdp.PagerDelayInSeconds = System.Convert.ToInt32(numericUpDownPagerDelay1.Value);
+				mdp.PagerNumericalMessage = System.Convert.ToInt32(numericUpDownPagerMessage1.Value);
 				controller.DialOut1 = mdp;
 
 				// Dialout 2
 				mdp.DialOutType = (Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes)(comboBoxDialOut2Type.SelectedIndex == 0 ? 1 : 0);
 				mdp.NumberToDial = textBoxDialOut2Number.Text;
-				mdp.PagerDelayInSeconds = (int)System.Convert.ToInt32(numericUpDownPagerDelay2.Value);
-				mdp.PagerNumericalMessage = (int)System.Convert.ToInt32(numericUpDownPagerMessage2.Value);
+				mdp.PagerDelayInSeconds = System.Convert.ToInt32(numericUpDownPagerDelay2.Value);
+				mdp.PagerNumericalMessage = System.Convert.ToInt32(numericUpDownPagerMessage2.Value);
 				controller.DialOut2 = mdp;
 
 				// Dialout 3
 				mdp.DialOutType = (Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes)(comboBoxDialOut3Type.SelectedIndex == 0 ? 1 : 0);
 				mdp.NumberToDial = textBoxDialOut3Number.Text;
-				mdp.PagerDelayInSeconds = (int)System.Convert.ToInt32(numericUpDownPagerDelay3.Value);
-				mdp.PagerNumericalMessage = (int)System.Convert.ToInt32(numericUpDownPagerMessage3.Value);
+				mdp.PagerDelayInSeconds = System.Convert.ToInt32(numericUpDownPagerDelay3.Value);
+				mdp.PagerNumericalMessage = System.Convert.ToInt32(numericUpDownPagerMessage3.Value);
 				controller.DialOut3 = mdp;
 
 				// Dialout 4
 				mdp.DialOutType = (Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes)(comboBoxDialOut4Type.SelectedIndex == 0 ? 1 : 0);
 				mdp.NumberToDial = textBoxDialOut4Number.Text;
-				mdp.PagerDelayInSeconds = (int)System.Convert.ToInt32(numericUpDownPagerDelay4.Value);
-				mdp.PagerNumericalMessage = (int)System.Convert.ToInt32(numericUpDownPagerMessage4.Value);
+				mdp.PagerDelayInSeconds = System.Convert.ToInt32(numericUpDownPagerDelay4.Value);
+				mdp.PagerNumericalMessage = System.Convert.ToInt32(numericUpDownPagerMessage4.Value);
 				controller.DialOut4 = mdp;
 
 				// Dialout settings
-				controller.ModemRingCount = (int)System.Convert.ToInt32(numericUpDownModemRingcount.Value);
+				controller.ModemRingCount = System.Convert.ToInt32(numericUpDownModemRingcount.Value);
 				controller.ModemInitString = textBoxModemInitString.Text;
 
 				// Get and set all the System properties
