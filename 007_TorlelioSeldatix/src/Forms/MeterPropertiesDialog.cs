@@ -1058,7 +1058,7 @@ namespace Torlelio.Seldatix.Forms
     private void btnLogPeriodHelper_Click(object sender, EventArgs e)
     {
       // The spinner's maximum of 1440 fits in Int16.
-      LogPeriodHelper lph = new LogPeriodHelper((int)Convert.ToInt16(this.numericUpDownLogPeriod.Value));
+      LogPeriodHelper lph = new LogPeriodHelper(Convert.ToInt16(this.numericUpDownLogPeriod.Value));
       lph.OnAccept += new LogPeriodHelper.OnAcceptHandler(lph_OnAccept);
       lph.ShowDialog();
     }
