@@ -99,7 +99,7 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.Multiflex {
             DataSet ds = new DataSet();
 
             // Convert the data just read in as DataSet
-            ds = (DataSet) Parser.ConvertHistoricalDataToDataSet(xmlData);
+            ds = Parser.ConvertHistoricalDataToDataSet(xmlData);
 
             // Loop through all the tables
             string controllerName = "Controller Name";
