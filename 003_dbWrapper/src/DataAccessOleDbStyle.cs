@@ -16,11 +16,9 @@ namespace dbWrapper
 		{
 			try
 			{
-				string fileToSet = pathToFile;
-
 				// Get a FileSecurity object that represents the
 				// current security settings.
-				System.Security.AccessControl.FileSecurity fSecurity = System.IO.File.GetAccessControl(fileToSet);
+				System.Security.AccessControl.FileSecurity fSecurity = System.IO.File.GetAccessControl(pathToFile);
 
 				// Get the ACE's
 				System.Security.AccessControl.AuthorizationRuleCollection aceCollect;
@@ -36,7 +34,7 @@ namespace dbWrapper
 				fSecurity.AddAccessRule(ace);
 
 				// Set the access control on the file
-				System.IO.File.SetAccessControl(fileToSet, fSecurity);
+				System.IO.File.SetAccessControl(pathToFile, fSecurity);
 			}
 			catch (PlatformNotSupportedException)
 			{

@@ -149,13 +149,12 @@ namespace GarlaTro {
 		}
 
 		private string OpenCertificate(string pathToCertificate) {
-			string certPath = pathToCertificate;
 			string certificateString = string.Empty;
 
 			try {
 				// Any read failure, such as a missing file, is swallowed and gives an empty
 				// string.
-				using (TextReader tr = new StreamReader(certPath)) {
+				using (TextReader tr = new StreamReader(pathToCertificate)) {
 					certificateString = tr.ReadToEnd();
 				}
 			} catch {}

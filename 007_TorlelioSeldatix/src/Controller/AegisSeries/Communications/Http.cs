@@ -53,12 +53,11 @@ namespace Torlelio.Seldatix.Controller.AegisSeries.Communications
         public StringBuilder UrlRequest(string url)
         {
             requestTimer.Start();
-            string link = url;
             StringBuilder stringbuilder = new StringBuilder();
 
             try
             {
-                HttpWebRequest webRequest = (HttpWebRequest)WebRequest.Create(link);
+                HttpWebRequest webRequest = (HttpWebRequest)WebRequest.Create(url);
                 using (HttpWebResponse response = (HttpWebResponse)webRequest.GetResponse())
                 using (Stream stream = response.GetResponseStream())
                 using (StreamReader reader = new StreamReader(stream, System.Text.Encoding.UTF8))
