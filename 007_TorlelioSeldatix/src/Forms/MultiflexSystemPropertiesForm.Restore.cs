@@ -109,8 +109,7 @@ namespace Torlelio.Seldatix.Forms {
         
         private void GetConfigurationFiles(string dirPath)
         {
-            string path = dirPath;
-            DirectoryInfo di = new DirectoryInfo(path);
+            DirectoryInfo di = new DirectoryInfo(dirPath);
             // Only the top level of the directory is searched, and only files with the .txc
             // extension.
             FileInfo[] cFiles = di.GetFiles("*.txc");

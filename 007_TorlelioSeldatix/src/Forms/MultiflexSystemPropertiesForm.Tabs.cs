@@ -145,10 +145,8 @@ namespace Torlelio.Seldatix.Forms
 			dataTableActivity.Columns.Add(columnDate);
 			dataTableActivity.Columns.Add(columnActivity);
 
-            Torlelio.Seldatix.Controller.MultiflexSeriesController c = controller;
-
             DataRow row;
-			foreach (Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexActivityLog item in c.ActivityLog)
+			foreach (Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexActivityLog item in controller.ActivityLog)
 			{
 				row = dataTableActivity.NewRow();
                 // The log's user field is trimmed first, so " 3" maps to UserIndex3Name. Only "0"
@@ -156,31 +154,31 @@ namespace Torlelio.Seldatix.Forms
                 switch (item.UserID.Trim())
 				{
 					case "0":
-						row["User"] = c.UserIndex0Name;
+						row["User"] = controller.UserIndex0Name;
 						break;
 					case "1":
-						row["User"] = c.UserIndex1Name;
+						row["User"] = controller.UserIndex1Name;
 						break;
 					case "2":
-						row["User"] = c.UserIndex2Name;
+						row["User"] = controller.UserIndex2Name;
 						break;
 					case "3":
-						row["User"] = c.UserIndex3Name;
+						row["User"] = controller.UserIndex3Name;
 						break;
 					case "4":
-						row["User"] = c.UserIndex4Name;
+						row["User"] = controller.UserIndex4Name;
 						break;
 					case "5":
-						row["User"] = c.UserIndex5Name;
+						row["User"] = controller.UserIndex5Name;
 						break;
 					case "6":
-						row["User"] = c.UserIndex6Name;
+						row["User"] = controller.UserIndex6Name;
 						break;
 					case "7":
-						row["User"] = c.UserIndex7Name;
+						row["User"] = controller.UserIndex7Name;
 						break;
 					case "8":
-						row["User"] = c.UserIndex8Name;
+						row["User"] = controller.UserIndex8Name;
 						break;
 					default:
 						row["User"] = "Unknown";
@@ -237,8 +235,6 @@ namespace Torlelio.Seldatix.Forms
         {
             if (controller.UserID == "admin")
             {
-                Torlelio.Seldatix.Controller.MultiflexSeriesController c = controller;
-
                 if (controller.UserID == "admin")
                 {
                     // Any exception while filling the dial-outs disables all four dial-out groups
@@ -246,38 +242,38 @@ namespace Torlelio.Seldatix.Forms
                     try
                     {
                         // Dialout 1
-                        comboBoxDialOut1Type.SelectedIndex = c.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
-                        textBoxDialOut1Number.Text = c.DialOut1.NumberToDial;
+                        comboBoxDialOut1Type.SelectedIndex = controller.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
+                        textBoxDialOut1Number.Text = controller.DialOut1.NumberToDial;
 
-                        numericUpDownPagerDelay1.Value = c.DialOut1.PagerDelayInSeconds;
-                        numericUpDownPagerMessage1.Value = c.DialOut1.PagerNumericalMessage;
+                        numericUpDownPagerDelay1.Value = controller.DialOut1.PagerDelayInSeconds;
+                        numericUpDownPagerMessage1.Value = controller.DialOut1.PagerNumericalMessage;
                         // The pager group is enabled only for the Pager type, so index 0 on load
                         // shows the pager settings.
-                        groupBoxPagerInfo1.Enabled = c.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
+                        groupBoxPagerInfo1.Enabled = controller.DialOut1.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 2
-                        comboBoxDialOut2Type.SelectedIndex = c.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
-                        textBoxDialOut2Number.Text = c.DialOut2.NumberToDial;
+                        comboBoxDialOut2Type.SelectedIndex = controller.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
+                        textBoxDialOut2Number.Text = controller.DialOut2.NumberToDial;
 
-                        numericUpDownPagerDelay2.Value = c.DialOut2.PagerDelayInSeconds;
-                        numericUpDownPagerMessage2.Value = c.DialOut2.PagerNumericalMessage;
-                        groupBoxPagerInfo2.Enabled = c.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
+                        numericUpDownPagerDelay2.Value = controller.DialOut2.PagerDelayInSeconds;
+                        numericUpDownPagerMessage2.Value = controller.DialOut2.PagerNumericalMessage;
+                        groupBoxPagerInfo2.Enabled = controller.DialOut2.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 3
-                        comboBoxDialOut3Type.SelectedIndex = c.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
-                        textBoxDialOut3Number.Text = c.DialOut3.NumberToDial;
+                        comboBoxDialOut3Type.SelectedIndex = controller.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
+                        textBoxDialOut3Number.Text = controller.DialOut3.NumberToDial;
 
-                        numericUpDownPagerDelay3.Value = c.DialOut3.PagerDelayInSeconds;
-                        numericUpDownPagerMessage3.Value = c.DialOut3.PagerNumericalMessage;
-                        groupBoxPagerInfo3.Enabled = c.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
+                        numericUpDownPagerDelay3.Value = controller.DialOut3.PagerDelayInSeconds;
+                        numericUpDownPagerMessage3.Value = controller.DialOut3.PagerNumericalMessage;
+                        groupBoxPagerInfo3.Enabled = controller.DialOut3.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
 
                         // Dialout 4
-                        comboBoxDialOut4Type.SelectedIndex = c.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
-                        textBoxDialOut4Number.Text = c.DialOut4.NumberToDial;
+                        comboBoxDialOut4Type.SelectedIndex = controller.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Phone ? 1 : 0;
+                        textBoxDialOut4Number.Text = controller.DialOut4.NumberToDial;
 
-                        numericUpDownPagerDelay4.Value = c.DialOut4.PagerDelayInSeconds;
-                        numericUpDownPagerMessage4.Value = c.DialOut4.PagerNumericalMessage;
-                        groupBoxPagerInfo4.Enabled = c.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
+                        numericUpDownPagerDelay4.Value = controller.DialOut4.PagerDelayInSeconds;
+                        numericUpDownPagerMessage4.Value = controller.DialOut4.PagerNumericalMessage;
+                        groupBoxPagerInfo4.Enabled = controller.DialOut4.DialOutType == Torlelio.Seldatix.Controller.MultiflexSeriesController.MultiflexDialOutProperty.DialOutTypes.Pager;
                     }
                     catch
                     {
