@@ -1432,12 +1432,10 @@ rawDataSet.Tables["controller_history_cnd"].Rows[0]["c_i"].ToString().StartsWith
                 findPK[0] = workingDataSet.Tables["ControllerTest"].Columns["Channel"];
                 findPK[1] = workingDataSet.Tables["ControllerTest"].Columns["MaxMinAvg"];
 
-                DataColumn[] PK = findPK;
-
                 // The key on Channel plus MaxMinAvg lets Find pick one test row per channel and
                 // kind. It needs those pairs to be unique. Setting the same key again on each
                 // reading replaces it with identical columns.
-                workingDataSet.Tables["ControllerTest"].PrimaryKey = PK;
+                workingDataSet.Tables["ControllerTest"].PrimaryKey = findPK;
                 object[] values = new object[2];
                 if (rgSensorTest.IsMatch(dr["Channel"].ToString()))
                 {

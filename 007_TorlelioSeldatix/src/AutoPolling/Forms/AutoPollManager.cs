@@ -2579,12 +2579,11 @@ namespace Torlelio.Seldatix.AutoPolling.Forms
                 // is set only when a row matches.
                 this.statusBarPanelExecute.Text = "Executing " + schedule.ControllerName;
                 this.statusBarPanelExecute.ToolTipText = "AutoPoll is running a schedule right now";
-                AutoPolling.Schedules.Schedule tmpSchedule = schedule;
 
                 for (int t = 0; t < listViewQueue.Items.Count; t++)
                 {
                     AutoPolling.Schedules.Schedule sched = (AutoPolling.Schedules.Schedule)listViewQueue.Items[t].Tag;
-                    if (tmpSchedule.AutoPollID == sched.AutoPollID)
+                    if (schedule.AutoPollID == sched.AutoPollID)
                     {
                         // Light blue marks the running row. HandleScheduleExecutedSafely sets it
                         // back to white.
