@@ -154,7 +154,6 @@ namespace Torlelio.Seldatix.Forms
 					case InputType.Contact:
 						foreach (MultiflexConfigurationSchema.MultiflexContactInputRow multiflexContactInputRow in row.GetChildRows("InputMultiflexContactInput"))
 						{
-							MultiflexConfigurationSchema.MultiflexContactInputRow row2 = multiflexContactInputRow;
 							MultiflexContactInput contactInput = new MultiflexContactInput(inputLocation);
 							contactInput.DialOutOnAlarm=row.DialOutOnAlarm;
 							contactInput.Enabled=true;
@@ -176,8 +175,8 @@ namespace Torlelio.Seldatix.Forms
 							contactInput.UnitsOfMeasure = row.UnitsOfMeasure.Length>0?row.UnitsOfMeasure:"";
 							contactInput.SetAlarmRelay = row.SetAlarmRelay;
 							// An empty alarm time means TimeSpan.Zero.
-							contactInput.OffTimeAlarm = row2.OffTimeAlarm.Length>0?TimeSpan.Parse(row2.OffTimeAlarm):TimeSpan.Zero;
-							contactInput.OnTimeAlarm = row2.OnTimeAlarm.Length>0?TimeSpan.Parse(row2.OnTimeAlarm):TimeSpan.Zero;
+							contactInput.OffTimeAlarm = multiflexContactInputRow.OffTimeAlarm.Length>0?TimeSpan.Parse(multiflexContactInputRow.OffTimeAlarm):TimeSpan.Zero;
+							contactInput.OnTimeAlarm = multiflexContactInputRow.OnTimeAlarm.Length>0?TimeSpan.Parse(multiflexContactInputRow.OnTimeAlarm):TimeSpan.Zero;
 							// Turns the location into an array slot: the first character of its
 							// name minus 65 (the code for 'A'). For example, location C gives 67 -
 							// 65 = 2. This only works while every InputLocation name starts with a
@@ -231,9 +230,8 @@ namespace Torlelio.Seldatix.Forms
 						#endregion
 						#region sensor input
 					case InputType.Sensor:
-						foreach (MultiflexConfigurationSchema.MultiflexSensorMeterInputRow multiflexSensorInputRow in row.GetChildRows("InputMultiflexSensorMeterInput"))
+						foreach (MultiflexConfigurationSchema.MultiflexSensorMeterInputRow sensorMeterInputRow in row.GetChildRows("InputMultiflexSensorMeterInput"))
 						{
-							MultiflexConfigurationSchema.MultiflexSensorMeterInputRow row2 = multiflexSensorInputRow;
 							MultiflexSensorInput sensorInput = new MultiflexSensorInput(inputLocation);
 							sensorInput.DialOutOnAlarm=row.DialOutOnAlarm;
 							sensorInput.Enabled=true;
@@ -250,20 +248,19 @@ namespace Torlelio.Seldatix.Forms
 							{
 								sensorInput.SensorType = MultiflexSeriesController.SensorType.Unused;
 							}
-							sensorInput.Gain = row2.Gain.Length>0?Convert.ToSingle(row2.Gain):Convert.ToSingle(0);
-							sensorInput.HighAlarmValue = row2.HighAlarmValue.Length>0?Convert.ToSingle(row2.HighAlarmValue):Convert.ToSingle(0);
-							sensorInput.LowAlarmValue = row2.LowAlarmValue.Length>0?Convert.ToSingle(row2.LowAlarmValue):Convert.ToSingle(0);
-							sensorInput.Resolution = row2.Resolution.Length>0?Convert.ToInt32(row2.Resolution):0;
-							foreach (MultiflexConfigurationSchema.MultiflexSensorInputRow multiflexSensorInputRow2 in row2.GetChildRows("MultiflexSensorMeterInputMultiflexSensorInput"))
+							sensorInput.Gain = sensorMeterInputRow.Gain.Length>0?Convert.ToSingle(sensorMeterInputRow.Gain):Convert.ToSingle(0);
+							sensorInput.HighAlarmValue = sensorMeterInputRow.HighAlarmValue.Length>0?Convert.ToSingle(sensorMeterInputRow.HighAlarmValue):Convert.ToSingle(0);
+							sensorInput.LowAlarmValue = sensorMeterInputRow.LowAlarmValue.Length>0?Convert.ToSingle(sensorMeterInputRow.LowAlarmValue):Convert.ToSingle(0);
+							sensorInput.Resolution = sensorMeterInputRow.Resolution.Length>0?Convert.ToInt32(sensorMeterInputRow.Resolution):0;
+							foreach (MultiflexConfigurationSchema.MultiflexSensorInputRow sensorInputRow in sensorMeterInputRow.GetChildRows("MultiflexSensorMeterInputMultiflexSensorInput"))
 							{
-								MultiflexConfigurationSchema.MultiflexSensorInputRow row3 = multiflexSensorInputRow2;
 								MultiflexCalculatedValueCompensation calculatedValueCompensation;
 								#region set up PPM compensations
-								sensorInput.AlarmDelay = row3.AlarmDelay.Length>0?TimeSpan.Parse(row3.AlarmDelay):TimeSpan.Zero;
-								sensorInput.CompensationMultiplier = row3.CompensationMultiplier.Length>0?Convert.ToSingle(row3.CompensationMultiplier):Convert.ToSingle(0);
+								sensorInput.AlarmDelay = sensorInputRow.AlarmDelay.Length>0?TimeSpan.Parse(sensorInputRow.AlarmDelay):TimeSpan.Zero;
+								sensorInput.CompensationMultiplier = sensorInputRow.CompensationMultiplier.Length>0?Convert.ToSingle(sensorInputRow.CompensationMultiplier):Convert.ToSingle(0);
 								// Only these five strings are recognised. Any other value leaves
 								// CompensationType and Compensation as they were.
-								switch(row3.CompensationType)
+								switch(sensorInputRow.CompensationType)
 								{
 									case "CalculatedValue":
 										sensorInput.CompensationType = MultiflexSensorInput.SensorCompensationType.CalculatedValue;
@@ -275,10 +272,10 @@ namespace Torlelio.Seldatix.Forms
 									case "CorrosionRate":
 										sensorInput.CompensationType = MultiflexSensorInput.SensorCompensationType.CorrosionRate;
 										MultiflexCorrosionRateCompensation corrosionRateCompensation = new MultiflexCorrosionRateCompensation();
-										corrosionRateCompensation.AlloyNumber = row3.AlloyNumber.Length>0?Convert.ToSingle(row3.AlloyNumber):Convert.ToSingle(0);
-										corrosionRateCompensation.AnodicLevel = row3.AnodicLevel.Length>0?Convert.ToSingle(row3.AnodicLevel):Convert.ToSingle(0);
-										corrosionRateCompensation.CathodicLevel = row3.CathodicLevel.Length>0?Convert.ToSingle(row3.CathodicLevel):Convert.ToSingle(0);
-										corrosionRateCompensation.PittingLevel = row3.PittingLevel.Length>0?Convert.ToSingle(row3.PittingLevel):Convert.ToSingle(0);
+										corrosionRateCompensation.AlloyNumber = sensorInputRow.AlloyNumber.Length>0?Convert.ToSingle(sensorInputRow.AlloyNumber):Convert.ToSingle(0);
+										corrosionRateCompensation.AnodicLevel = sensorInputRow.AnodicLevel.Length>0?Convert.ToSingle(sensorInputRow.AnodicLevel):Convert.ToSingle(0);
+										corrosionRateCompensation.CathodicLevel = sensorInputRow.CathodicLevel.Length>0?Convert.ToSingle(sensorInputRow.CathodicLevel):Convert.ToSingle(0);
+										corrosionRateCompensation.PittingLevel = sensorInputRow.PittingLevel.Length>0?Convert.ToSingle(sensorInputRow.PittingLevel):Convert.ToSingle(0);
 										sensorInput.Compensation = corrosionRateCompensation;
 										break;
 									case "RateToVolume":
@@ -286,32 +283,32 @@ namespace Torlelio.Seldatix.Forms
 										MultiflexRateToVolumeCompensation rateToVolumeCompensation = new MultiflexRateToVolumeCompensation();
 										// If the rate unit is undefined, the new compensation
 										// object keeps its own default.
-										if(Enum.IsDefined(typeof(TimeUnit),row3.RateMeasureInUnits))
+										if(Enum.IsDefined(typeof(TimeUnit),sensorInputRow.RateMeasureInUnits))
 										{
-											rateToVolumeCompensation.RateMeasureInUnits = (TimeUnit)Enum.Parse(typeof(TimeUnit),row3.RateMeasureInUnits,true);
+											rateToVolumeCompensation.RateMeasureInUnits = (TimeUnit)Enum.Parse(typeof(TimeUnit),sensorInputRow.RateMeasureInUnits,true);
 										}
 										sensorInput.Compensation = rateToVolumeCompensation;
 										break;
 									case "Thermal":
 										sensorInput.CompensationType = MultiflexSensorInput.SensorCompensationType.Thermal;
 										MultiflexThermalCompensation thermalCompensation = new MultiflexThermalCompensation();
-										thermalCompensation.CompensationMultiplier = Convert.ToSingle(row3.CompensationMultiplier);
+										thermalCompensation.CompensationMultiplier = Convert.ToSingle(sensorInputRow.CompensationMultiplier);
 										sensorInput.Compensation = thermalCompensation;
 										break;
 									case "None":
 										sensorInput.CompensationType = MultiflexSensorInput.SensorCompensationType.None;
 										break;
 								}
-								sensorInput.DefaultGain = row3.DefaultGain.Length>0?Convert.ToSingle(row3.DefaultGain):Convert.ToSingle(0);
-								sensorInput.DefaultOffset = row3.DefaultOffset.Length>0?Convert.ToSingle(row3.DefaultOffset):Convert.ToSingle(0);
+								sensorInput.DefaultGain = sensorInputRow.DefaultGain.Length>0?Convert.ToSingle(sensorInputRow.DefaultGain):Convert.ToSingle(0);
+								sensorInput.DefaultOffset = sensorInputRow.DefaultOffset.Length>0?Convert.ToSingle(sensorInputRow.DefaultOffset):Convert.ToSingle(0);
 								// If the input rate is undefined, the sensor keeps its current
 								// InputRate.
-								if(Enum.IsDefined(typeof(TimeUnit),row3.InputRate))
+								if(Enum.IsDefined(typeof(TimeUnit),sensorInputRow.InputRate))
 								{
-									sensorInput.InputRate = (TimeUnit)Enum.Parse(typeof(TimeUnit),row3.InputRate,true);
+									sensorInput.InputRate = (TimeUnit)Enum.Parse(typeof(TimeUnit),sensorInputRow.InputRate,true);
 								}
-								sensorInput.OffsetAdjust = row3.OffsetAdjust.Length>0?Convert.ToSingle(row3.OffsetAdjust):Convert.ToSingle(0);
-								sensorInput.CompensationMultiplier = row3.CompensationMultiplier.Length>0?Convert.ToSingle(row3.CompensationMultiplier):Convert.ToSingle(0);
+								sensorInput.OffsetAdjust = sensorInputRow.OffsetAdjust.Length>0?Convert.ToSingle(sensorInputRow.OffsetAdjust):Convert.ToSingle(0);
+								sensorInput.CompensationMultiplier = sensorInputRow.CompensationMultiplier.Length>0?Convert.ToSingle(sensorInputRow.CompensationMultiplier):Convert.ToSingle(0);
 								// As with meters, the sensor is stored only from inside the
 								// compensation loop. A sensor row with no child row leaves its
 								// slot unchanged.
