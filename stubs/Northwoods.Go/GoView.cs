@@ -504,7 +504,7 @@ namespace Northwoods.Go
 
 		public void EditPaste()
 		{
-			if (!this.allowEdit || clipboard.Count == 0 || this.document == null) return;
+			if (!this.CanEditPaste()) return;
 			float off = 10f * ++this.pasteCount;
 			this.InsertCopies(clipboard.ToArray(), off, off);
 			this.document.IsModified = true;

@@ -1002,15 +1002,14 @@ namespace Torlelio.Seldatix.Forms
 				this.menuItemEditCopy.Enabled = true;
 				this.menuItemEditCut.Enabled = true;
 				this.menuItemEditDelete.Enabled = true;
-				this.menuItemEditPaste.Enabled = goView.CanEditPaste();
 			}
 			else
 			{
 				this.menuItemEditCopy.Enabled = false;
 				this.menuItemEditCut.Enabled = false;
 				this.menuItemEditDelete.Enabled = false;
-				this.menuItemEditPaste.Enabled = goView.CanEditPaste();
 			}
+			this.menuItemEditPaste.Enabled = goView.CanEditPaste();
 		}
 
 		private void menuItemFormatAlign_Popup(object sender, System.EventArgs e)

@@ -600,7 +600,7 @@ namespace Torlelio.Seldatix.Forms
 				{
 
 					//set the MDI parent form
-					this.MdiParent = (this.fullScreenParent != null) ? this.fullScreenParent : this.ParentForm;
+					this.MdiParent = this.fullScreenParent;
 
 					//set the full screen mode to false
 					SeldatixForm mainForm = (SeldatixForm)this.MdiParent;
