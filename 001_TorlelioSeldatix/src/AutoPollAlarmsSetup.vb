@@ -29,6 +29,7 @@ Public Class AutoPollAlarmsSetup
     Private _db As DataAccessOleDbStyle = New DataAccessOleDbStyle
     Private _alarmSchedule As Schedule.AutoPollMinutely = New Schedule.AutoPollMinutely
     Private _caller As Object
+    Private _saveFailed As Boolean
 #End Region
 
 #Region " Events "
@@ -239,8 +240,10 @@ Public Class AutoPollAlarmsSetup
         _caller.GetAutoPollAlarmSchedule(_alarmSchedule)
 
         ' UpdateAlarmSchedule writes the new AutoPollID back onto the schedule after an insert.
-        ' The next line must run after it so the notification rows get the real id.
+        ' The notification update below must run after it so the notification rows get the real id.
+        _saveFailed = False
         UpdateAlarmSchedule(_alarmSchedule)
+        If _saveFailed Then Exit Sub
         UpdateEmailNotificationList(_alarmSchedule.ControllerID, _alarmSchedule.AutoPollID)
         RaiseEvent AutoPollUpdated()
         Me.Close()
@@ -323,6 +326,7 @@ Public Class AutoPollAlarmsSetup
 
         Catch ex As Exception
             MsgBox("Error adding Alarm Schedule information to the database.", MsgBoxStyle.Exclamation, "Alarm Schedule Database Error")
+            _saveFailed = True
         Finally
             db.CloseConnection()
         End Try
