@@ -115,6 +115,13 @@ Partial Public Class frmComponentSetup
                     rbtDefaultDirect.Checked = True
             End Select
 
+            Dim myVal As String = ValidateTextBox(cboControllerType, dsController, "sControllerType")
+            ' Every type name starting with DCM is shown as the single DCM entry in the combo.
+            If myVal.StartsWith("DCM") = True Then
+                myVal = "DCM"
+            End If
+            cboControllerType.Text = myVal
+
             defConnect = ValidateTextBox(grpControllerConnection, dsController, "lDefaultPwdID")
             Select Case ValidateTextBox(grpControllerConnection, dsController, "lDefaultPwdID")
                 Case CStr(CommInterface.PasswordID.Configure)
@@ -139,10 +146,9 @@ Partial Public Class frmComponentSetup
                     rbtUser6Default.Checked = True
                 Case CStr(CommInterface.PasswordID.User7)
                     rbtUser7Default.Checked = True
-                ' cboControllerType is only assigned further down, so this test reads the
-                ' combo's selection from before this load. It also relies on the combo's item
-                ' order matching the ControllerGroups values. Moving the type assignment above
-                ' this block would change which default password is picked.
+                ' cboControllerType is assigned above, so this test reads this controller's
+                ' type. It also relies on the combo's item order matching the ControllerGroups
+                ' values.
                 Case Else
                     ' when blank default to Admin on back end controllers and Configure for
                     ' what is left on RS232
@@ -154,12 +160,6 @@ Partial Public Class frmComponentSetup
                     End If
             End Select
 
-            Dim myVal As String = ValidateTextBox(cboControllerType, dsController, "sControllerType")
-            ' Every type name starting with DCM is shown as the single DCM entry in the combo.
-            If myVal.StartsWith("DCM") = True Then
-                myVal = "DCM"
-            End If
-            cboControllerType.Text = myVal
             txtControllerPhone.Text = ValidateTextBox(txtControllerPhone, dsController, "sPhoneNumber")
             txtIPPort.Text = ValidateTextBox(txtIPPort, dsController, "sIPPort")
             txtAdminPwd.Text = ValidateTextBox(txtAdminPwd, dsController, "sAdminPassword")
@@ -240,6 +240,7 @@ Partial Public Class frmComponentSetup
         Else
             MsgBox("An Auto Poll ID was not defined", MsgBoxStyle.Exclamation, "Auto Poll Setup Error")
         End If
+        Return stat
     End Function
     ''' <summary>
     ''' Saves one auto-poll schedule. A positive autoPollID updates the existing tblAutoPoll
@@ -428,6 +429,7 @@ Partial Public Class frmComponentSetup
             End If
         End If
 
+        Return stat
     End Function
 #End Region
 End Class
