@@ -328,7 +328,7 @@ Partial Public Class frmComponentSetup
         ' Obtain the node at the drop location.
         parentNode = tvSeldatixExplorer.GetNodeAt(dropPoint)
 
-        If Not selectedSeldatixNode.Equals(parentNode) Then
+        If Not selectedSeldatixNode.Equals(parentNode) AndAlso Not IsInSubtree(selectedSeldatixNode, parentNode) Then
 
             ' Remove the node from the old location then add it to the collection.
 
@@ -406,6 +406,17 @@ Partial Public Class frmComponentSetup
 
     End Sub
 
+    Private Function IsInSubtree(ByVal ancestorNode As TreeNode, ByVal curNode As TreeNode) As Boolean
+
+        Do While curNode IsNot Nothing
+            If curNode Is ancestorNode Then Return True
+            curNode = curNode.Parent
+        Loop
+
+        Return False
+
+    End Function
+
     Private Sub SortTree(ByVal curNode As seldatixNode)
 
         Dim curParent As seldatixNode = curNode.Parent()
@@ -418,8 +429,8 @@ Partial Public Class frmComponentSetup
 
             If findNode.nodeType <> curNode.nodeType Then
 
-                curParent.Nodes.Insert(i, curNode)
                 curParent.Nodes.Remove(curNode)
+                curParent.Nodes.Insert(findNode.Index, curNode)
                 Exit For
 
             End If
@@ -469,7 +480,7 @@ Partial Public Class frmComponentSetup
         ' of 385 gives 405 > 400 and scrolls down.
         If ((point.Y + 20) > tvSeldatixExplorer.Height) Then
             SendMessage(tvSeldatixExplorer.Handle, WM_VSCROLL, SB_LINEDOWN, 1)
-        ElseIf point.Y < (tvSeldatixExplorer.Top + 20) Then
+        ElseIf point.Y < 20 Then
             SendMessage(tvSeldatixExplorer.Handle, WM_VSCROLL, SB_LINEUP, 1)
         End If
 
@@ -477,6 +488,11 @@ Partial Public Class frmComponentSetup
         Dim targetNode As New seldatixNode
         targetNode = tvSeldatixExplorer.GetNodeAt( _
             tvSeldatixExplorer.PointToClient(New Point(e.X, e.Y)))
+
+        If targetNode Is Nothing Then
+            e.Effect = DragDropEffects.None
+            Exit Sub
+        End If
 
         ' DragDrop is raised only when the last effect set here is not None, so this table alone
         ' decides which moves reach the database: types 1, 2 and 3 may land on a type 1 or type 0
