@@ -253,6 +253,7 @@ Partial Public Class frmComponentSetup
 
             Else
                 lblAutoPollInfo.Text = GetAutoPollSchedSummary(AutoPollStruct)
+                chkEnableAutoPoll.Enabled = True
 
             End If
 
@@ -261,10 +262,8 @@ Partial Public Class frmComponentSetup
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
-        ' These lines run after the Try. They override the Enabled value set by
-        ' GetAutoPollSchedSummary(controllerID), and they run even after an exception was shown.
-        chkEnableAutoPoll.Enabled = True
-        chkEnableAutoPoll.Checked = True
+        ' The checkbox keeps its state, which GoAutoPollInfo has just saved as bActive; in the
+        ' controller path its Enabled value is the one set by GetAutoPollSchedSummary(controllerID).
     End Sub
     Public Sub GetAutoPollAlarmSchedule(ByVal alarmSchedule As Schedule.AutoPollMinutely)
         autoPollAlarmSchedule = alarmSchedule
@@ -449,9 +448,9 @@ Partial Public Class frmComponentSetup
                     For Each drAutoPoll In dsSummary.Tables("tAutoPollSummary").Rows
                         Select Case intRecurTypeID
                             Case udtAutoPollRecurType.Hourly
-                                ' The hourly text shows no time, but CDate still throws
-                                ' InvalidCastException if dtStartDate is null.
-                                dateStartDate = CDate(drAutoPoll("dtStartDate"))
+                                ' The hourly text shows no time, so a null dtStartDate is
+                                ' not converted.
+                                If Not IsDBNull(drAutoPoll("dtStartDate")) Then dateStartDate = CDate(drAutoPoll("dtStartDate"))
                                 strSummary = "Occurs every "
                                 strSummary += drAutoPoll("lEveryXHours") & " hours"
                             Case udtAutoPollRecurType.Daily
