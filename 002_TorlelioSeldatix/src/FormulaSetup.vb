@@ -191,9 +191,13 @@ Public Class FormulaSetup
             While fe > -1
                 fe = FormulaExpression.IndexOf(divisionFix.Item(fs), fe)
                 If fe <> -1 Then
-                    resultFieldIndex.Item(fe) = divisionFix.Item(fs)
                     tstr = divisionFix.Item(fs)
-                    fe = fe + tstr.Length
+                    If IsWholeAlias(FormulaExpression, fe, tstr.Length) Then
+                        resultFieldIndex.Item(fe) = divisionFix.Item(fs)
+                        fe = fe + tstr.Length
+                    Else
+                        fe = fe + 1
+                    End If
                 End If
             End While
         Next
@@ -221,7 +225,7 @@ Public Class FormulaSetup
             ' Divisors made only of literals are left to CheckFormulaSyntax.
             For Each strValue As String In alDivisorList
                 For testdex = 0 To TestInfoList.Count - 1
-                    strValue = strValue.Replace(GetTest(testdex).TestAlias, GetTest(testdex).TestAlias & ".lTestData")
+                    strValue = System.Text.RegularExpressions.Regex.Replace(strValue, "(?<![A-Za-z0-9_])" & System.Text.RegularExpressions.Regex.Escape(GetTest(testdex).TestAlias) & "(?![A-Za-z0-9_])", (GetTest(testdex).TestAlias & ".lTestData").Replace("$", "$$"))
                 Next
                 If strValue.Contains(".lTestData") AndAlso filterList.Contains(strValue) = False Then
                     filterList.Add(strValue)
@@ -290,6 +294,13 @@ Public Class FormulaSetup
         sqlClause = sqlSelectClause & " " & sqlFromClause & " " & sqlWhereClause & " " & sqlOrderClause
         FormulaQuery = sqlClause
     End Sub
+
+    Private Function IsWholeAlias(ByVal Expression As String, ByVal Start As Integer, ByVal Length As Integer) As Boolean
+        If Start > 0 AndAlso (Char.IsLetterOrDigit(Expression.Chars(Start - 1)) OrElse Expression.Chars(Start - 1) = "_"c) Then Return False
+        Dim after As Integer = Start + Length
+        If after < Expression.Length AndAlso (Char.IsLetterOrDigit(Expression.Chars(after)) OrElse Expression.Chars(after) = "_"c) Then Return False
+        Return True
+    End Function
 
     Private Function GetDivisors(ByVal SqlExpression As String) As ArrayList
         Dim divExprList As New ArrayList
@@ -459,61 +470,64 @@ Public Class FormulaSetup
 
         DAO = New DataAccessOleDbStyle
         DAO.NewConnection()
-        dsData = DAO.QueryWithDataset(strSql, "tTestInfo")
-        ' If several rows match, the last one wins. If none match, the fields keep their defaults,
-        ' e.g. TestID 0.
-        For Each drData In dsData.Tables(0).Rows
-            strControllerName = drData("sTestName")
-            tInfo.Channel = drData("sChannel")
-            tInfo.ControllerID = drData("lControllerID")
+        Try
+            dsData = DAO.QueryWithDataset(strSql, "tTestInfo")
+            ' If several rows match, the last one wins. If none match, the fields keep their defaults,
+            ' e.g. TestID 0.
+            For Each drData In dsData.Tables(0).Rows
+                strControllerName = drData("sTestName")
+                tInfo.Channel = drData("sChannel")
+                tInfo.ControllerID = drData("lControllerID")
 
-            ' InStrRev returns a 1-based position, and "Maximum" is 7 characters long. The suffix
-            ' therefore starts at Length - 6 when the name ends with it: "Flow Maximum" has length
-            ' 12, and the match is at 6. The match is case-insensitive. The check is made on the
-            ' test name.
-            If InStrRev(strControllerName, "Maximum", , CompareMethod.Text) = strControllerName.Length - 6 Then
-                tInfo.MinMaxAvg = "max"
-            ElseIf InStrRev(strControllerName, "Minimum", , CompareMethod.Text) = strControllerName.Length - 6 Then
-                tInfo.MinMaxAvg = "min"
-            Else
-                tInfo.MinMaxAvg = ""
-            End If
-            tInfo.ParentNameOfTest = drData("sControllerName")
-            tInfo.TestID = drData("lTestID")
-            tInfo.TestName = drData("sTestName")
-            tInfo.SystemID = drData("lSystemID")
-        Next
-
-        ControllerID = tInfo.ControllerID
-        ParentSystemID = IIf(IsDBNull(tInfo.SystemID), 0, tInfo.SystemID)
-        tstrFullPath = String.Empty
-        ' Prepends each ancestor's name until lParentSystemID is null or 0. A test under "Line1",
-        ' which sits under "Plant", gets "\Plant\Line1".
-        While ParentSystemID > 0
-            strPathSQL = "SELECT lSystemID,sSystemName,lParentSystemID"
-            strPathSQL += " FROM tblSystem"
-            strPathSQL = strPathSQL & " WHERE lSystemID = " & ParentSystemID
-
-            dsPath = DAO.QueryWithDataset(strPathSQL, "tSystemPath")
-            For Each drPath In dsPath.Tables(0).Rows
-                tstrFullPath = "\" & drPath("sSystemName") & tstrFullPath
-                ParentSystemID = IIf(IsDBNull(drPath("lParentSystemID")), 0, drPath("lParentSystemID"))
+                ' InStrRev returns a 1-based position, and "Maximum" is 7 characters long. The suffix
+                ' therefore starts at Length - 6 when the name ends with it: "Flow Maximum" has length
+                ' 12, and the match is at 6. The match is case-insensitive. The check is made on the
+                ' test name.
+                If strControllerName.Length > 6 AndAlso InStrRev(strControllerName, "Maximum", , CompareMethod.Text) = strControllerName.Length - 6 Then
+                    tInfo.MinMaxAvg = "max"
+                ElseIf strControllerName.Length > 6 AndAlso InStrRev(strControllerName, "Minimum", , CompareMethod.Text) = strControllerName.Length - 6 Then
+                    tInfo.MinMaxAvg = "min"
+                Else
+                    tInfo.MinMaxAvg = ""
+                End If
+                tInfo.ParentNameOfTest = drData("sControllerName")
+                tInfo.TestID = drData("lTestID")
+                tInfo.TestName = drData("sTestName")
+                tInfo.SystemID = drData("lSystemID")
             Next
-        End While
-        tInfo.SystemPath = tstrFullPath
-        tInfo.FullPath = tInfo.SystemPath & "\" & tInfo.ParentNameOfTest & "\" & tInfo.TestName
 
-        If IsNumeric(tInfo.ControllerID) AndAlso tInfo.ControllerID > 0 Then
-            tInfo.ParentNameAlias = "con" & tInfo.ControllerID
-        ElseIf IsNumeric(tInfo.ManualTestGroupID) AndAlso tInfo.ManualTestGroupID > 0 Then
-            tInfo.ParentNameAlias = "man" & tInfo.ManualTestGroupID
-        Else
-            tInfo.ParentNameAlias = String.Empty
-        End If
-        ' Numeric channels get an "R" prefix. Channel "3" with a "...Maximum" name on controller
-        ' 12 gives "R3max_con12", and channel "ab" with no suffix gives "AB_con12".
-        tInfo.TestAlias = IIf(IsNumeric(tInfo.Channel), "R", "") & UCase(tInfo.Channel) & LCase(tInfo.MinMaxAvg) & "_" & tInfo.ParentNameAlias
-        DAO.CloseConnection()
+            ControllerID = tInfo.ControllerID
+            ParentSystemID = IIf(IsDBNull(tInfo.SystemID), 0, tInfo.SystemID)
+            tstrFullPath = String.Empty
+            ' Prepends each ancestor's name until lParentSystemID is null or 0. A test under "Line1",
+            ' which sits under "Plant", gets "\Plant\Line1".
+            While ParentSystemID > 0
+                strPathSQL = "SELECT lSystemID,sSystemName,lParentSystemID"
+                strPathSQL += " FROM tblSystem"
+                strPathSQL = strPathSQL & " WHERE lSystemID = " & ParentSystemID
+
+                dsPath = DAO.QueryWithDataset(strPathSQL, "tSystemPath")
+                For Each drPath In dsPath.Tables(0).Rows
+                    tstrFullPath = "\" & drPath("sSystemName") & tstrFullPath
+                    ParentSystemID = IIf(IsDBNull(drPath("lParentSystemID")), 0, drPath("lParentSystemID"))
+                Next
+            End While
+            tInfo.SystemPath = tstrFullPath
+            tInfo.FullPath = tInfo.SystemPath & "\" & tInfo.ParentNameOfTest & "\" & tInfo.TestName
+
+            If IsNumeric(tInfo.ControllerID) AndAlso tInfo.ControllerID > 0 Then
+                tInfo.ParentNameAlias = "con" & tInfo.ControllerID
+            ElseIf IsNumeric(tInfo.ManualTestGroupID) AndAlso tInfo.ManualTestGroupID > 0 Then
+                tInfo.ParentNameAlias = "man" & tInfo.ManualTestGroupID
+            Else
+                tInfo.ParentNameAlias = String.Empty
+            End If
+            ' Numeric channels get an "R" prefix. Channel "3" with a "...Maximum" name on controller
+            ' 12 gives "R3max_con12", and channel "ab" with no suffix gives "AB_con12".
+            tInfo.TestAlias = IIf(IsNumeric(tInfo.Channel), "R", "") & UCase(tInfo.Channel) & LCase(tInfo.MinMaxAvg) & "_" & tInfo.ParentNameAlias
+        Finally
+            DAO.CloseConnection()
+        End Try
         DAO = Nothing
         Return tInfo
 
