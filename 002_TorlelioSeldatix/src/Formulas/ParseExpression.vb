@@ -87,7 +87,7 @@ Namespace Formulas
                 Next
                 subDivisor = text.Substring(0, idx)
             ElseIf operationalDelim > -1 AndAlso (operationalDelim < openParen OrElse openParen = -1) Then
-                subDivisor = text.Substring(0, operationalDelim)
+                If operationalDelim > 0 Then subDivisor = text.Substring(0, operationalDelim)
             Else
                 ' With no paren and no operator, the rest of the text is the divisor.
                 If text.Length > 0 Then subDivisor = text
