@@ -542,6 +542,7 @@ Public Class frmFormulaSetup
 
     Private Sub rtbFormulaExpression_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rtbFormulaExpression.TextChanged
         FormulaSetup.FormulaExpression = Trim(rtbFormulaExpression.Text)
+        btnSave.Enabled = False
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
@@ -627,10 +628,10 @@ Public Class frmFormulaSetup
             End If
 
             ' Raise the event to update the reports tree view
-            RaiseEvent OnFormulaEdit()
+            If bolAdded Then RaiseEvent OnFormulaEdit()
 
             ' set the success flag
-            bolSuccess = True
+            bolSuccess = bolAdded
 
         Catch ex As Exception
             ' Any exception is shown in full, and the method returns False.
@@ -645,8 +646,7 @@ Public Class frmFormulaSetup
     End Function
 
     ''' <summary>
-    ''' Raised after a save that completes without exception, so listeners can refresh their report
-    ''' tree.
+    ''' Raised after a save that adds the formula row, so listeners can refresh their report tree.
     ''' </summary>
     Public Event OnFormulaEdit()
 
