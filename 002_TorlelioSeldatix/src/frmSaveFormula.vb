@@ -102,12 +102,12 @@ Public Class frmSaveFormula
                 FormulaDataSet.Dispose()
             End If
 
-            da.CloseConnection()
-
         Catch ex As Exception
 
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Save Formula")
 
+        Finally
+            da.CloseConnection()
         End Try
 
         ' The form is disposed whether or not the save succeeded.
