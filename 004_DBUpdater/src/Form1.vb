@@ -416,7 +416,10 @@ Public Class Form1
         Dim iVersion As Integer = 10
         Dim iSql As New ArrayList
 
-        iSql.Add("ALTER TABLE tblFormula ADD COLUMN sUOM VARCHAR(25);")
+        ' Version 7 already adds sUOM, so the column is only added when it is missing.
+        If Not FormulaHasUOM() Then
+            iSql.Add("ALTER TABLE tblFormula ADD COLUMN sUOM VARCHAR(25);")
+        End If
 
 
         Try
@@ -429,6 +432,18 @@ Public Class Form1
         Catch ex As Exception
             MsgBox("An error occurred trying to update the database to Version " & iVersion, MsgBoxStyle.Critical, "Database Update Error!")
         End Try
+    End Function
+
+    Private Function FormulaHasUOM() As Boolean
+        Dim iTable As DataSet
+
+        ' A missing column makes the probe fail, which is the answer here, not an error to show.
+        db.Silent = True
+        db.NewConnection()
+        iTable = db.QueryWithDataset("SELECT sUOM FROM tblFormula WHERE 1 = 0", "tUOM")
+        db.CloseConnection()
+        db.Silent = False
+        Return iTable IsNot Nothing
     End Function
 
     Public Function Version11() As Boolean
@@ -1012,9 +1027,9 @@ Public Class Form1
         Dim iSql As String
 
         iSql = "INSERT INTO tblDatabaseVersion"
-        ' Now is turned into text using the current culture's date format. The # delimiters make
-        ' the database read that text as a date literal.
-        iSql = iSql & "(lDBVersionNumber,dtAdded) VALUES(" & NewVersionNumber & ",#" & Now & "#)"
+        ' Now is turned into text in month/day/year form, whatever the current culture. The #
+        ' delimiters make the database read that text as a date literal.
+        iSql = iSql & "(lDBVersionNumber,dtAdded) VALUES(" & NewVersionNumber & ",#" & Now.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)"
 
         Try
             db.NewConnection()

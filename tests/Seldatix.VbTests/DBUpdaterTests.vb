@@ -12,9 +12,8 @@ Public Class DBUpdaterTests
         TestDatabase.CreateFrom("tests/Seldatix.VbTests/Data/schema_base_v1.sql")
 
         Dim seen = Modal.Run(Sub() Call New DBUpdater.Form1().RunUpdates())
-        ' Version 10 adds sUOM a second time; Jet refuses that too, and the step is still recorded.
-        Assert.Single(seen)
-        Assert.StartsWith("DBWrapper - ExecuteNonQuery: query = ALTER TABLE tblFormula ADD COLUMN sUOM VARCHAR(25);", seen(0))
+        ' Version 10 finds the sUOM that version 7 added and adds it no second time.
+        Assert.Empty(seen)
 
         Dim upgraded = Columns(TestDatabase.DefaultPath)
         Assert.Equal(String.Join(vbLf, shipped), String.Join(vbLf, upgraded))

@@ -1301,7 +1301,7 @@ namespace Torlelio.Seldatix.AutoPolling
 			database.NewConnection();
 
 			string sql = "UPDATE tblAutoPoll SET dtLastRuntime = #" 
-				+ lastRunTime
+				+ lastRunTime.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 				+ "# WHERE lAutoPollID = " + autoPollID;
 
 			database.ExecuteNonQuery(sql);
@@ -1980,7 +1980,7 @@ namespace Torlelio.Seldatix.AutoPolling
 				string sql = "INSERT INTO tblAutoPollResult";
 				sql += " (lAutoPollID, dtAdded, lControllerID, sNotes, bConnectSuccess, bLogonSuccess, bDownloadDataSuccess, bDownloadAlarmsSuccess)";
 				sql += " VALUES(";
-				sql +=  schedule.AutoPollID + ",#" + result.DateOfResult + "#," + schedule.ControllerID + 
+				sql +=  schedule.AutoPollID + ",#" + result.DateOfResult.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#," + schedule.ControllerID + 
 					",'" + (result.Notes ?? "").Replace("'", "''") + "'," + result.ConnectSuccess + "," + result.LogonSuccess + "," + result.DownloadDataSuccess + "," + result.DownloadAlarmsSuccess + ");";
 				
 				database.ExecuteNonQuery(sql);
