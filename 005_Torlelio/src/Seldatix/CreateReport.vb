@@ -49,6 +49,7 @@ Public Class CreateReport
 
         ds = daso1.QueryWithDataset(sSql, "tReport")
         daso1.CloseConnection()
+        If ds Is Nothing Then Return arr
 
         ' A null column leaves that field holding whatever value it had before this row.
         For Each currentRow In ds.Tables("tReport").Rows
