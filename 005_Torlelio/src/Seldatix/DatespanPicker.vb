@@ -279,6 +279,7 @@ Partial Public Class DatespanPicker
             strSQL = "Select Min(dtAdded) As MinDate From tblTestData;"
         End If
         dsEarliestDate = objDBLayer.QueryWithDataset(strSQL, "tblTestData")
+        objDBLayer.CloseConnection()
         dtEarliestDate = Now
         rowWork = dsEarliestDate.Tables("tblTestData").Rows(0)
         ' Min over no matching rows still returns one row, holding NULL. In that case the result
@@ -357,6 +358,7 @@ Partial Public Class DatespanPicker
 
         End If
         dsLatestDate = objDBLayer.QueryWithDataset(strSQL, "tblTestData")
+        objDBLayer.CloseConnection()
         dtLatestDate = Now
         rowWork = dsLatestDate.Tables("tblTestData").Rows(0)
         ' Max over no matching rows returns one NULL row. The result then stays at Now.
