@@ -309,6 +309,7 @@ Public Class ReportMaintenance
     Dim data2 As New DataAccessOleDbStyle
     data2.NewConnection()
     data2.ExecuteNonQuery(SQLReportPage)
+    data2.ExecuteNonQuery("DELETE FROM tblReportFormula WHERE lReportID = ?", ReportID)
     data2.CloseConnection()
     data2 = Nothing
 
@@ -403,6 +404,7 @@ Public Class ReportMaintenance
       Dim data2 As New DataAccessOleDbStyle
       data2.NewConnection()
       data2.ExecuteNonQuery(SqlTests)
+      data2.ExecuteNonQuery("DELETE FROM tblReportFormula WHERE lReportID IN (SELECT R.lReportID FROM tblReport R WHERE R.lReportGroupID = ?)", ReportGroupID)
       data2.ExecuteNonQuery(SQLReportPage)
       data2.CloseConnection()
       data2 = Nothing
