@@ -571,9 +571,9 @@ Public Class ReportSetup
         End If
     End Sub
     Private Function TooManySelectedParams() As Boolean
-        ' Tests and formulas are counted together, since both sit in lsbSelectedParams. Only an
-        ' exact count of six triggers the warning; otherwise the function returns False.
-        If lsbSelectedParams.Items.Count = 6 Then
+        ' Tests and formulas are counted together, since both sit in lsbSelectedParams. Only a
+        ' count of six or more triggers the warning; otherwise the function returns False.
+        If lsbSelectedParams.Items.Count >= 6 Then
             MsgBox("Sorry, only 6 items are allowed for each report page. " & ControlChars.NewLine & _
                     "If you want to include more than 6 I/O's and/or Formula's to your report, you will need to insert more pages." & ControlChars.NewLine & _
                     "To insert more pages, continue on with creating your report. Once the report is created, in the Main Menu, go to Reports > Insert Page", MsgBoxStyle.Exclamation, "Report Setup")
@@ -586,6 +586,7 @@ Public Class ReportSetup
         Dim NewItemToGraph As ItemToGraph
         Dim I As Integer
         For Each elem In lsvFormulaList.SelectedItems
+            If TooManySelectedParams() Then Exit For
             NewItemToGraph = New ItemToGraph(elem.SubItems(3).Text, ItemToGraph.eItemType.UserDefinedFormula, elem.Text, elem.SubItems(2).Text)
 
             'Check if the item is already on the list
@@ -790,6 +791,15 @@ Public Class ReportSetup
                         db.ExecuteNonQuery(strSQL)
                         strSQL = "DELETE FROM tblFormulaTestLink WHERE lFormulaID = " & FormulaID
                         db.ExecuteNonQuery(strSQL)
+                        Dim lsbItemToGraph As ItemToGraph
+                        Dim I As Integer
+                        For I = lsbSelectedParams.Items.Count - 1 To 0 Step -1
+                            lsbItemToGraph = lsbSelectedParams.Items(I)
+                            If lsbItemToGraph.ItemType = ItemToGraph.eItemType.UserDefinedFormula And lsbItemToGraph.ItemID = FormulaID Then
+                                FormulaIDList.Remove(FormulaID)
+                                lsbSelectedParams.Items.RemoveAt(I)
+                            End If
+                        Next
                     End If
 
                 Next
@@ -833,11 +843,14 @@ Public Class ReportSetup
 
                         db.ExecuteNonQuery(strSQL)
                         Dim lsbItemToGraph As ItemToGraph
-                        For Each lsbItemToGraph In lsbSelectedParams.Items
+                        Dim I As Integer
+                        For I = lsbSelectedParams.Items.Count - 1 To 0 Step -1
+                            lsbItemToGraph = lsbSelectedParams.Items(I)
                             If lsbItemToGraph.ItemType = ItemToGraph.eItemType.UserDefinedFormula And lsbItemToGraph.ItemID = FormulaID Then
                                 ' ArrayList.Remove drops the first equal entry and does nothing if
                                 ' there is none.
                                 FormulaIDList.Remove(FormulaID)
+                                lsbSelectedParams.Items.RemoveAt(I)
                             End If
                         Next
                     End If
