@@ -137,6 +137,7 @@ Public Class ExplorerTests
     Public Sub DraggingControllerOntoSystemOrRootMovesIt()
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (1, 'Plant', TRUE)")
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (2, 'Other', TRUE)")
+        Exec("INSERT INTO tblSystem (lSystemID, sSystemName, lParentSystemID, bActive) VALUES (3, 'Cooling', 1, TRUE)")
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (11, 1, 'Unit', 2)")
         Show()
 
@@ -147,6 +148,13 @@ Public Class ExplorerTests
         Next
         Assert.True(IsDBNull(Query("SELECT lSystemID FROM tblController WHERE lControllerID = 11").Rows(0)(0)))
         Assert.Equal("Unit", _form.tvParent.LastNode.Text)
+
+        ' A system dropped on its own sub-system stays where it is.
+        _form.tvParent.ExpandAll()
+        ClickNode(FindNode(_form.tvParent.Nodes, "Plant"))
+        Drag(FindNode(_form.tvParent.Nodes, "Cooling"))
+        Assert.True(IsDBNull(Query("SELECT lParentSystemID FROM tblSystem WHERE lSystemID = 1").Rows(0)(0)))
+        Assert.Equal("Plant", FindNode(_form.tvParent.Nodes, "Cooling").Parent.Text)
     End Sub
 
     <Fact>

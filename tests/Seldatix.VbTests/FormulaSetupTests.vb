@@ -25,6 +25,9 @@ Public Class FormulaSetupTests
         db.NewConnection()
         For Each statement In {"INSERT INTO tblSystem (lSystemID, sSystemName) VALUES (1, 'Plant')",
                          "INSERT INTO tblController (lControllerID, lSystemID, sControllerName) VALUES (12, 1, 'Tower')",
+                         "INSERT INTO tblController (lControllerID, lSystemID, sControllerName) VALUES (1, 1, 'Well')",
+                         "INSERT INTO tblTest (lTestID, lControllerID, sTestName, sChannel) VALUES (57, 1, 'Flow', '3')",
+                         "INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (57, 3, #1/2/2024 10:00:00 AM#)",
                          "INSERT INTO tblTest (lTestID, lControllerID, sTestName, sChannel) VALUES (55, 12, 'Flow', '3')",
                          "INSERT INTO tblTest (lTestID, lControllerID, sTestName, sChannel) VALUES (56, 12, 'Flow Maximum', '4')",
                          "INSERT INTO tblTestData (lTestID, lTestData, dtAdded) VALUES (55, 6, #1/2/2024 10:00:00 AM#)",
@@ -48,6 +51,19 @@ Public Class FormulaSetupTests
         Dim rows = CType(CType(sample.Controls.Find("DataGrid1", True)(0), DataGrid).DataSource, DataTable).Rows
         Assert.Equal(1, rows.Count)
         Assert.Equal(4.0, CDbl(rows(0)("Result")))
+        sample.Dispose()
+
+        ' R3_con1 (channel 3 on controller 1) is not read inside R3_con12.
+        formula = New FormulaSetup()
+        formula.AddTest(55)
+        formula.AddTest(57)
+        formula.FormulaExpression = "R3_con12/R3_con1"
+        seen = Modal.Run(Sub() refused = formula.CheckFormulaSyntax(formula.FormulaExpression))
+        Assert.Empty(seen)
+        Assert.False(refused)
+        sample = Application.OpenForms.OfType(Of frmFormulaSample)().Single()
+        rows = CType(CType(sample.Controls.Find("DataGrid1", True)(0), DataGrid).DataSource, DataTable).Rows
+        Assert.Equal(2.0, CDbl(rows.Cast(Of DataRow)().Single()("Result")))
         sample.Dispose()
     End Sub
 End Class
