@@ -544,7 +544,7 @@ Public Class ReportPage_Timeline
             Dim sp As New Setpoint
             sp.LowerSetpoint = Convert.ToSingle(row.Item("lLowerLimit").ToString)
             sp.RelayID = Convert.ToInt16(row.Item("RelayID").ToString)
-            sp.RelayName = Convert.ToString(row.Item("RelayName").ToString)
+            sp.RelayName = row.Item("RelayName").ToString
             sp.SensorID = Convert.ToInt16(row.Item("SensorID").ToString)
             sp.UpperSetpoint = Convert.ToSingle(row.Item("lUpperLimit").ToString)
 
@@ -595,7 +595,7 @@ Public Class ReportPage_Timeline
         Dim setpointCounter As Short = 0
         ' Each DataTable becomes one subset, in the order the tables were added: I/O points first,
         ' then formulas. subsetCounter indexes the subset, its axis and its summary table alike.
-        For Each row As DataTable In ds.Tables
+        For Each subsetTable As DataTable In ds.Tables
             'Set Lowest price
             Dim lowestValue As Single = -99999
             'Set Highest price
@@ -626,33 +626,32 @@ Public Class ReportPage_Timeline
             'Set Y-Axis label
             Try
                 ' An empty table throws on Rows(0), and the Catch leaves the axis label blank.
-                If row.Rows(0).Item("ChannelType").ToString = "3" Or row.Rows(0).Item("ChannelType").ToString = "1" Then
+                If subsetTable.Rows(0).Item("ChannelType").ToString = "3" Or subsetTable.Rows(0).Item("ChannelType").ToString = "1" Then
                     Pesgo1.PeString.YAxisLabel = "min"
                 Else
-                    Pesgo1.PeString.YAxisLabel = CStr(row.Rows(0).Item("UOM"))
+                    Pesgo1.PeString.YAxisLabel = CStr(subsetTable.Rows(0).Item("UOM"))
                 End If
             Catch ex As Exception
                 Pesgo1.PeString.YAxisLabel = ""
             End Try
             'Loop each subset
-            For Each item As DataRow In row.Rows
+            For Each item As DataRow In subsetTable.Rows
                 ' Set on every row, since all rows of one table carry the same Name.
                 Pesgo1.PeString.SubsetLabels(subsetCounter) = CStr(item.Item("Name"))
                 'X-Axis Dates
-                Dim strDate As DateTime
+                Dim dtPointDate As DateTime
                 ' A row with no date, such as a formula placeholder row, is placed at
                 ' DateTime.MinValue.
                 If Not item.IsNull("Date") Then
-                    DateTime.TryParse(item.Item("Date").ToString, strDate)
+                    DateTime.TryParse(item.Item("Date").ToString, dtPointDate)
                 Else
-                    strDate = DateTime.MinValue
+                    dtPointDate = DateTime.MinValue
                 End If
 
                 ' X values are OLE Automation dates, matching the DateTimeMode set in
                 ' PesgoAttributes.
-                Dim dteDate As Double = strDate.ToOADate
                 'X-Values for Graph
-                Pesgo1.PeData().Xii(subsetCounter, pointCounter) = dteDate
+                Pesgo1.PeData().Xii(subsetCounter, pointCounter) = dtPointDate.ToOADate
                 If item.IsNull("Value") Then
                     'Y-Values for Graph
                     Pesgo1.PeData.Y(subsetCounter, pointCounter) = CType(Pesgo1.PeData.NullDataValue, Single)
@@ -702,10 +701,10 @@ Public Class ReportPage_Timeline
                             ' LogPeriod is in seconds, and the reading is spread over the logging
                             ' interval in minutes. For example, a 1800 s period gives 30 minutes,
                             ' so a value of 600 plots as 20.
-                            Dim strLogPeriod As Integer = 3600   '3600 is the default record interval if not set in the database!
-                            If Not item.IsNull("LogPeriod") Then strLogPeriod = Convert.ToInt32(item("LogPeriod"))
-                            Dim strLogMinutes As Integer = CInt(strLogPeriod / 60)
-                            Dim AvgVolume As Decimal = item("Value") / strLogMinutes
+                            Dim intLogPeriod As Integer = 3600   '3600 is the default record interval if not set in the database!
+                            If Not item.IsNull("LogPeriod") Then intLogPeriod = Convert.ToInt32(item("LogPeriod"))
+                            Dim intLogMinutes As Integer = CInt(intLogPeriod / 60)
+                            Dim AvgVolume As Decimal = item("Value") / intLogMinutes
                             Pesgo1.PeData.Y(subsetCounter, pointCounter) = AvgVolume
                         Else
                             Pesgo1.PeData.Y(subsetCounter, pointCounter) = CType(Convert.ToSingle(item.Item("Value")).ToString("N3"), Single)
@@ -761,10 +760,10 @@ Public Class ReportPage_Timeline
             Next
 
             'Showing Setpoints
-            If chkShowSetpoints.Checked AndAlso row.Rows.Count > 0 AndAlso CInt(row.Rows(0).Item("ChannelType")) = ChannelType.SENSOR Then
-                Dim sensorSubsetID As Short = Convert.ToInt16(row.Rows(0).Item("ID"))
+            If chkShowSetpoints.Checked AndAlso subsetTable.Rows.Count > 0 AndAlso CInt(subsetTable.Rows(0).Item("ChannelType")) = ChannelType.SENSOR Then
+                Dim sensorSubsetID As Short = Convert.ToInt16(subsetTable.Rows(0).Item("ID"))
                 Pesgo1.PeAnnotation.Line.YAxisShow = True
-                Dim tf As Boolean = True
+                Dim useBlue As Boolean = True
                 Dim longestString As String = String.Empty
                 Pesgo1.PeAnnotation.Graph.TextDodge = 100
                 For Each sp As Setpoint In GetSetpoints(sensorSubsetID)
@@ -779,7 +778,7 @@ Public Class ReportPage_Timeline
                     Pesgo1.PeAnnotation.Line.YAxis(setpointCounter) = sp.UpperSetpoint
                     Pesgo1.PeAnnotation.Line.YAxisType(setpointCounter) = LineAnnotationType.Dash
                     Pesgo1.PeAnnotation.Line.YAxisText(setpointCounter) = "|R" & sp.RelayName & ": " & sp.UpperSetpoint.ToString
-                    If tf = True Then
+                    If useBlue = True Then
                         Pesgo1.PeAnnotation.Line.YAxisColor(setpointCounter) = Color.Blue
                     Else
                         Pesgo1.PeAnnotation.Line.YAxisColor(setpointCounter) = Color.DarkBlue
@@ -793,7 +792,7 @@ Public Class ReportPage_Timeline
                     Pesgo1.PeAnnotation.Line.YAxis(setpointCounter) = sp.LowerSetpoint
                     Pesgo1.PeAnnotation.Line.YAxisType(setpointCounter) = LineAnnotationType.Dash
                     Pesgo1.PeAnnotation.Line.YAxisText(setpointCounter) = "|R" & sp.RelayName & ": " & sp.LowerSetpoint.ToString
-                    If tf = True Then
+                    If useBlue = True Then
                         Pesgo1.PeAnnotation.Line.YAxisColor(setpointCounter) = Color.Blue
                     Else
                         Pesgo1.PeAnnotation.Line.YAxisColor(setpointCounter) = Color.DarkBlue
@@ -810,13 +809,13 @@ Public Class ReportPage_Timeline
                     setpointCounter += 1
                     ' The colour alternates per relay: the first relay is Blue, the second
                     ' DarkBlue, and so on.
-                    tf = Not tf
+                    useBlue = Not useBlue
                 Next
             End If
 
             ' Alarm limits come from the first row only, because every row of an I/O table comes
             ' from the same test.
-            If chkShowAlarms.Checked AndAlso row.Rows.Count > 0 Then
+            If chkShowAlarms.Checked AndAlso subsetTable.Rows.Count > 0 Then
                 'Showing High/Low Alarms
                 Pesgo1.PeAnnotation.Line.YAxisShow = True
                 Dim highAlarm As Single
@@ -824,8 +823,8 @@ Public Class ReportPage_Timeline
                 ' Limits that are missing or unparsable fall back to 1 and 0, and the lines are
                 ' still drawn. This also happens for formula subsets, which carry no alarm
                 ' columns.
-                If Not Single.TryParse(row.Rows(0).Item("HighAlarm").ToString, highAlarm) Then highAlarm = 1
-                If Not Single.TryParse(row.Rows(0).Item("LowAlarm").ToString, lowAlarm) Then lowAlarm = 0
+                If Not Single.TryParse(subsetTable.Rows(0).Item("HighAlarm").ToString, highAlarm) Then highAlarm = 1
+                If Not Single.TryParse(subsetTable.Rows(0).Item("LowAlarm").ToString, lowAlarm) Then lowAlarm = 0
                 If chkScaleToAlarms.Checked Then
                     If lowestValue >= lowAlarm Or lowestValue = -99999 Then lowestValue = lowAlarm
                     If highestValue <= highAlarm Or highestValue = -99999 Then highestValue = highAlarm
@@ -1096,10 +1095,10 @@ Public Class ReportPage_Timeline
         Dim intChannelTypeID As Integer = 0
         ' For example, a range from day D at 14:30 to day E at 09:00 queries D 00:01 through E+1
         ' 00:00, so the whole end day is included.
-        Dim tempdtstr As DateTime = EndDate.AddDays(1)
+        Dim dtDayAfterEnd As DateTime = EndDate.AddDays(1)
         'Add a minute to the start date so we don't skew the data
         dtStart = New DateTime(StartDate.Year, StartDate.Month, StartDate.Day, 0, 1, 0)
-        dtEnd = New DateTime(tempdtstr.Year, tempdtstr.Month, tempdtstr.Day, 0, 0, 0)
+        dtEnd = New DateTime(dtDayAfterEnd.Year, dtDayAfterEnd.Month, dtDayAfterEnd.Day, 0, 0, 0)
 
         Dim objCSData As New ChannelSummary
 
@@ -1295,8 +1294,8 @@ Public Class ReportPage_Timeline
             Dim varXValue As Double = Pesgo1.PeData.Xii(Pesgo1.PeUserInterface.Cursor.Subset, Pesgo1.PeUserInterface.Cursor.Point)
             Dim varYValue As Single = Pesgo1.PeData.Y(Pesgo1.PeUserInterface.Cursor.Subset, Pesgo1.PeUserInterface.Cursor.Point)
             'set the bar label chart label to xDate mmm d
-            Dim strChannelDate As DateTime = DateTime.FromOADate(varXValue)
-            lblSelectedDate.Text = strChannelDate.ToString("ddd MMM d") & " at " & strChannelDate.ToString("h:mm tt")
+            Dim dtChannelDate As DateTime = DateTime.FromOADate(varXValue)
+            lblSelectedDate.Text = dtChannelDate.ToString("ddd MMM d") & " at " & dtChannelDate.ToString("h:mm tt")
             lblSelectedValue.Text = varYValue
             lblSubsetName.Text = Me.Pesgo1.PeString.SubsetLabels(Pesgo1.PeUserInterface.Cursor.Subset)
             ' Selecting the cursor's axis makes YAxisLabel return that subset's unit. This relies
@@ -1306,7 +1305,7 @@ Public Class ReportPage_Timeline
             Pesgo1.PeAnnotation.Table.Working = Pesgo1.PeUserInterface.Cursor.Subset
             ' The right-hand column of the subset's summary table shows the value and time of the
             ' selected point.
-            Pesgo1.PeAnnotation.Table.Text(0, 2) = "  " & varYValue.ToString & Pesgo1.PeString.YAxisLabel & " " & strChannelDate.ToString("ddd, MMM d") & " " & strChannelDate.ToString("h:mmtt")
+            Pesgo1.PeAnnotation.Table.Text(0, 2) = "  " & varYValue.ToString & Pesgo1.PeString.YAxisLabel & " " & dtChannelDate.ToString("ddd, MMM d") & " " & dtChannelDate.ToString("h:mmtt")
             Pesgo1.Refresh()
         Catch ex As Exception
             lblSelectedDate.Text = "..."
