@@ -158,12 +158,12 @@ Public Class FormulaSetup
     Private Sub ParseFormulaIntoSqlQuery(ByVal FormulaExpression As String)
         Dim i, j, k, fs, fe, testdex, tTest As Integer
         Dim alDivisorList As List(Of String) = Formulas.ParseExpression.GetDivisors(FormulaExpression)
-        Dim sqlSelectClause, sqlFromClause, sqlWhereClause, sqlOrderClause, sqlClause, tstr As String
+        Dim sqlSelectClause, sqlFromClause, sqlWhereClause, sqlOrderClause, strAlias As String
         Dim dividendIndex As Integer
         Dim OpList() As String = {"(", ")", "^", "*", "/", "+", "-"}
         Dim op, tParameter, resultField As String
         Dim resultFieldIndex As New ArrayList
-        Dim divisionFix As ArrayList
+        Dim aliasList As ArrayList
         Dim tworeq As Boolean
         'prep base array
         For fs = 0 To FormulaExpression.Length - 1
@@ -180,21 +180,21 @@ Public Class FormulaSetup
                 End If
             Next
         Next
-        divisionFix = New ArrayList
+        aliasList = New ArrayList
         For testdex = 0 To TestInfoList.Count - 1
-            divisionFix.Add(GetTest(testdex).TestAlias)
+            aliasList.Add(GetTest(testdex).TestAlias)
         Next
         ' Each alias found in the expression is stored at its start position. The search then
         ' resumes past the alias, so repeated uses are all found.
-        For fs = 0 To divisionFix.Count - 1
+        For fs = 0 To aliasList.Count - 1
             fe = 0
             While fe > -1
-                fe = FormulaExpression.IndexOf(divisionFix.Item(fs), fe)
+                fe = FormulaExpression.IndexOf(aliasList.Item(fs), fe)
                 If fe <> -1 Then
-                    tstr = divisionFix.Item(fs)
-                    If IsWholeAlias(FormulaExpression, fe, tstr.Length) Then
-                        resultFieldIndex.Item(fe) = divisionFix.Item(fs)
-                        fe = fe + tstr.Length
+                    strAlias = aliasList.Item(fs)
+                    If IsWholeAlias(FormulaExpression, fe, strAlias.Length) Then
+                        resultFieldIndex.Item(fe) = aliasList.Item(fs)
+                        fe = fe + strAlias.Length
                     Else
                         fe = fe + 1
                     End If
@@ -291,8 +291,7 @@ Public Class FormulaSetup
             sqlOrderClause = "ORDER BY " & GetTest(0).TestAlias & ".dtAdded"
         End If
 
-        sqlClause = sqlSelectClause & " " & sqlFromClause & " " & sqlWhereClause & " " & sqlOrderClause
-        FormulaQuery = sqlClause
+        FormulaQuery = sqlSelectClause & " " & sqlFromClause & " " & sqlWhereClause & " " & sqlOrderClause
     End Sub
 
     Private Function IsWholeAlias(ByVal Expression As String, ByVal Start As Integer, ByVal Length As Integer) As Boolean
@@ -459,7 +458,7 @@ Public Class FormulaSetup
         Dim DAO As dbWrapper.DataAccessOleDbStyle
         Dim dsPath, dsData As DataSet
         Dim drPath, drData As DataRow
-        Dim strControllerName, tstrFullPath As String
+        Dim strTestName, strSystemPath As String
 
         Dim tInfo As New TestInfo
 
@@ -475,7 +474,7 @@ Public Class FormulaSetup
             ' If several rows match, the last one wins. If none match, the fields keep their defaults,
             ' e.g. TestID 0.
             For Each drData In dsData.Tables(0).Rows
-                strControllerName = drData("sTestName")
+                strTestName = drData("sTestName")
                 tInfo.Channel = drData("sChannel")
                 tInfo.ControllerID = drData("lControllerID")
 
@@ -483,9 +482,9 @@ Public Class FormulaSetup
                 ' therefore starts at Length - 6 when the name ends with it: "Flow Maximum" has length
                 ' 12, and the match is at 6. The match is case-insensitive. The check is made on the
                 ' test name.
-                If strControllerName.Length > 6 AndAlso InStrRev(strControllerName, "Maximum", , CompareMethod.Text) = strControllerName.Length - 6 Then
+                If strTestName.Length > 6 AndAlso InStrRev(strTestName, "Maximum", , CompareMethod.Text) = strTestName.Length - 6 Then
                     tInfo.MinMaxAvg = "max"
-                ElseIf strControllerName.Length > 6 AndAlso InStrRev(strControllerName, "Minimum", , CompareMethod.Text) = strControllerName.Length - 6 Then
+                ElseIf strTestName.Length > 6 AndAlso InStrRev(strTestName, "Minimum", , CompareMethod.Text) = strTestName.Length - 6 Then
                     tInfo.MinMaxAvg = "min"
                 Else
                     tInfo.MinMaxAvg = ""
@@ -498,7 +497,7 @@ Public Class FormulaSetup
 
             ControllerID = tInfo.ControllerID
             ParentSystemID = IIf(IsDBNull(tInfo.SystemID), 0, tInfo.SystemID)
-            tstrFullPath = String.Empty
+            strSystemPath = String.Empty
             ' Prepends each ancestor's name until lParentSystemID is null or 0. A test under "Line1",
             ' which sits under "Plant", gets "\Plant\Line1".
             While ParentSystemID > 0
@@ -508,11 +507,11 @@ Public Class FormulaSetup
 
                 dsPath = DAO.QueryWithDataset(strPathSQL, "tSystemPath")
                 For Each drPath In dsPath.Tables(0).Rows
-                    tstrFullPath = "\" & drPath("sSystemName") & tstrFullPath
+                    strSystemPath = "\" & drPath("sSystemName") & strSystemPath
                     ParentSystemID = IIf(IsDBNull(drPath("lParentSystemID")), 0, drPath("lParentSystemID"))
                 Next
             End While
-            tInfo.SystemPath = tstrFullPath
+            tInfo.SystemPath = strSystemPath
             tInfo.FullPath = tInfo.SystemPath & "\" & tInfo.ParentNameOfTest & "\" & tInfo.TestName
 
             If IsNumeric(tInfo.ControllerID) AndAlso tInfo.ControllerID > 0 Then
