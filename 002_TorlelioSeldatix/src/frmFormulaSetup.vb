@@ -9,8 +9,8 @@ Public Class frmFormulaSetup
     Private db As New DataAccessOleDbStyle
 
     ''' <summary>
-    ''' Image list index pairs, normal then selected, for each node type. The tree builders use the
-    ''' literal numbers rather than these names, so changing a value here moves no icon.
+    ''' Image list index pairs, normal then selected, for each node type. Controller-test nodes take
+    ''' the manual-test pair, as the literal numbers 8 and 9.
     ''' </summary>
     Private Const ROOT_NORMAL As Integer = 0
     Private Const ROOT_SELECTED As Integer = 1
@@ -130,8 +130,8 @@ Public Class frmFormulaSetup
             curChildNode.Text = CStr(rowIndex("sControllerName"))
             curChildNode.nodeType = "controller"
             curChildNode.nodeIndex = CLng(strControllerID)
-            curChildNode.ImageIndex = 2
-            curChildNode.SelectedImageIndex = 3
+            curChildNode.ImageIndex = CONTROLLER_NORMAL
+            curChildNode.SelectedImageIndex = CONTROLLER_SELECTED
             topNode.Nodes.Add(curChildNode)
 
             ' Each controller gets its tests as children at once, so the whole tree is loaded up
@@ -207,8 +207,8 @@ Public Class frmFormulaSetup
             curChildNode.Text = CStr(rowIndex("sSystemName"))
             curChildNode.nodeType = "system"
             curChildNode.nodeIndex = CLng(strSystemID)
-            curChildNode.ImageIndex = 4
-            curChildNode.SelectedImageIndex = 5
+            curChildNode.ImageIndex = SYSTEM_NORMAL
+            curChildNode.SelectedImageIndex = SYSTEM_SELECTED
 
             topNode.Nodes.Add(curChildNode)
 
@@ -252,8 +252,8 @@ Public Class frmFormulaSetup
             curChildNode.Text = CStr(rowIndex("sManualTestGroup"))
             curChildNode.nodeType = "manualtestgroup"
             curChildNode.nodeIndex = CLng(strTestGroupID)
-            curChildNode.ImageIndex = 6
-            curChildNode.SelectedImageIndex = 7
+            curChildNode.ImageIndex = TESTGROUP_NORMAL
+            curChildNode.SelectedImageIndex = TESTGROUP_SELECTED
 
             ' The group's tests are attached before the group joins the tree. The visible result
             ' is the same either way.
@@ -289,8 +289,8 @@ Public Class frmFormulaSetup
             curTestNode.Text = CStr(rowIndex("sTestName"))
             curTestNode.nodeType = "manualtest"
             curTestNode.nodeIndex = CLng(strTestID)
-            curTestNode.ImageIndex = 8
-            curTestNode.SelectedImageIndex = 9
+            curTestNode.ImageIndex = MANTEST_NORMAL
+            curTestNode.SelectedImageIndex = MANTEST_SELECTED
 
             curNode.Nodes.Add(curTestNode)
 
@@ -547,7 +547,7 @@ Public Class frmFormulaSetup
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         ' A name made only of spaces counts as missing.
-        If Trim(txtFormulaName.Text.Trim.Length) > 0 Then
+        If txtFormulaName.Text.Trim.Length > 0 Then
             If InsertToDatabase() Then
                 MsgBox("Your formula was successfully saved." & vbCrLf & "To view a report on this formula, select it from the Report Setup page.", MsgBoxStyle.OkOnly, "Formula Saved")
             Else
@@ -614,8 +614,7 @@ Public Class frmFormulaSetup
                     ' Links are written only when a positive ID came back, one row per selected
                     ' test.
                     For x = 0 To FormulaSetup.TestCount() - 1
-                        Dim tmpTestInfo As FormulaSetup.TestInfo = FormulaSetup.GetTest(x)
-                        intTestID = tmpTestInfo.TestID
+                        intTestID = FormulaSetup.GetTest(x).TestID
                         strIntoFormulaTestLink = "INSERT INTO tblFormulaTestLink"
                         strIntoFormulaTestLink = strIntoFormulaTestLink & " (lFormulaID,lTestID)"
                         strIntoFormulaTestLink = strIntoFormulaTestLink & " VALUES ("
