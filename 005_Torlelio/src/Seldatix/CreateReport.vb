@@ -5,7 +5,7 @@ Namespace Seldatix
 Public Class CreateReport
 
     Private intReportGroupID As Integer
-    Private intReportGroupArrayList As ArrayList
+    Private arlReportGroupArrayList As ArrayList
 
 
     Public Sub New()
@@ -22,10 +22,10 @@ Public Class CreateReport
 
     Public Property ReportGroupArrayList() As ArrayList
         Get
-            Return intReportGroupArrayList
+            Return arlReportGroupArrayList
         End Get
         Set(ByVal Value As ArrayList)
-            intReportGroupArrayList = Value
+            arlReportGroupArrayList = Value
         End Set
     End Property
 
@@ -136,9 +136,8 @@ Public Class CreateReport
             ' 90 days ending now. When both dates are null, the page covers the year before now.
             Dim now As DateTime = DateTime.Now
             Dim ts As TimeSpan = GetTimespan(reportPage.StartDate, reportPage.EndDate)
-            Dim startDate As DateTime = now - ts
 
-            reportPage.StartDate = startDate
+            reportPage.StartDate = now - ts
             reportPage.EndDate = now
 
             arr.Add(reportPage)

@@ -76,7 +76,7 @@ Partial Public Class DatespanPicker
         Dim intLastMonth As Integer
         Dim intLastYear As Integer
         Dim dtPreviousMonth As DateTime
-        Dim intCurrentQuarter As Integer
+        Dim intCurrentMonth As Integer
         Dim dtQuarterDate As DateTime
 
 
@@ -110,12 +110,12 @@ Partial Public Class DatespanPicker
             Case "Quarter To Date"
                 ' Holds the month number and maps it to the first day of its quarter. For example,
                 ' month 5 gives April 1.
-                intCurrentQuarter = Month(Now)
-                If intCurrentQuarter <= 3 Then
+                intCurrentMonth = Month(Now)
+                If intCurrentMonth <= 3 Then
                     dtpStartDate.Value = CDate("January 1," & Year(Now))
-                ElseIf intCurrentQuarter <= 6 Then
+                ElseIf intCurrentMonth <= 6 Then
                     dtpStartDate.Value = CDate("April 1," & Year(Now))
-                ElseIf intCurrentQuarter <= 9 Then
+                ElseIf intCurrentMonth <= 9 Then
                     dtpStartDate.Value = CDate("July 1," & Year(Now))
                 Else
                     dtpStartDate.Value = CDate("October 1," & Year(Now))

@@ -76,25 +76,25 @@ Public Class ReportMaintenance
 
   Public Shared Sub UpdatePageInfo(ByVal PageStructure As ReportViewer.ReportPageInfo)
 
-    Dim ReportAddSql As String = "UPDATE tblReport"
-    ReportAddSql = ReportAddSql & " SET lReportTypeID = " & PageStructure.ReportTypeID & ","
-    ReportAddSql += "bActive = yes,"
-    ReportAddSql = ReportAddSql & "dtStartDate = #" & PageStructure.StartDate & "#,"
-    ReportAddSql = ReportAddSql & "dtEndDate = #" & PageStructure.EndDate & "#,"
-    ReportAddSql = ReportAddSql & "lPageNumber = " & PageStructure.PageNumber & ","
-    ReportAddSql = ReportAddSql & "sMultiYAxes = '" & Replace(PageStructure.MultiYAxes, "'", "''") & "',"
-    ReportAddSql = ReportAddSql & "sYAxesRangeSelect = '" & Replace(PageStructure.YAxesRangeSelect, "'", "''") & "',"
-    ReportAddSql = ReportAddSql & "lYAxesRangeMin = " & PageStructure.YAxesRangeMin & ","
-    ReportAddSql = ReportAddSql & "lYAxesRangeMax = " & PageStructure.YAxesRangeMax & ","
-    ReportAddSql = ReportAddSql & "sMainTitle = '" & Replace(PageStructure.MainTitle, "'", "''") & "',"
-    ReportAddSql = ReportAddSql & "sSubTitle = '" & Replace(PageStructure.SubTitle, "'", "''") & "'"
+    Dim ReportUpdateSql As String = "UPDATE tblReport"
+    ReportUpdateSql = ReportUpdateSql & " SET lReportTypeID = " & PageStructure.ReportTypeID & ","
+    ReportUpdateSql += "bActive = yes,"
+    ReportUpdateSql = ReportUpdateSql & "dtStartDate = #" & PageStructure.StartDate & "#,"
+    ReportUpdateSql = ReportUpdateSql & "dtEndDate = #" & PageStructure.EndDate & "#,"
+    ReportUpdateSql = ReportUpdateSql & "lPageNumber = " & PageStructure.PageNumber & ","
+    ReportUpdateSql = ReportUpdateSql & "sMultiYAxes = '" & Replace(PageStructure.MultiYAxes, "'", "''") & "',"
+    ReportUpdateSql = ReportUpdateSql & "sYAxesRangeSelect = '" & Replace(PageStructure.YAxesRangeSelect, "'", "''") & "',"
+    ReportUpdateSql = ReportUpdateSql & "lYAxesRangeMin = " & PageStructure.YAxesRangeMin & ","
+    ReportUpdateSql = ReportUpdateSql & "lYAxesRangeMax = " & PageStructure.YAxesRangeMax & ","
+    ReportUpdateSql = ReportUpdateSql & "sMainTitle = '" & Replace(PageStructure.MainTitle, "'", "''") & "',"
+    ReportUpdateSql = ReportUpdateSql & "sSubTitle = '" & Replace(PageStructure.SubTitle, "'", "''") & "'"
     ' lReportGroupID is not in the SET list, so an update never moves a page to another group.
-    ReportAddSql = ReportAddSql & " WHERE lReportID = " & PageStructure.ReportID
+    ReportUpdateSql = ReportUpdateSql & " WHERE lReportID = " & PageStructure.ReportID
 
     Try
       Dim data2 As New DataAccessOleDbStyle
       data2.NewConnection()
-      data2.ExecuteNonQuery(ReportAddSql)
+      data2.ExecuteNonQuery(ReportUpdateSql)
       data2.CloseConnection()
       data2 = Nothing
 

@@ -557,12 +557,12 @@ Public Class ReportSetup
                 strId = curNode.nodeIndex
                 strtext = curNode.Text
                 strTableName = curNode.nodeType
-                strPath = tvComponents.SelectedNode.FullPath.ToString
+                strPath = tvComponents.SelectedNode.FullPath
                 ' An ID already in TestIDList is skipped, so each test appears at most once on a
                 ' page.
                 If Not TestIDList.Contains(curNode.nodeIndex) Then
                     TestIDList.Add(curNode.nodeIndex)
-                    Dim NewItemToGraph As New ItemToGraph(curNode.nodeIndex, ItemToGraph.eItemType.ControllerParameter, strPath.ToString, "")
+                    Dim NewItemToGraph As New ItemToGraph(curNode.nodeIndex, ItemToGraph.eItemType.ControllerParameter, strPath, "")
                     lsbSelectedParams.Items.Insert(lsbSelectedParams.Items.Count, NewItemToGraph)
                     SetDatePickerTestIDList(TestIDList, FormulaIDList)
                 End If

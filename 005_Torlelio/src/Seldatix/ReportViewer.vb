@@ -95,14 +95,14 @@ Public Class ReportViewer
 
 #Region " Widget Methods "
     Private Function NewTabPage() As TabPage
-        Dim rpReportPage As New TabPage
+        Dim tpReportPage As New TabPage
         Dim cmContextMenu As New ContextMenu
 
-        tcReportPages.TabPages.Add(rpReportPage)
+        tcReportPages.TabPages.Add(tpReportPage)
         ' The caption is read after the tab is added, so the first page becomes "Page 1".
-        rpReportPage.Text = "Page " & tcReportPages.TabCount
+        tpReportPage.Text = "Page " & tcReportPages.TabCount
 
-        Return rpReportPage
+        Return tpReportPage
     End Function
     Private Sub mnuNewPage_Click(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
