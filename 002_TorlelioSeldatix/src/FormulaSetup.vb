@@ -156,9 +156,9 @@ Public Class FormulaSetup
     ''' ShowFormulaSample turns that into True.
     ''' </summary>
     Private Sub ParseFormulaIntoSqlQuery(ByVal FormulaExpression As String)
-        Dim i, j, k, fs, fe, testdex, tTest As Integer
+        Dim i, j, k, fs, testdex, tTest As Integer
         Dim alDivisorList As List(Of String) = Formulas.ParseExpression.GetDivisors(FormulaExpression)
-        Dim sqlSelectClause, sqlFromClause, sqlWhereClause, sqlOrderClause, strAlias As String
+        Dim sqlSelectClause, sqlFromClause, sqlWhereClause, sqlOrderClause As String
         Dim dividendIndex As Integer
         Dim OpList() As String = {"(", ")", "^", "*", "/", "+", "-"}
         Dim op, tParameter, resultField As String
@@ -184,22 +184,12 @@ Public Class FormulaSetup
         For testdex = 0 To TestInfoList.Count - 1
             aliasList.Add(GetTest(testdex).TestAlias)
         Next
-        ' Each alias found in the expression is stored at its start position. The search then
-        ' resumes past the alias, so repeated uses are all found.
+        ' Each whole alias found in the expression is stored at its start position, so repeated
+        ' uses are all found, and R3_con1 is not found inside R3_con12.
         For fs = 0 To aliasList.Count - 1
-            fe = 0
-            While fe > -1
-                fe = FormulaExpression.IndexOf(aliasList.Item(fs), fe)
-                If fe <> -1 Then
-                    strAlias = aliasList.Item(fs)
-                    If IsWholeAlias(FormulaExpression, fe, strAlias.Length) Then
-                        resultFieldIndex.Item(fe) = aliasList.Item(fs)
-                        fe = fe + strAlias.Length
-                    Else
-                        fe = fe + 1
-                    End If
-                End If
-            End While
+            For Each found As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(FormulaExpression, WholeAliasPattern(aliasList.Item(fs)))
+                resultFieldIndex.Item(found.Index) = aliasList.Item(fs)
+            Next
         Next
         fs = 0
         'create result column
@@ -225,7 +215,7 @@ Public Class FormulaSetup
             ' Divisors made only of literals are left to CheckFormulaSyntax.
             For Each strValue As String In alDivisorList
                 For testdex = 0 To TestInfoList.Count - 1
-                    strValue = System.Text.RegularExpressions.Regex.Replace(strValue, "(?<![A-Za-z0-9_])" & System.Text.RegularExpressions.Regex.Escape(GetTest(testdex).TestAlias) & "(?![A-Za-z0-9_])", (GetTest(testdex).TestAlias & ".lTestData").Replace("$", "$$"))
+                    strValue = System.Text.RegularExpressions.Regex.Replace(strValue, WholeAliasPattern(GetTest(testdex).TestAlias), (GetTest(testdex).TestAlias & ".lTestData").Replace("$", "$$"))
                 Next
                 If strValue.Contains(".lTestData") AndAlso filterList.Contains(strValue) = False Then
                     filterList.Add(strValue)
@@ -294,11 +284,9 @@ Public Class FormulaSetup
         FormulaQuery = sqlSelectClause & " " & sqlFromClause & " " & sqlWhereClause & " " & sqlOrderClause
     End Sub
 
-    Private Function IsWholeAlias(ByVal Expression As String, ByVal Start As Integer, ByVal Length As Integer) As Boolean
-        If Start > 0 AndAlso (Char.IsLetterOrDigit(Expression.Chars(Start - 1)) OrElse Expression.Chars(Start - 1) = "_"c) Then Return False
-        Dim after As Integer = Start + Length
-        If after < Expression.Length AndAlso (Char.IsLetterOrDigit(Expression.Chars(after)) OrElse Expression.Chars(after) = "_"c) Then Return False
-        Return True
+    ''' <summary>Matches the alias where no letter, digit or underscore touches it on either side.</summary>
+    Private Shared Function WholeAliasPattern(ByVal TestAlias As String) As String
+        Return "(?<![A-Za-z0-9_])" & System.Text.RegularExpressions.Regex.Escape(TestAlias) & "(?![A-Za-z0-9_])"
     End Function
 
     Private Function GetDivisors(ByVal SqlExpression As String) As ArrayList
