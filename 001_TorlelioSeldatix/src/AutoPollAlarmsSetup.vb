@@ -29,7 +29,6 @@ Public Class AutoPollAlarmsSetup
     Private _db As DataAccessOleDbStyle = New DataAccessOleDbStyle
     Private _alarmSchedule As Schedule.AutoPollMinutely = New Schedule.AutoPollMinutely
     Private _caller As Object
-    Private _saveFailed As Boolean
 #End Region
 
 #Region " Events "
@@ -240,16 +239,14 @@ Public Class AutoPollAlarmsSetup
         _caller.GetAutoPollAlarmSchedule(_alarmSchedule)
 
         ' UpdateAlarmSchedule writes the new AutoPollID back onto the schedule after an insert.
-        ' The notification update below must run after it so the notification rows get the real id.
-        _saveFailed = False
-        UpdateAlarmSchedule(_alarmSchedule)
-        If _saveFailed Then Exit Sub
+        ' The next line must run after it so the notification rows get the real id.
+        If Not UpdateAlarmSchedule(_alarmSchedule) Then Exit Sub
         UpdateEmailNotificationList(_alarmSchedule.ControllerID, _alarmSchedule.AutoPollID)
         RaiseEvent AutoPollUpdated()
         Me.Close()
     End Sub
 
-    Private Sub UpdateAlarmSchedule(ByVal alarmSchedule As Schedule.AutoPollMinutely)
+    Private Function UpdateAlarmSchedule(ByVal alarmSchedule As Schedule.AutoPollMinutely) As Boolean
 
         Dim sql As String
         Dim db As New DataAccessOleDbStyle
@@ -326,12 +323,13 @@ Public Class AutoPollAlarmsSetup
 
         Catch ex As Exception
             MsgBox("Error adding Alarm Schedule information to the database.", MsgBoxStyle.Exclamation, "Alarm Schedule Database Error")
-            _saveFailed = True
+            Return False
         Finally
             db.CloseConnection()
         End Try
+        Return True
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Replaces every notify row for autoPollID with the list box contents. Call it only after the
