@@ -791,15 +791,7 @@ Public Class ReportSetup
                         db.ExecuteNonQuery(strSQL)
                         strSQL = "DELETE FROM tblFormulaTestLink WHERE lFormulaID = " & FormulaID
                         db.ExecuteNonQuery(strSQL)
-                        Dim lsbItemToGraph As ItemToGraph
-                        Dim I As Integer
-                        For I = lsbSelectedParams.Items.Count - 1 To 0 Step -1
-                            lsbItemToGraph = lsbSelectedParams.Items(I)
-                            If lsbItemToGraph.ItemType = ItemToGraph.eItemType.UserDefinedFormula And lsbItemToGraph.ItemID = FormulaID Then
-                                FormulaIDList.Remove(FormulaID)
-                                lsbSelectedParams.Items.RemoveAt(I)
-                            End If
-                        Next
+                        RemoveFormulaFromSelection(FormulaID)
                     End If
 
                 Next
@@ -807,6 +799,21 @@ Public Class ReportSetup
                 FillFormulaListView()
             End If
         End If
+    End Sub
+
+    ''' <summary>Takes a deleted formula off the page's list box and ID list alike.</summary>
+    Private Sub RemoveFormulaFromSelection(ByVal FormulaID As Integer)
+        Dim lsbItemToGraph As ItemToGraph
+        Dim I As Integer
+        For I = lsbSelectedParams.Items.Count - 1 To 0 Step -1
+            lsbItemToGraph = lsbSelectedParams.Items(I)
+            If lsbItemToGraph.ItemType = ItemToGraph.eItemType.UserDefinedFormula And lsbItemToGraph.ItemID = FormulaID Then
+                ' ArrayList.Remove drops the first equal entry and does nothing if
+                ' there is none.
+                FormulaIDList.Remove(FormulaID)
+                lsbSelectedParams.Items.RemoveAt(I)
+            End If
+        Next
     End Sub
 
     Private Sub AddToReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddToReportToolStripMenuItem.Click
@@ -842,17 +849,7 @@ Public Class ReportSetup
 
 
                         db.ExecuteNonQuery(strSQL)
-                        Dim lsbItemToGraph As ItemToGraph
-                        Dim I As Integer
-                        For I = lsbSelectedParams.Items.Count - 1 To 0 Step -1
-                            lsbItemToGraph = lsbSelectedParams.Items(I)
-                            If lsbItemToGraph.ItemType = ItemToGraph.eItemType.UserDefinedFormula And lsbItemToGraph.ItemID = FormulaID Then
-                                ' ArrayList.Remove drops the first equal entry and does nothing if
-                                ' there is none.
-                                FormulaIDList.Remove(FormulaID)
-                                lsbSelectedParams.Items.RemoveAt(I)
-                            End If
-                        Next
+                        RemoveFormulaFromSelection(FormulaID)
                     End If
 
                 Next
