@@ -126,14 +126,20 @@ namespace Seldatix.Tests
 			string backup = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Seldatix Database Backup"), "seldatix.mdb");
 			File.Delete(backup);
 
-			// DBUpdater.exe is started from the current folder: Seldatix.exe's, as start-seldatix.sh starts it.
+			// DBUpdater.exe is started from beside the program, whatever the current folder (a browse moves it).
 			string directory = Environment.CurrentDirectory;
-			Environment.CurrentDirectory = Path.GetDirectoryName(TestDatabase.RepositoryFile("007_TorlelioSeldatix/src/bin/Debug/net48/Seldatix.exe"));
+			Environment.CurrentDirectory = Path.GetTempPath();
 			Form form = new Torlelio.Seldatix.Forms.Export.SaveCopyOfDatabase();
 			List<string> seen;
 			try
 			{
 				form.Show();
+				// No source file: the copy fails and the working database is put back.
+				seen = Modal.Run(delegate { ((Button)Find(form, "btnReplaceDatabase")).PerformClick(); });
+				Assert.True(seen.Count == 1 && seen[0].StartsWith("Error moving database: "), string.Join(" | ", seen.ToArray()));
+				Assert.Single(Query("SELECT lSystemID FROM tblSystem WHERE sSystemName = 'Working'").Rows);
+				Assert.False(File.Exists(backup));
+
 				Find(form, "txtSourceDatabasePath").Text = copy;
 				seen = Modal.Run(delegate { ((Button)Find(form, "btnReplaceDatabase")).PerformClick(); });
 			}
@@ -148,18 +154,8 @@ namespace Seldatix.Tests
 			// The working database was moved to the backup folder.
 			Assert.True(File.Exists(backup));
 
-			// DBUpdater runs in its own process; its one error box (version 10 adds a column twice) is answered like a user would.
-			DateTime end = DateTime.Now.AddSeconds(120);
-			int version = 0;
-			while (version < 36 && DateTime.Now < end)
-			{
-				System.Threading.Thread.Sleep(500);
-				System.Diagnostics.Process.Start("xdotool", "search --name \"^DBWrapper\" key --window %@ Return").WaitForExit();
-				DataTable versions = Query("SELECT MAX(lDBVersionNumber) AS v FROM tblDatabaseVersion");
-				if (versions != null && versions.Rows[0]["v"] != DBNull.Value)
-					version = Convert.ToInt32(versions.Rows[0]["v"]);
-			}
-			Assert.Equal(36, version);
+			// DBUpdater runs in its own process, and has finished when its success is reported.
+			Assert.Equal(36, Convert.ToInt32(Query("SELECT MAX(lDBVersionNumber) AS v FROM tblDatabaseVersion").Rows[0]["v"]));
 			Assert.Empty(Query("SELECT lSystemID FROM tblSystem WHERE sSystemName = 'Working'").Rows);
 		}
 

@@ -364,12 +364,13 @@ namespace Torlelio.Seldatix.Forms.Export
 		{
 			// Gates each step on the one before: back up, then copy in, then the optional updater.
 			bool ErrorOccurred = false;
+			string backupPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) + "\\Seldatix Database Backup\\seldatix.mdb";
 			try 
 			{					
 				// Moving the working database out, not copying it, frees its path for the copy
 				// below. If the move throws, the flag skips every later step and the working file
 				// stays where it was.
-				FileSystem.MoveFile(copyDatabase.DatabaseLocation, Environment.GetFolderPath(Environment.SpecialFolder.Desktop) + "\\Seldatix Database Backup\\seldatix.mdb", UIOption.AllDialogs, UICancelOption.DoNothing );							
+				FileSystem.MoveFile(copyDatabase.DatabaseLocation, backupPath, UIOption.AllDialogs, UICancelOption.DoNothing );							
 			} 
 			catch (Exception ex)
 			{
@@ -381,14 +382,15 @@ namespace Torlelio.Seldatix.Forms.Export
 			{
 				try 
 				{					
-					// If this copy fails after the move, the only copy of the original is the one
-					// in the desktop backup folder.
+					// If this copy fails after the move, the original is moved back from the
+					// desktop backup folder.
 					FileSystem.CopyFile(txtSourceDatabasePath.Text, copyDatabase.DatabaseLocation, UIOption.AllDialogs, UICancelOption.DoNothing );							
 					MessageBox.Show("You have successfully replaced the Seldatix database.\r\n\r\nA backup of your original database has been saved on your desktop in 'Seldatix Database Backup'.", "Replace Seldatix Database", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				} 
 				catch (Exception ex)
 				{
 					ErrorOccurred = true;
+					FileSystem.MoveFile(backupPath, copyDatabase.DatabaseLocation, true);
 					MessageBox.Show(ex.Message + "\r\nThe database was not successfully replaced.", "Error moving database", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 				}
 
@@ -396,17 +398,21 @@ namespace Torlelio.Seldatix.Forms.Export
 				{
 					try
 					{
-						// A relative name resolves against the process's current directory,
-						// Seldatix.exe's, beside which the build places DBUpdater.exe; the updater
-						// is offered only when found there.
-						if (System.IO.File.Exists("DBUpdater.exe")) 
+						// The build places DBUpdater.exe beside Seldatix.exe; the updater is offered
+						// only when found there.
+						string updaterPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DBUpdater.exe");
+						if (System.IO.File.Exists(updaterPath)) 
 						{
 							DialogResult answer = MessageBox.Show("Seldatix needs to update the new database.\r\n\r\nClick OK to update the database", "Run DBUpdater.exe", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation);
 							if (answer == DialogResult.OK) 
 							{
 								Process exeProcess = new Process();
-								exeProcess.StartInfo.FileName = "DBUpdater.exe";
+								exeProcess.StartInfo.FileName = updaterPath;
 								exeProcess.Start();
+								// Success is reported only once the updater has finished without error.
+								exeProcess.WaitForExit();
+								if (exeProcess.ExitCode != 0)
+									throw new Exception("DBUpdater.exe exited with code " + exeProcess.ExitCode + ".");
 								MessageBox.Show("The database has been successfully updated.\r\n\r\nTo start using the new database, please restart Seldatix.", "Run DBUpdater.exe", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 							}
 						}
