@@ -488,7 +488,7 @@ Partial Public Class frmComponentSetup
         Dim newID As String
         Dim strSQL As String
 
-        strSQL = "SELECT [lTestID], [sTestName]FROM(tblTest)WHERE lManualTestGroupID = " & strTestGrpId & ";"
+        strSQL = "SELECT [lTestID], [sTestName]FROM(tblTest)WHERE bDeleted = FALSE AND lManualTestGroupID = " & strTestGrpId & ";"
 
         dsSeldatix = New DataSet
         dsSeldatix = dwPublic.QueryWithDataset(strSQL, "tblTest")

@@ -116,7 +116,8 @@ Public Class ExplorerTests
         Exec("INSERT INTO tblSystem (lSystemID, sSystemName, bActive) VALUES (2, 'Other', TRUE)")
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName, lSystemID) VALUES (5, 1, 'Old Unit', 2)")
         Exec("INSERT INTO tblController (lControllerID, lObjectID, sControllerName) VALUES (6, 2, 'Kept Unit')")
-        Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (51, 5, 'Conductivity')")
+        Exec("INSERT INTO tblManualTestGroup (lManualTestGroupID, sManualTestGroup, lSystemID) VALUES (7, 'Lab', 1)")
+        Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName, lManualTestGroupID) VALUES (51, 5, 'Conductivity', 7)")
         Exec("INSERT INTO tblTest (lTestID, lControllerID, sTestName) VALUES (61, 6, 'pH')")
         Show()
         ClickNode(FindNode(_form.tvParent.Nodes, "Plant"))
@@ -131,6 +132,12 @@ Public Class ExplorerTests
         Assert.Null(FindNode(_form.tvParent.Nodes, "Old Unit"))
         Assert.Equal("", Ctl(Of TextBox)("txtControllerName").Text)
         Assert.Equal("Other", Ctl(Of TextBox)("txtSystemName").Text) ' the parent's own values, not Plant's
+        ' The reloaded tree leaves the deleted test out of its test group too.
+        Using again As New frmComponentSetup()
+            again.Show()
+            Assert.NotNull(FindNode(again.tvParent.Nodes, "Lab"))
+            Assert.Null(FindNode(again.tvParent.Nodes, "Conductivity"))
+        End Using
     End Sub
 
     <Fact>
