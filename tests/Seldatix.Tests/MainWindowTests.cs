@@ -86,6 +86,18 @@ namespace Seldatix.Tests
 			Assert.True(form.IsDisposed);
 			Manager manager = (Manager)typeof(Manager).GetField("instance", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
 			Assert.True(manager == null || manager.IsDisposed);
+
+			// Given a saved binary report, the window opens it beside its explorer.
+			string report = Path.Combine(Path.GetTempPath(), "seldatix-main-window.txb");
+			Gigasoft.ProEssentials.Pesgo chart = new Gigasoft.ProEssentials.Pesgo();
+			chart.PeString.MainTitle = "Tower pH";
+			chart.PeFunction.SaveObjectToFile(report);
+			boxes = Modal.Run(delegate { form = new SeldatixForm(report); form.Show(); Application.DoEvents(); });
+			File.Delete(report);
+			Assert.Empty(boxes);
+			Assert.Contains(form.MdiChildren, child => child is frmComponentSetup);
+			Assert.Contains(form.MdiChildren, child => child is Torlelio.BinaryViewer && child.Visible);
+			Modal.Run(delegate { form.Close(); Application.DoEvents(); });
 		}
 
 		[Fact]
@@ -197,6 +209,17 @@ namespace Seldatix.Tests
 			{
 				simulator.Stop();
 			}
+		}
+
+		[Fact]
+		public void TesterOnAMultiflexWithTheSerialDefaultReportsNoSerialLink()
+		{
+			Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Tester tester = new Torlelio.Seldatix.AutoPolling.Communication.SmartSeries.Tester();
+			tester.Show();
+			((RadioButton)tester.Controls.Find("rbtMultiflex", true)[0]).Checked = true;
+			List<string> boxes = Modal.Run(delegate { ((Button)tester.Controls.Find("btnConnect", true)[0]).PerformClick(); });
+			tester.Close();
+			Assert.True(boxes.Count == 1 && boxes[0].EndsWith("Error connecting to controller via Serial!"), string.Join(" | ", boxes.ToArray()));
 		}
 
 		[Fact]

@@ -212,6 +212,7 @@ namespace Torlelio.Seldatix.Forms {
 		}
 
 		public SeldatixForm(string txbFilePath)
+			: this()
 		{
 			if (txbFilePath != String.Empty) {
 				OpenBinaryReport(txbFilePath);

@@ -182,7 +182,12 @@ namespace Torlelio.Seldatix.AutoPolling.Communication.SmartSeries
                     }
                 }
             }
-            if (rbtConSerial.Checked)
+            // Only the SmartSeries has a serial link here, so a Multiflex leaves serial null.
+            if (rbtConSerial.Checked && serial == null)
+            {
+                MessageBox.Show("Error connecting to controller via Serial!");
+            }
+            else if (rbtConSerial.Checked)
             {
                 serial.ComPort = Convert.ToInt16(txtSerialPort.Text);
                 if (!serial.Connect())
