@@ -308,6 +308,18 @@ namespace Seldatix.Tests
 			MultiflexThermalCompensation read = Assert.IsType<MultiflexThermalCompensation>(((MultiflexSensorInput)controller.Inputs[1]).Compensation);
 			Assert.Equal(-2f, read.CompensationMultiplier);
 			Assert.Same(controller.Inputs[3], read.ThermalSensor);
+
+			// with no thermal sensor linked the field comes back empty, and the download still reads it
+			conductivity = (MultiflexSensorInput)controller.Inputs[1];
+			thermal = new MultiflexThermalCompensation();
+			thermal.CompensationMultiplier = -2;
+			conductivity.Compensation = thermal;
+			conductivity.EndUpdate();
+			Assert.Equal("", this.simulator.State.Input('B').CompensationParameter1);
+			Download(controller);
+			read = Assert.IsType<MultiflexThermalCompensation>(((MultiflexSensorInput)controller.Inputs[1]).Compensation);
+			Assert.Null(read.ThermalSensor);
+			Assert.Equal(-2f, read.CompensationMultiplier);
 			controller.Disconnect();
 		}
 	}

@@ -982,8 +982,8 @@ CommandType commandType)
 								string responseValue = responseLine[9].Trim();
 								// The thermal sensor is linked only when the field starts with an
 								// upper-case letter and the input at that position is already a
-								// sensor input. Otherwise the link is cleared.
-								if (Char.IsUpper(responseValue, 0) && (inputs[(int)responseValue[0]-65] is MultiflexSensorInput))
+								// sensor input. Otherwise, an empty field too, the link is cleared.
+								if (responseValue.Length > 0 && Char.IsUpper(responseValue, 0) && (inputs[(int)responseValue[0]-65] is MultiflexSensorInput))
 								{
 									thermalCompensation.ThermalSensor = (MultiflexSensorInput)inputs[(int)responseValue[0]-65];
 								}
@@ -1009,6 +1009,7 @@ CommandType commandType)
 									responseValue = responseLine[10].Trim();
 									switch (responseValue)
 									{
+										case "H":
 										case "S":
 											newCompensation.RateMeasureInUnits = TimeUnit.Hours;
 											break;
