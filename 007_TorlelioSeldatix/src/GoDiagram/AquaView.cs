@@ -36,10 +36,10 @@ namespace Torlelio.Seldatix.GoDiagram
         }
 
         /// <summary>
-        /// The finalizer calls Dispose on a control, which touches window handles from the
-        /// finalizer thread.
+        /// The finalizer takes the unmanaged path only: window handles belong to the UI thread,
+        /// not the finalizer thread.
         /// </summary>
-        ~AquaView() { if (!this.IsDisposed) this.Dispose(); }
+        ~AquaView() { if (!this.IsDisposed) this.Dispose(false); }
 
         protected override void Dispose(bool disposing) { base.Dispose(disposing); }
 
@@ -324,10 +324,8 @@ namespace Torlelio.Seldatix.GoDiagram
                                             ioNode.IOState = IOState.Active;
                                         else ioNode.IOState = IOState.Inactive;
                                     } else {
-                                        // Any enabled O to Z input that is not a contact is cast
-                                        // as a meter, so an enabled 420 sensor bound here throws.
-                                        meterI = (MultiflexMeterInput)controller.Inputs[(int)ioBinding[0] - 65];
-                                        ioNode.Alarmed = meterI.Alarmed;
+                                        // A meter or a 420 sensor: either shows its own alarm.
+                                        ioNode.Alarmed = input.Alarmed;
                                         ioNode.IOState = IOState.Active;
                                     }
                                 } else ioNode.IOState = IOState.Disabled;
