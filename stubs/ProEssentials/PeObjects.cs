@@ -368,13 +368,14 @@ namespace Gigasoft.ProEssentials
 		public string MainTitle
 		{
 			get { return this.Get("String.MainTitle", ""); }
-			set { this.Set("String.MainTitle", value); }
+			// no title (null) reads back as an empty one
+			set { this.Set("String.MainTitle", value ?? ""); }
 		}
 
 		public string SubTitle
 		{
 			get { return this.Get("String.SubTitle", ""); }
-			set { this.Set("String.SubTitle", value); }
+			set { this.Set("String.SubTitle", value ?? ""); }
 		}
 
 		public string XAxisLabel

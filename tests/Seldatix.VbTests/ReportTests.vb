@@ -65,6 +65,9 @@ Public Class ReportTests
         ' The page's Update rebuilds it from its own date pickers, which hold its span.
         Click(Pages(OpenViewer())(0), "btnUpdateDatespan")
         Assert.Equal(Day1Readings(1), Points(chart, 0))
+        ' A page made from the test list alone holds the same readings.
+        OpenViewer().CreateTimeline(New System.Collections.ArrayList From {PhTestID}, Day1, Day1.AddHours(23))
+        Assert.Equal(Day1Readings(1), Points(PageChart(OpenViewer(), 1), 0))
     End Sub
 
     <Fact>

@@ -6,13 +6,14 @@ Namespace Seldatix
 Public Class ReportPage_Timeline
 
     ''' <summary>
-    ''' FormulaIDList is not set here, and CreateTimelineChart iterates it.
+    ''' A page of tests alone: its formula list, which CreateTimelineChart iterates, is empty.
     ''' </summary>
     Public Sub New(ByVal TestIDList As System.Collections.ArrayList, ByVal StartDate As DateTime, ByVal EndDate As DateTime)
         MyBase.New()
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         'Add any initialization after the InitializeComponent() call
+        Me.FormulaIDList = New System.Collections.ArrayList
         Me.TestIDList = TestIDList
         Me.StartDate = StartDate
         Me.EndDate = EndDate
@@ -363,7 +364,7 @@ Public Class ReportPage_Timeline
                     ' gives "[3] North.Tower.pH".
                     newRow.Item("Name") = "[" & row("sChannel").ToString & "] " & row.Item("sSystemName").ToString & "." & row.Item("sControllerName").ToString & "." & row.Item("sTestName").ToString
                     newRow.Item("Date") = Convert.ToDateTime(row.Item("dtAdded"))
-                    If row.IsNull("bMetricUnits") Or row.Item("bMetricUnits").ToString = "0" Or Not row.Item("bMetricUnits") Then
+                    If row.IsNull("bMetricUnits") OrElse row.Item("bMetricUnits").ToString = "0" OrElse Not row.Item("bMetricUnits") Then
                         newRow("MetricUnits") = False
                     Else
                         newRow("MetricUnits") = True
