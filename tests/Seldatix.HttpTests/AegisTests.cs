@@ -43,6 +43,8 @@ namespace Seldatix.Tests
 				{
 					// The toolbar's "Download Data" button, answered Yes; the download runs in the background.
 					typeof(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons[1]) });
+					// clicked and confirmed again while it runs: the running download goes on alone
+					typeof(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(toolBar, new object[] { new ToolBarButtonClickEventArgs(toolBar.Buttons[1]) });
 					DateTime end = DateTime.Now.AddSeconds(60);
 					while (worker.IsBusy && DateTime.Now < end)
 					{
@@ -52,9 +54,9 @@ namespace Seldatix.Tests
 				});
 				browser.Close();
 
-				Assert.Equal(2, seen.Count);
-				Assert.StartsWith("Confirm Data Download:", seen[0]);
-				Assert.StartsWith("Historical Data Import: Historical Data has been inserted", seen[1]);
+				Assert.Equal(3, seen.Count);
+				Assert.Equal(2, seen.FindAll(box => box.StartsWith("Confirm Data Download:")).Count);
+				Assert.Contains(seen, box => box.StartsWith("Historical Data Import: Historical Data has been inserted"));
 				// A controller not yet in the database is created from the serial number, under a system named after the model.
 				Assert.Equal("Aegis\\Tower 1=5", Describe(Query("SELECT s.sSystemName + '\\' + c.sControllerName, c.lControllerTypeID FROM tblController c INNER JOIN tblSystem s ON c.lSystemID = s.lSystemID WHERE c.sSerialNumber = 'A00012345'")));
 				Assert.Equal(Readings, Describe(Query(ReadingsPerChannel)));

@@ -247,6 +247,9 @@ namespace Torlelio.Seldatix.Controller.AegisSeries
 
         private void RunDataDownloadThread()
         {
+            // A download already running goes on; the worker takes one at a time.
+            if (downloadDataThread.IsBusy)
+                return;
             tspbDataDownloading.Style = ProgressBarStyle.Marquee;
             tspbDataDownloading.MarqueeAnimationSpeed = 100;
             downloadDataThread.RunWorkerAsync();
