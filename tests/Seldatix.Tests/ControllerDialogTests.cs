@@ -120,6 +120,7 @@ namespace Seldatix.Tests
 		[Fact]
 		public void SystemProperties_SaveAndRestore_BringsBackTheSavedConfiguration()
 		{
+			this.simulator.State.Change(delegate(ControllerState s) { s.Relay(2).Special = "TC"; s.Relay(2).SpecialParameters[0] = "30"; });
 			MultiflexSystemPropertiesForm form = Open(new MultiflexSystemPropertiesForm(this.Connect()));
 			string name = "roundtrip-" + Guid.NewGuid().ToString("N");
 			Get<TabControl>(form, "tabControlSystemPropertyPages").SelectedTab = Get<TabPage>(form, "tabPageSaveRestore");
@@ -152,6 +153,15 @@ namespace Seldatix.Tests
 				Assert.Equal("2000", this.simulator.State.Relay(1).SetpointA);
 				Assert.True(this.simulator.State.Relay(2).Enabled);
 				Assert.Equal("Biocide", this.simulator.State.Relay(2).Name);
+
+				// a special control whose percent fields are left empty restores too
+				string text = File.ReadAllText(path);
+				Assert.Contains("<PercentOfOnTime>", text);
+				File.SetAttributes(path, FileAttributes.Normal);
+				File.Delete(path);
+				File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(text, "<(PercentOfFiveMinutes|PercentOfOnTime)>[^<]*</\\1>", "<$1 />"));
+				restored = Click(form, "buttonRestoreConfiguration");
+				Assert.StartsWith("Controller Restore Completed:", restored[restored.Count - 1]);
 
 				// a file that no longer reads stops the restore before anything is sent
 				Assert.Empty(Modal.Run(delegate { this.controller.DisableIO((IO)this.controller.Outputs[1]); }));

@@ -314,10 +314,15 @@ namespace Torlelio.Seldatix.Forms
                         {
                             multiflexSpecualControl.OnTime = System.TimeSpan.Parse(row.OnTime);
                         }
-                        // These two use Convert.ToInt32 with no empty check, so an empty string
-                        // throws here, unlike the time fields above.
-                        multiflexSpecualControl.PercentOfFiveMinutes = System.Convert.ToInt32(row.PercentOfFiveMinutes);
-                        multiflexSpecualControl.PercentOfOnTime = System.Convert.ToInt32(row.PercentOfOnTime);
+                        // As with the time fields, an empty percent keeps the constructor default.
+                        if (row.PercentOfFiveMinutes.Length > 0)
+                        {
+                            multiflexSpecualControl.PercentOfFiveMinutes = System.Convert.ToInt32(row.PercentOfFiveMinutes);
+                        }
+                        if (row.PercentOfOnTime.Length > 0)
+                        {
+                            multiflexSpecualControl.PercentOfOnTime = System.Convert.ToInt32(row.PercentOfOnTime);
+                        }
                         if (row.ResampleDelayTime.Length > 0)
                         {
                             multiflexSpecualControl.ResampleDelayTime = System.TimeSpan.Parse(row.ResampleDelayTime);
