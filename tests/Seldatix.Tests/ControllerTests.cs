@@ -3,6 +3,9 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using MultiflexSimulator;
 using Seldatix.TestSupport;
@@ -42,11 +45,43 @@ namespace Seldatix.Tests
 			Assert.Empty(boxes);
 		}
 
+		/// <summary>
+		/// A controller on a free loopback port that takes one telnet logon, then writes reply(line) for each
+		/// command line, prompt included. Gives the port.
+		/// </summary>
+		private static int ScriptedController(Func<string, string> reply)
+		{
+			TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			Task.Run(delegate
+			{
+				using (TcpClient client = listener.AcceptTcpClient())
+				{
+					listener.Stop();
+					StreamReader reader = new StreamReader(client.GetStream());
+					StreamWriter writer = new StreamWriter(client.GetStream());
+					writer.AutoFlush = true;
+					writer.Write("!Telnet connection established\r\n>>");
+					reader.ReadLine();
+					writer.Write("!Current User admin\r\n>>");
+					for (string line = reader.ReadLine(); line != null; line = reader.ReadLine())
+						writer.Write(reply(line));
+				}
+			});
+			return ((IPEndPoint)listener.LocalEndpoint).Port;
+		}
+
 		[Fact]
 		public void DownloadFullConfiguration_ModelMatchesTheController()
 		{
 			MultiflexM10Controller controller = this.ConnectByTelnet();
+			this.simulator.State.Change(delegate(ControllerState s) { s.Relay(1).SetpointMode = "ER"; });
 			Download(controller);
+			Assert.True(((MultiflexRelayOutput)controller.Outputs[0]).SetpointDuringEvents);
+			// set back to plain rising on the controller, a download reads it so
+			this.simulator.State.Change(delegate(ControllerState s) { s.Relay(1).SetpointMode = "DR"; });
+			Download(controller);
+			Assert.False(((MultiflexRelayOutput)controller.Outputs[0]).SetpointDuringEvents);
 
 			ControllerState device = this.simulator.State;
 			for (int i = 0; i < 26; i++)
@@ -88,6 +123,32 @@ namespace Seldatix.Tests
 			Assert.Equal(device.SiteName, controller.SiteName);
 			Assert.Equal(device.ControllerName, controller.Name);
 
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void DownloadFullConfiguration_TakesAnAdminIdListOfFewerThanNineUsers()
+		{
+			int port = ScriptedController(delegate(string line)
+			{
+				return (line == "AI" ? "AI\r\n0,admin,secret\r\n1,operator,\r\n" : this.simulator.State.Execute(line, "admin")) + ">>";
+			});
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", port);
+			Assert.True(controller.Connect() && controller.Logon(Password));
+
+			Download(controller);
+			Assert.Equal("operator", controller.UserIndex1Name);
+			controller.Disconnect();
+		}
+
+		[Fact]
+		public void Command_WhoseReplyNeverEnds_ReturnsOnceTheLinkFallsSilent()
+		{
+			// the reply comes, its prompt never does
+			MultiflexM10Controller controller = new MultiflexM10Controller("127.0.0.1", ScriptedController(delegate(string line) { return this.simulator.State.Execute(line, "admin"); }));
+			Assert.True(controller.Connect() && controller.Logon(Password));
+
+			Assert.True(Task.Run(delegate { controller.UpdateClock(); }).Wait(60000));
 			controller.Disconnect();
 		}
 

@@ -1711,38 +1711,37 @@ CommandType commandType)
 							password = responseLine[2];
 						}
 
-					}
-
-					// set the Index Names for the current user
-					switch (j-1)
-					{
-						case 0:
-							userIndex0Name = responseLine[1].Trim();
-							break;
-						case 1:
-							userIndex1Name = responseLine[1].Trim();
-							break;
-						case 2:
-							userIndex2Name = responseLine[1].Trim();
-							break;
-						case 3:
-							userIndex3Name = responseLine[1].Trim();
-							break;
-						case 4:
-							userIndex4Name = responseLine[1].Trim();
-							break;
-						case 5:
-							userIndex5Name = responseLine[1].Trim();
-							break;
-						case 6:
-							userIndex6Name = responseLine[1].Trim();
-							break;
-						case 7:
-							userIndex7Name = responseLine[1].Trim();
-							break;
-						case 8:
-							userIndex8Name = responseLine[1].Trim();
-							break;
+						// set the Index Names for the current user
+						switch (j-1)
+						{
+							case 0:
+								userIndex0Name = responseLine[1].Trim();
+								break;
+							case 1:
+								userIndex1Name = responseLine[1].Trim();
+								break;
+							case 2:
+								userIndex2Name = responseLine[1].Trim();
+								break;
+							case 3:
+								userIndex3Name = responseLine[1].Trim();
+								break;
+							case 4:
+								userIndex4Name = responseLine[1].Trim();
+								break;
+							case 5:
+								userIndex5Name = responseLine[1].Trim();
+								break;
+							case 6:
+								userIndex6Name = responseLine[1].Trim();
+								break;
+							case 7:
+								userIndex7Name = responseLine[1].Trim();
+								break;
+							case 8:
+								userIndex8Name = responseLine[1].Trim();
+								break;
+						}
 					}
 				}
 			}		
@@ -4417,6 +4416,7 @@ CommandType commandType)
 
 					if (responseLine[7].Length > 0)	// Setpoint Control
 					{
+						relay.SetpointDuringEvents = false;
 						switch(responseLine[7])
 						{
 							case "DF":

@@ -241,8 +241,13 @@ namespace Torlelio.Seldatix.Controller.Communication
             
 				ipWorksTelnet.DataToSend = commandString + "\r\n";
 
-				// This has no watcher; if no ">>" ever arrives, the call blocks indefinitely.
-				threadWaitForData.WaitOne();
+				// A link silent for the command timeout without a ">>" releases the command, which then
+				// returns whatever text the buffer holds, possibly none; a lost link releases it at once.
+				int received = 0;
+				while (!threadWaitForData.WaitOne(commandTimeout * 1000, false) && buffer.Length != received)
+				{
+					received = buffer.Length;
+				}
 
 				telnetResponse = regexEndOfResponse.Replace(buffer.ToString(), "");
 				buffer.Remove(0,buffer.Length);
