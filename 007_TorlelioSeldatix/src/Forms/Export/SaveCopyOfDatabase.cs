@@ -308,10 +308,10 @@ namespace Torlelio.Seldatix.Forms.Export
 			{
 				// Only a path naming an existing folder is rejected. Any other text, including an
 				// existing file, goes to CopyFile, where AllDialogs lets the shell show its own
-				// progress and conflict prompts.
+				// progress and conflict prompts; cancelling one throws, as a failed copy does.
 				if (!System.IO.Directory.Exists(textBoxFilePath.Text)) 
 				{					
-					FileSystem.CopyFile(copyDatabase.DatabaseLocation, textBoxFilePath.Text, UIOption.AllDialogs, UICancelOption.DoNothing );
+					FileSystem.CopyFile(copyDatabase.DatabaseLocation, textBoxFilePath.Text, UIOption.AllDialogs, UICancelOption.ThrowException );
 					MessageBox.Show("You have successfully saved a copy of the Seldatix database at " + textBoxFilePath.Text, "Database Copy", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 				}
 				else
@@ -368,9 +368,9 @@ namespace Torlelio.Seldatix.Forms.Export
 			try 
 			{					
 				// Moving the working database out, not copying it, frees its path for the copy
-				// below. If the move throws, the flag skips every later step and the working file
-				// stays where it was.
-				FileSystem.MoveFile(copyDatabase.DatabaseLocation, backupPath, UIOption.AllDialogs, UICancelOption.DoNothing );							
+				// below. If the move throws or is cancelled, the flag skips every later step and the
+				// working file stays where it was.
+				FileSystem.MoveFile(copyDatabase.DatabaseLocation, backupPath, UIOption.AllDialogs, UICancelOption.ThrowException );							
 			} 
 			catch (Exception ex)
 			{
@@ -382,9 +382,9 @@ namespace Torlelio.Seldatix.Forms.Export
 			{
 				try 
 				{					
-					// If this copy fails after the move, the original is moved back from the
-					// desktop backup folder.
-					FileSystem.CopyFile(txtSourceDatabasePath.Text, copyDatabase.DatabaseLocation, UIOption.AllDialogs, UICancelOption.DoNothing );							
+					// If this copy fails or is cancelled after the move, the original is moved back
+					// from the desktop backup folder.
+					FileSystem.CopyFile(txtSourceDatabasePath.Text, copyDatabase.DatabaseLocation, UIOption.AllDialogs, UICancelOption.ThrowException );							
 					MessageBox.Show("You have successfully replaced the Seldatix database.\r\n\r\nA backup of your original database has been saved on your desktop in 'Seldatix Database Backup'.", "Replace Seldatix Database", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				} 
 				catch (Exception ex)
