@@ -103,8 +103,20 @@ namespace Seldatix.Tests
 		[Fact]
 		public void ConfigIniOpensAndStartsTheManagerAndExitAsksWhileItRuns()
 		{
-			File.WriteAllText(this.configIni, "AutoPoll-Open=True\r\nautopoll-start=true\r\n");
+			// Each key reads its own value, not one of a key after it.
 			SeldatixForm form = null;
+			File.WriteAllText(this.configIni, "autopoll-open=false\r\nautopoll-start=true\r\n");
+			Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
+			Manager manager = (Manager)typeof(Manager).GetField("instance", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+			Assert.True(manager == null || manager.IsDisposed);
+			form.Dispose();
+			File.WriteAllText(this.configIni, "autopoll-start=false\r\nautopoll-open=true\r\n");
+			Modal.Run(delegate { form = new SeldatixForm(); form.Show(); Application.DoEvents(); });
+			Assert.True(Manager.Instance.Visible);
+			Assert.False(Manager.Instance.IsStarted);
+			form.Dispose();
+
+			File.WriteAllText(this.configIni, "AutoPoll-Open=True\r\nautopoll-start=true\r\n");
 			Modal.Run(delegate
 			{
 				form = new SeldatixForm();

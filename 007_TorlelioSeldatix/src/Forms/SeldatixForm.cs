@@ -186,11 +186,11 @@ namespace Torlelio.Seldatix.Forms {
 			const string SEARCH_FIELD = "autopoll-open";
 			string configData = GetConfigIniContent();
 			if (configData.Length > 0) {
-				// parts[1] is all the text after the first "autopoll-open", so a "true" anywhere
-				// after that key counts. For example, "autopoll-open=true" gives parts[1] =
-				// "=true" and enables it.
+				// parts[1] is all the text after the first "autopoll-open"; only the rest of its
+				// line counts. For example, "autopoll-open=true" gives parts[1] = "=true" and
+				// enables it.
 				string[] parts = configData.Split(new[] { SEARCH_FIELD }, StringSplitOptions.None);
-				if ((parts.Length > 1) && parts[1].Contains("true")) {
+				if ((parts.Length > 1) && parts[1].Split('\n')[0].Contains("true")) {
 					enabled = true;
 				}
 			}
@@ -203,9 +203,9 @@ namespace Torlelio.Seldatix.Forms {
 			const string SEARCH_FIELD = "autopoll-start";
 			string configData = GetConfigIniContent();
 			// There is no empty check here. Splitting an empty string yields a single element, so
-			// the result stays false.
+			// the result stays false. As above, only the rest of the key's line counts.
 			string[] parts = configData.Split(new[] { SEARCH_FIELD }, StringSplitOptions.None);
-			if ((parts.Length > 1) && parts[1].Contains("true")) {
+			if ((parts.Length > 1) && parts[1].Split('\n')[0].Contains("true")) {
 				enabled = true;
 			}
 			return enabled;
