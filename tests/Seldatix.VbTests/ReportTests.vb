@@ -110,6 +110,10 @@ Public Class ReportTests
         Modal.Run(Sub() NewReport("pH [1]", Day1, Day1.AddHours(23)))
         Dim viewer = OpenViewer()
         Dim seen = InsertPage(viewer, "Bleed [A]", Day1, Day1.AddHours(11))
+        ' Closed unsaved: Yes to saving, then the save window shut without a save, keeps it open.
+        Dim closing = Modal.Run(Sub() viewer.Close(), Sub(form) form.Close())
+        Assert.Equal("Save Report", closing(1))
+        Assert.False(viewer.IsDisposed)
         ' Saved twice: the second Save updates what the first one stored.
         For i As Integer = 1 To 2
             seen.AddRange(Save(viewer, "Tower day"))
@@ -167,6 +171,10 @@ Public Class ReportTests
         Save(viewer, "Tower day")
 
         Assert.Equal({"Tower pH, edited"}, Query("SELECT sMainTitle FROM tblReport").Rows.Cast(Of DataRow)().Select(Function(row) row(0).ToString()).ToArray())
+        ' A viewer with no page yet has none to edit.
+        Dim empty As New ReportViewer()
+        empty.Show()
+        Assert.Empty(Modal.Run(Sub() Member(Of MenuItem)(empty, "menuItemReportsEditPage").PerformClick()))
     End Sub
 
     <Fact>

@@ -385,7 +385,8 @@ Public Class ReportViewer
 
 
     Private Sub menuItemReportsEditPage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuItemReportsEditPage.Click
-        ' EditPage works on the tab that is selected at the time of the click.
+        ' EditPage works on the tab that is selected at the time of the click; with no tab there is none.
+        If tcReportPages.SelectedIndex < 0 Then Return
         EditPage(tcReportPages.TabPages(tcReportPages.SelectedIndex))
     End Sub
 
@@ -425,10 +426,11 @@ Public Class ReportViewer
         If bIsDirty Then
             Dim dlgResult As System.Windows.Forms.DialogResult
             dlgResult = MsgBox("Do you want to save the changes to this report?", MsgBoxStyle.YesNoCancel, "Save Changes")
-            ' After the save dialog closes, the form goes on closing whether or not the report was
-            ' actually saved. Only Cancel keeps it open.
+            ' After the save dialog closes, the form goes on closing only if the report was saved.
+            ' Cancel keeps it open too.
             If dlgResult = DialogResult.Yes Then
                 mnuSave_Click(Me, EventArgs.Empty)
+                e.Cancel = bIsDirty
                 MyBase.OnClosing(e)
             ElseIf dlgResult = DialogResult.No Then
                 MyBase.OnClosing(e)
